@@ -1,0 +1,50 @@
+Partial Class 施設一覧
+    Inherits FormBasis
+
+    Friend WithEvents SetButton As ControlBasisButton
+    Friend WithEvents FacilitiesNameRetrievalLabel As System.Windows.Forms.Label
+    Friend WithEvents FacilitiesNameRetrievalText As ControlBasisTextbox
+    Friend WithEvents SearchButton As ControlBasisButton
+    Friend WithEvents CloseButton As ControlBasisButton
+    Friend WithEvents DistrictListLabel As System.Windows.Forms.Label
+    Friend WithEvents FacilitiesListLabel As System.Windows.Forms.Label
+    Friend WithEvents DistrictList As ControlBasisListbox
+    Friend WithEvents FacilitiesList As ControlBasisListbox
+    Friend WithEvents BtnPrint As ControlBasisButton
+    Friend WithEvents HomeDivideCombobox As ControlBasisCombobox
+    Friend WithEvents HomeDivideLabal As System.Windows.Forms.Label
+    Friend WithEvents DistrictLabel As System.Windows.Forms.Label
+    Friend WithEvents DistrictCombobox As ControlBasisCombobox
+    Friend WithEvents HomeCodeTextbox As ControlBasisTextboxNumberOnly
+    Friend WithEvents AutoNumberButton As ControlBasisButton
+    Friend WithEvents HomeNameTextbox As ControlBasisTextbox
+    Friend WithEvents PnlHome As CustomPanel
+    Friend WithEvents HomeNameLabel As System.Windows.Forms.Label
+    Friend WithEvents HomeCodeLabal As System.Windows.Forms.Label
+    Friend WithEvents AddressTwoTextbox As ControlBasisTextbox
+    Friend WithEvents PostSelectButton As ControlBasisButton
+    Friend WithEvents HonorificCombobox As ControlBasisCombobox
+    Friend WithEvents HonorificLabel As System.Windows.Forms.Label
+    Friend WithEvents ZIPCodeTwoTextboxNumberOnly As ControlBasisTextboxNumberOnly
+    Friend WithEvents ZIPCodeOneTextboxNumberOnly As ControlBasisTextboxNumberOnly
+    Friend WithEvents TelephoneNumberTextboxNumberOnly As ControlBasisTextbox
+    Friend WithEvents AddressColumnLabel As System.Windows.Forms.Label
+    Friend WithEvents VoteManagerTextbox As ControlBasisTextbox
+    Friend WithEvents VoteManagerLabel As System.Windows.Forms.Label
+    Friend WithEvents TelephoneNumberLabel As System.Windows.Forms.Label
+    Friend WithEvents AddressOneTextbox As ControlBasisTextbox
+    Friend WithEvents AddressSelectButton As ControlBasisButton
+    Friend WithEvents HaihunLabel As System.Windows.Forms.Label
+    Friend WithEvents PostLabel As System.Windows.Forms.Label
+    Friend WithEvents PnlAddress As CustomPanel
+    Friend WithEvents FacilitiesEntryLabel As System.Windows.Forms.Label
+    Friend WithEvents BtnUpdate As ControlBasisButton
+    Friend WithEvents BtnClear As ControlBasisButton
+    Friend WithEvents BtnImportCSV As ControlBasisButton
+    Friend WithEvents BtnDelete As ControlBasisButton
+    Friend WithEvents EditPanel As CustomPanel
+    Friend WithEvents BtnExportCSV As ControlBasisButton
+    Friend WithEvents ZipoCodeSearchButton As ControlBasisButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ZipCodeSearchText As ControlBasisTextboxNumberOnly
+End Class

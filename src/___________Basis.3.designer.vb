@@ -1,0 +1,67 @@
+Partial Public Class ホスト連携_データ取込Basis
+    Inherits ホスト連携_Basis
+
+    Public WithEvents cmb執行日 As ControlBasisCombobox
+    Friend WithEvents TabPage9 As System.Windows.Forms.TabPage
+    Protected WithEvents dgv取込項目 As System.Windows.Forms.DataGridView
+    Friend WithEvents cmd戻る As Mirenia.ControlBasisButton
+    Friend WithEvents cmd設定更新 As Mirenia.ControlBasisButton
+    Friend WithEvents cmd異動者一覧 As Mirenia.ControlBasisButton
+    Friend WithEvents cmd４抹一括 As Mirenia.ControlBasisButton
+    Protected WithEvents txt名簿登録日 As Mirenia.ControlBasisTextboxDate
+    Friend WithEvents lbl名簿登録日 As System.Windows.Forms.Label
+    Friend WithEvents lbl異動予定者件数 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents TabControl2 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage6 As System.Windows.Forms.TabPage
+    Friend WithEvents cmd先頭でソート As Mirenia.ControlBasisButton
+    Friend WithEvents tabIdouOp As System.Windows.Forms.TabPage
+    Friend WithEvents lbl最新異動データ無効化 As System.Windows.Forms.Label
+    Friend WithEvents txt最新異動無効化異動事由開始位置 As Mirenia.ControlBasisTextbox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txt無効異動事由コード As Mirenia.ControlBasisTextbox
+    Friend WithEvents pnlIdouOp As System.Windows.Forms.Panel
+    Friend WithEvents txt最新異動無効化異動事由コード As Mirenia.ControlBasisTextbox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents cmd参照_バックアップ先 As Mirenia.ControlBasisButton
+    Friend WithEvents txtバッチOpバックアップ As Mirenia.ControlBasisTextbox
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents cmd参照_変換先 As Mirenia.ControlBasisButton
+    Friend WithEvents txtバッチOp変換先 As Mirenia.ControlBasisTextbox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents cmd参照_バッチ As Mirenia.ControlBasisButton
+    Friend WithEvents txtバッチOpバッチ As Mirenia.ControlBasisTextbox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents cmd参照_変換元 As Mirenia.ControlBasisButton
+    Friend WithEvents txtバッチOp変換元 As Mirenia.ControlBasisTextbox
+    Public WithEvents cmbバッチパターン名 As Mirenia.ControlBasisCombobox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents cmdバッチパターン削除 As Mirenia.ControlBasisButton
+    Friend WithEvents cmdバッチパターン更新 As Mirenia.ControlBasisButton
+    Friend WithEvents chkパターン別名保存 As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdバッチ実行 As Mirenia.ControlBasisButton
+    Friend WithEvents lblバッチ処理状態 As System.Windows.Forms.Label
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents ControlBasisButton5 As Mirenia.ControlBasisButton
+    Friend WithEvents chk強制登録 As System.Windows.Forms.CheckBox
+    Friend WithEvents col項目CD As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col項目属性 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col個別属性 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col必須 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col項目名 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col型 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col開始 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents col桁 As System.Windows.Forms.DataGridViewTextBoxColumn
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class 投票履歴管理_データ削除
+    Inherits FormBasisContents
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class 投票履歴一覧
+    Inherits System.Windows.Forms.Form
+
+End Class
