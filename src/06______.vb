@@ -9,6 +9,18 @@ Imports ExcelCreator.XlsxCreator
 Partial Public Class _06_異動者一覧
     Inherits 帳票_Basis
 
+    Private MySql As String
+    Private SenkyoInf() As ElectionData
+    Private mSenCNT As Short
+    Private chk_sw As Byte
+    Dim frm_sw As Byte
+    Private mTitle As String = ""                      '帳票タイトル(４か月抹消一括のとき)
+    Public p_Zok As String = ""                        '選挙人属性(人数一覧から)
+    Public p_Tok As String = ""                        '投票区コードの一覧(帳票メニューから)
+    Public p_sDayVal As DateTime = DateTime.MinValue   '執行日
+    Public p_kDate As DateTime = DateTime.MinValue     '移転開始日
+    Public p_mDate As DateTime = DateTime.MinValue     '指定抹消対象日(４か月抹消一括から)
+
 #Region "異動情報構造体"
     ''' <summary>
     ''' One change record: reason code, change date held as an Integer, and the processing
@@ -23,7 +35,7 @@ Partial Public Class _06_異動者一覧
 
     '-----</異動情報>-----
 
-    Private Sub snklp_u020_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub snklp_u020_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim set_i As Short
         Dim Celection_sql As Short
         Dim i As Short
@@ -176,7 +188,7 @@ Partial Public Class _06_異動者一覧
         ' The report title carries the removal target date in Japanese era format.
         mTitle = "４か月抹消一括登録抹消者一覧表（抹消の対象日付：" & AppGlobal.Format.ToJP(p_mDate) & "）"
     End Sub
-    Private Sub CmbKu_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub CmbKu_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _CmbKu_1.SelectedIndexChanged, _CmbKu_0.SelectedIndexChanged
 
 
         Try
@@ -192,7 +204,7 @@ Partial Public Class _06_異動者一覧
 
     End Sub
 
-    Private Sub SSTab2_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub SSTab2_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SSTab2.SelectedIndexChanged
         Static bb As Short = SSTab2.SelectedIndex
         ' Without plural wards only the first tab may be shown, so any other selection is sent
         ' back to tab 0.
@@ -204,14 +216,14 @@ Partial Public Class _06_異動者一覧
         bb = SSTab2.SelectedIndex
     End Sub
 
-    Private Sub snklp_u020_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub snklp_u020_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         Call DisposeErrorBox() ' システム情報の解放：2011/06/20
 
     End Sub
 
     '-----
-    Private Sub i_day_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
+    Private Sub i_day_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles _i_day_1.KeyUp, _i_day_0.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
@@ -236,7 +248,7 @@ Partial Public Class _06_異動者一覧
             End If
         End If
     End Sub
-    Private Sub i_tok_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
+    Private Sub i_tok_KeyUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles _i_tok_1.KeyUp, _i_tok_0.KeyUp
         Dim KeyCode As Short = eventArgs.KeyCode
         Dim Shift As Short = eventArgs.KeyData \ &H10000
 
@@ -279,7 +291,7 @@ Partial Public Class _06_異動者一覧
     ''' Only the option being checked acts. Sort option 0 clears and disables chk_ido. The other
     ''' options enable chk_ido again unless the system data is 洋上.
     ''' </summary>
-    Private Sub optSort_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub optSort_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles _optSort_1.CheckedChanged, _optSort_0.CheckedChanged
         If eventSender.Checked Then
             If eventSender.Equals(_optSort_0) Then
                 chk_ido.Enabled = False
@@ -290,7 +302,7 @@ Partial Public Class _06_異動者一覧
         End If
     End Sub
 
-    Private Sub _Image2_0_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Image2_0_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Image2_0.Click
         ' chk_sw toggles between clearing and checking all boxes. Disabled boxes keep their state
         ' in both directions.
         If chk_sw = 0 Then
@@ -333,7 +345,7 @@ Partial Public Class _06_異動者一覧
     Private Sub chk_jType_1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
 
-    Private Sub Bx_senkyo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Bx_senkyo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bx_senkyo.SelectedIndexChanged
 
         Dim mSelectValue As String
 
@@ -479,7 +491,7 @@ Partial Public Class _06_異動者一覧
 
     End Sub
 
-    Private Sub _opt_day_1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub _opt_day_1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _opt_day_1.CheckedChanged
         ' The time fields are editable only while _opt_day_1 is chosen.
         _i_tim_2.Enabled = _opt_day_1.Checked
         _i_tim2_0.Enabled = _opt_day_1.Checked

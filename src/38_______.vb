@@ -1072,7 +1072,7 @@ Airi:
                                 text = AppGlobal.Format.ToStringNumber(GetInteger(datVoter("執行日ID")), Mstバーコード書式(i))
 
                             Case BarcodeItemKind.個人番号
-                                text = AppGlobal.Format.ToStringNumber(GetLong(datVoter("個人番号")), Mstバーコード書式(i))
+                                text = AppGlobal.Format.ToStringNumber(Me.GetLong(datVoter("個人番号")), Mstバーコード書式(i))
 
                             Case BarcodeItemKind.名簿区分
                                 Dim ret As Integer = GetInteger(datVoter("名簿区分"))

@@ -236,7 +236,7 @@ Public Class 情報修正_二重登録一括
             dtb執行日 = AppGlobal.DB.GetDataTable(strSQL)
 
             For intIDX = 0 To dtb執行日.Rows.Count - 1
-                strDataName = Me.AppGlobal.Format.ToJP(dtb執行日.Rows(intIDX)("執行日"))
+                strDataName = AppGlobal.Format.ToJP(dtb執行日.Rows(intIDX)("執行日"))
                 strDayWK = dtb執行日.Rows(intIDX)("名簿区分名").ToString
                 ' The padding keeps the date in the leading characters. 選択執行日 cuts back 11 of them
                 ' and cmd通知書_Click cuts back 12.
@@ -361,7 +361,7 @@ Public Class 情報修正_二重登録一括
         strSQL &= ",[h7] AS [都道府県名]"
         ' The prefecture code is the first two characters of h1. SQL Server gets SUBSTRING and any
         ' other database gets LEFT.
-        If Me.AppGlobal.DB.Kind = DatabaseKind.SqlServer Then
+        If AppGlobal.DB.Kind = DatabaseKind.SqlServer Then
             strSQL &= ",SUBSTRING(h1,1,2)"
         Else
             strSQL &= ",LEFT(h1,2) "
@@ -370,7 +370,7 @@ Public Class 情報修正_二重登録一括
         strSQL &= " FROM KEN_add2"
         strSQL &= " ORDER BY 1"
         Try
-            Me.mdtb市区町村 = Me.AppGlobal.DB.GetDataTable(strSQL)
+            Me.mdtb市区町村 = AppGlobal.DB.GetDataTable(strSQL)
             If Me.mdtb市区町村.Rows.Count > 0 Then
                 'データビューに変換
                 Dim データビュー As New DataView(mdtb市区町村)
@@ -427,7 +427,7 @@ Public Class 情報修正_二重登録一括
 
             strSQL &= " ORDER BY i.ID,i.DataI"
 
-            dtb選管異動事由 = Me.AppGlobal.DB.GetDataTable(strSQL)
+            dtb選管異動事由 = AppGlobal.DB.GetDataTable(strSQL)
 
             'データを格納するstruct配列の領域を設定
             intROW = -1
@@ -679,7 +679,7 @@ Error_End:
             Select Case obj検索条件.int検索モード
                 Case enm該当者検索モード.条件検索
                     '転出先異動事由の選択
-                    If obj検索条件.str都道府県コード = Me.AppGlobal.System.LocalCode.Substring(0, 2) Then
+                    If obj検索条件.str都道府県コード = AppGlobal.System.LocalCode.Substring(0, 2) Then
                         '同一都道府県への異動
                         Me.mstr転出異動事由コード = mstr異動事由コード_県内転出
                     Else
@@ -689,7 +689,7 @@ Error_End:
 
                     ' 取得Sql needs mstr転出異動事由コード, so it must be set first.
                     obj検索条件.str条件検索SQL = 取得Sql(obj検索条件)
-                    Me.mdtb該当者 = Me.AppGlobal.DB.GetDataTable(obj検索条件.str条件検索SQL)
+                    Me.mdtb該当者 = AppGlobal.DB.GetDataTable(obj検索条件.str条件検索SQL)
                 Case Is = enm該当者検索モード.日付制限
                     obj検索条件.strフィルター = 日付制限SQL(obj検索条件, Me.mstr転出異動事由コード)
 
@@ -697,7 +697,7 @@ Error_End:
                     obj検索条件.strフィルター = ""
                 Case Is = enm該当者検索モード.更新後再検索
                     '更新後の再抽出の場合
-                    Me.mdtb該当者 = Me.AppGlobal.DB.GetDataTable(obj検索条件.str条件検索SQL)
+                    Me.mdtb該当者 = AppGlobal.DB.GetDataTable(obj検索条件.str条件検索SQL)
             End Select
 
             Dim strMemberKey As String = ""
@@ -975,8 +975,8 @@ Error_End:
 
                 ' The move-in filing date must fall between six months before today and today,
                 ' both ends included.
-                struwork &= " AND (s.転入届出日 >= " & Me.AppGlobal.Format.ToGG(Today.AddMonths(-6), "yyyyMMdd")
-                struwork &= " AND s.転入届出日 <= " & Me.AppGlobal.Format.ToGG(Today, "yyyyMMdd")
+                struwork &= " AND (s.転入届出日 >= " & AppGlobal.Format.ToGG(Today.AddMonths(-6), "yyyyMMdd")
+                struwork &= " AND s.転入届出日 <= " & AppGlobal.Format.ToGG(Today, "yyyyMMdd")
                 struwork &= ")"
 
         End Select
@@ -1030,19 +1030,19 @@ Error_End:
         Dim str異動届出日 As String = mstr異動届出日抽出列名共通部 & str転出異動事由コード
 
         If CDate(obj検索条件.dat異動日From) <> Nothing Then
-            strRet &= strCon & str異動日 & " >= " & Me.AppGlobal.Format.ToGG(obj検索条件.dat異動日From, "yyyyMMdd")
+            strRet &= strCon & str異動日 & " >= " & AppGlobal.Format.ToGG(obj検索条件.dat異動日From, "yyyyMMdd")
             strCon = " AND "
         End If
         If CDate(obj検索条件.dat異動日To) <> Nothing Then
-            strRet &= strCon & str異動日 & " <= " & Me.AppGlobal.Format.ToGG(obj検索条件.dat異動日To, "yyyyMMdd")
+            strRet &= strCon & str異動日 & " <= " & AppGlobal.Format.ToGG(obj検索条件.dat異動日To, "yyyyMMdd")
             strCon = " AND "
         End If
         If CDate(obj検索条件.dat異動届出日From) <> Nothing Then
-            strRet &= strCon & str異動届出日 & " >= " & Me.AppGlobal.Format.ToGG(obj検索条件.dat異動届出日From, "yyyyMMdd")
+            strRet &= strCon & str異動届出日 & " >= " & AppGlobal.Format.ToGG(obj検索条件.dat異動届出日From, "yyyyMMdd")
             strCon = " AND "
         End If
         If CDate(obj検索条件.dat異動届出日To) <> Nothing Then
-            strRet &= strCon & str異動届出日 & " <= " & Me.AppGlobal.Format.ToGG(obj検索条件.dat異動届出日To, "yyyyMMdd")
+            strRet &= strCon & str異動届出日 & " <= " & AppGlobal.Format.ToGG(obj検索条件.dat異動届出日To, "yyyyMMdd")
             strCon = " AND "
         End If
 
@@ -1316,7 +1316,7 @@ Error_End:
 
 
         ' 2010/11/18 ＤＢマルチ対応(転入届出日には管理者の住民登録DBの日付をセットするため)
-        intNowInitNo = Me.AppGlobal.Format.ParseInteger(Me.AppGlobal.Format.ToGG(System.DateTime.Now, "yyyyMMdd"))
+        intNowInitNo = AppGlobal.Format.ParseInteger(AppGlobal.Format.ToGG(System.DateTime.Now, "yyyyMMdd"))
 
         If Me.選択名簿区分() = enm名簿区分.通常選挙.ToString("d") Then
             strno = "32"
@@ -1325,11 +1325,11 @@ Error_End:
         End If
 
         Try
-            Me.AppGlobal.DB.OpenConnection(False)
+            AppGlobal.DB.OpenConnection(False)
 
             strExName = "トランザクションの開始でエラーが発生しました。"
-            trnWork = Me.AppGlobal.DB.GetDataTransaction(System.Data.IsolationLevel.Serializable)
-            cmdWork = Me.AppGlobal.DB.GetDataCommand()
+            trnWork = AppGlobal.DB.GetDataTransaction(System.Data.IsolationLevel.Serializable)
+            cmdWork = AppGlobal.DB.GetDataCommand()
             For intNo As Integer = 0 To trnWork.Length - 1
                 cmdWork(intNo).Transaction = trnWork(intNo)
             Next
@@ -1406,8 +1406,8 @@ Error_End:
             End If
             blnOK = False
         End Try
-        If Me.AppGlobal.DB.IsOpened() Then
-            Me.AppGlobal.DB.CloseConnection(False)
+        If AppGlobal.DB.IsOpened() Then
+            AppGlobal.DB.CloseConnection(False)
         End If
         If Not cmdWork Is Nothing Then
             For intNo As Integer = 0 To cmdWork.Length - 1
@@ -1465,12 +1465,12 @@ Error_End:
         Dim strInitNo As String = ""
 
         ' 2010/11/18 ＤＢマルチ対応(転入届出日には管理者の住民登録DBの日付をセットするため)
-        If Me.AppGlobal.DB.Kind = DatabaseKind.SqlServer Then
+        If AppGlobal.DB.Kind = DatabaseKind.SqlServer Then
             ' Style 112 renders the server date as yyyymmdd. Other databases use the client clock
             ' instead.
             strInitNo = "CONVERT(int, CONVERT(nvarchar, GETDATE(), 112))"
         Else
-            strInitNo = Me.AppGlobal.Format.ToGG(System.DateTime.Now, "yyyyMMdd")
+            strInitNo = AppGlobal.Format.ToGG(System.DateTime.Now, "yyyyMMdd")
         End If
 
         strSQL &= "," & strInitNo
@@ -1494,10 +1494,10 @@ Error_End:
 
         strSQL = "UPDATE 選挙人台帳"
         strSQL &= " SET "
-        strSQL &= " 修正日 = " & Me.AppGlobal.DB.GetServerDateSql()
+        strSQL &= " 修正日 = " & AppGlobal.DB.GetServerDateSql()
         strSQL &= ",修正理由 = '3'"
-        strSQL &= ",UpdateTime = " & Me.AppGlobal.DB.GetServerNowSql()
-        strSQL &= ",UpdateUser = " & Me.GetSqlStringValue(Me.AppGlobal.User.UserID)
+        strSQL &= ",UpdateTime = " & AppGlobal.DB.GetServerNowSql()
+        strSQL &= ",UpdateUser = " & Me.GetSqlStringValue(AppGlobal.User.UserID)
 
         strSQL &= " WHERE "
         strSQL &= "     個人番号 = " & str個人番号
@@ -1893,7 +1893,7 @@ Error_End:
 
         ' Parses the first 12 characters of the item text. The padding at 1053 puts the date
         ' there.
-        str執行日 = Me.AppGlobal.Format.ParseDate(Microsoft.VisualBasic.Left(Me.cmb執行日.Text, 12))
+        str執行日 = AppGlobal.Format.ParseDate(Microsoft.VisualBasic.Left(Me.cmb執行日.Text, 12))
 
         str都道府県 = String.Empty
         str市区町村 = String.Empty
@@ -1934,7 +1934,7 @@ Error_End:
         Dim struError As New stエラー情報
         Try
             Me.mMstConstituency = New Constituency()
-            Me.mMstConstituency.GetData(Me.AppGlobal.DB)
+            Me.mMstConstituency.GetData(AppGlobal.DB)
         Catch ex As Exception
             With struError
                 .Isエラー = True

@@ -37,8 +37,8 @@ Public Class AcceptCalendar
     ''' <param name="enmFormatJPEra">日付編集モード</param> 
     Public Sub New(ByRef txtDateInput As ControlBasisTextbox, _
                    ByRef frmOwner As FormBasis, _
-                   ByRef strFormatJP As String, _
-                   ByRef enmFormatJPEra As EraNameTextKind)
+                   Optional ByRef strFormatJP As String = "", _
+                   Optional ByRef enmFormatJPEra As EraNameTextKind = Nothing)
         mTextbox = txtDateInput
         mGridCell = Nothing
         mFormat = strFormatJP
@@ -54,8 +54,8 @@ Public Class AcceptCalendar
     ''' <param name="enmFormatJPEra">日付編集モード</param> 
     Public Sub New(ByRef celDateInput As DataGridViewCell, _
                    ByRef frmOwner As FormBasis, _
-                   ByRef strFormatJP As String, _
-                   ByRef enmFormatJPEra As EraNameTextKind)
+                   Optional ByRef strFormatJP As String = "", _
+                   Optional ByRef enmFormatJPEra As EraNameTextKind = Nothing)
         mTextbox = Nothing
         mGridCell = celDateInput
         mFormat = strFormatJP

@@ -50,8 +50,8 @@ Public Class AcceptSelectList
         ByRef mstConstituency As Constituency, _
         ByRef mstSex() As CodeItemInteger, _
         ByRef frmOwner As FormBasisContents, _
-        ByRef isFamilyCode As Boolean, _
-        ByRef isFamilyBarCode As Boolean _
+        Optional ByRef isFamilyCode As Boolean = False, _
+        Optional ByRef isFamilyBarCode As Boolean = False _
     )
         InitializeComponent()
         '***** ウィンドウサイズ

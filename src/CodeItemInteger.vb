@@ -13,7 +13,7 @@ Public Class CodeItemInteger
     ''' <summary>
     ''' All values pass through the property setters, so Nothing strings are stored as empty.
     ''' </summary>
-    Public Sub New(ByRef strText As String, ByRef intCode As Integer, ByRef bolTextWithCode As Boolean, ByRef strSeparate As String, ByRef intPlace As Integer)
+    Public Sub New(Optional ByRef strText As String = "", Optional ByRef intCode As Integer = 0, Optional ByRef bolTextWithCode As Boolean = False, Optional ByRef strSeparate As String = DEFAULT_SEPARATE, Optional ByRef intPlace As Integer = 0)
         MyBase.New()
 
         Me.Text = strText

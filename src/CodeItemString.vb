@@ -25,6 +25,11 @@ Partial Public Class CodeItemString
 
     End Sub
 
+    ''' <summary>Without CodeShow: the item shows its code (when TextWithCode) or only its text.</summary>
+    Public Sub New(Optional ByRef strText As String = "", Optional ByRef strCode As String = "", Optional ByRef bolTextWithCode As Boolean = False, Optional ByRef strSeparate As String = DEFAULT_SEPARATE)
+        Me.New(strText, strCode, String.Empty, bolTextWithCode, strSeparate)
+    End Sub
+
     Public Property Code() As String
         Get
             Return mCode

@@ -35,7 +35,7 @@ Public Class ControlBasisButton
     Private mIsPerformClick As Boolean = False
     Private mFormKeyEvent As KeyEventArgs = Nothing
 
-    Public Property BackColor() As Color
+    Public Property BackColor() As Color Implements IControlBasis.BackColor
         Get
             Return mBackNormal
         End Get
@@ -164,7 +164,7 @@ Public Class ControlBasisButton
             mUseKeyFocusArrow = value
         End Set
     End Property
-    Public Property UseKeyFocusEnter() As Boolean
+    Public Property UseKeyFocusEnter() As Boolean Implements IControlBasis.UseKeyFocusEnter
         Get
             Return mUseKeyFocusEnter
         End Get
@@ -172,7 +172,7 @@ Public Class ControlBasisButton
             mUseKeyFocusEnter = value
         End Set
     End Property
-    Public Property UseKeyFocusTab() As Boolean
+    Public Property UseKeyFocusTab() As Boolean Implements IControlBasis.UseKeyFocusTab
         Get
             Return mUseKeyFocusTab
         End Get

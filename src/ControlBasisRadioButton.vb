@@ -74,7 +74,7 @@ Public Class ControlBasisRadioButton
 
 
     ''' <summary>非フォーカス時の背景色を設定または取得します。</summary>
-    Public Overloads Property BackColor() As Color
+    Public Overloads Property BackColor() As Color Implements IControlBasis.BackColor
         Get
             Return mBackNormal
         End Get

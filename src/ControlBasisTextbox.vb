@@ -77,7 +77,7 @@ Public Class ControlBasisTextbox
 
 #Region " Property Area "
     ''' <summary>非フォーカス時の背景色を設定または取得します。</summary>
-    Public Overloads Property BackColor() As Color
+    Public Overloads Property BackColor() As Color Implements IControlBasis.BackColor
         Get
             Return mBackNormal
         End Get

@@ -573,6 +573,10 @@ Partial Public Class FormBasisAccept
         世帯バーコード = 64
         ' 宛名番号
         宛名番号 = 128
+        ' 世帯情報 (表示中の選挙人の世帯で検索)
+        世帯情報 = 世帯コード
+        ' 入力条件 (名簿番号とカナ氏名の入力欄で検索)
+        入力条件 = 名簿番号 Or カナ氏名
     End Enum
 
     Private Enum confirmResult

@@ -59,11 +59,6 @@ Partial Public Class FormBasisAccept
     Protected m_BcrErrReason As String = ""
 
     ''' <summary>
-    ''' The form starts as UNINITIALIZE. Setting State to that same value raises no OnChangeState.
-    ''' </summary>
-    Protected FormState As FormAcceptStateKind = FormAcceptStateKind.UNINITIALIZE
-
-    ''' <summary>
     ''' This flag is only declared here. Its value is left to other code.
     ''' </summary>
     Protected mIsCloseMethod As Boolean = False

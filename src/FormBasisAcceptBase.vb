@@ -225,7 +225,7 @@ Partial Public Class FormBasisAcceptBase
 
     ''' <summary>画面状態(受付)</summary>
     ''' <remarks></remarks>
-    Protected FormState As FormAcceptStateKind
+    Protected FormState As FormAcceptStateKind = FormAcceptStateKind.UNINITIALIZE
 
 #End Region 'Field
 

@@ -562,7 +562,7 @@ Public Class FormBasisContents
                 ' means no birthday condition.
                 If (strBirthday.Length > 0) AndAlso ((AppGlobal.Format.TryParseDate(strBirthday, datParsed)) = False) Then
                     '生年月日に日付入力でない
-                    AppGlobal.Msg.Show(frmOwner, MessageID.SEARCHINF日付不正, "生年月日")
+                    AppGlobal.Msg.Show((frmOwner), MessageID.SEARCHINF日付不正, "生年月日")
                     txtBirthday.Select()
                     Return False
                 End If

@@ -83,6 +83,16 @@ Public Class FormSelector
     End Sub
 
     Public Shared Sub Show_39_二重登録通知書(ByVal p_sDayVal As Date, ByVal pOwner As System.Windows.Forms.IWin32Window, ByVal cd都道府県 As String, ByVal cd市区町村 As String, ByVal p_Syurui As _39_二重登録通知書.enm二重登録通知書種類)
+        Call GetBarInf()
+        Dim F As New _39_二重登録通知書
+
+        F.p_sDayVal = p_sDayVal
+        F.mcd都道府県 = cd都道府県
+        F.mcd市区町村 = cd市区町村
+        F.p_Syurui = p_Syurui
+        F.ShowDialog(pOwner)
+
+        If Not (F.IsDisposed) Then F.Dispose()
     End Sub
 
     ''' <summary>

@@ -927,5 +927,53 @@ Partial Class 署名簿帳票
         Me.ResumeLayout(False)
 
     End Sub
+
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    Friend WithEvents Command1 As Mirenia.ControlBasisButton
+    Friend WithEvents _Command2_1 As Mirenia.ControlBasisButton
+    Friend WithEvents _Command2_0 As Mirenia.ControlBasisButton
+    Friend WithEvents Frame2 As System.Windows.Forms.GroupBox
+    Friend WithEvents _opt_day_2 As System.Windows.Forms.RadioButton
+    Friend WithEvents _Image1_1 As System.Windows.Forms.PictureBox
+    Friend WithEvents _Label1_1 As System.Windows.Forms.Label
+    Friend WithEvents _Label2_0 As System.Windows.Forms.Label
+    Friend WithEvents _Image2_0 As System.Windows.Forms.PictureBox
+    Friend WithEvents _Frame3_1 As System.Windows.Forms.GroupBox
+    Friend WithEvents chk_Yuko As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_19 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_18 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_17 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_16 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_15 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_14 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_13 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_12 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_11 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_10 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_9 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_6 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_0 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_1 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_2 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_3 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_4 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_5 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_7 As System.Windows.Forms.CheckBox
+    Friend WithEvents _chkTaisho_8 As System.Windows.Forms.CheckBox
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents RadioButton5 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton4 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButton3 As System.Windows.Forms.RadioButton
+    Friend WithEvents _Command2_2 As Mirenia.ControlBasisButton
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents chkPartDay As System.Windows.Forms.CheckBox
+    Friend WithEvents rdoOrder3 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoOrder2 As System.Windows.Forms.RadioButton
+    Friend WithEvents rdoOrder1 As System.Windows.Forms.RadioButton
 #End Region
 End Class

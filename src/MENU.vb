@@ -15,7 +15,7 @@ Public Class Menu
     ''' <remarks>
     ''' </remarks>
     ''' --------------------------------------------------------
-    Public Sub New(ByRef intIndex As Integer)
+    Public Sub New(Optional ByRef intIndex As Integer = Integer.MinValue)
         MyBase.New(intIndex)
 
         ' この呼び出しは、Windows フォーム デザイナで必要です。

@@ -208,7 +208,7 @@ Partial Public Class Menu_Basis
 
         '/// エラーボックス
         'エラーボックスの初期化
-        Me.InitializeErrorBox(Me, Mirenia.System)
+        Me.InitializeErrorBox(Me, AppGlobal.System)
 
         '/// 初期化
         Me.initializeData()
@@ -303,6 +303,17 @@ Partial Public Class Menu_Basis
 
         'フォーカスを自身(メニュー)に設定
         Me.Select()
+
+        ' A start with BACKUP_MDB / BACKUP_ZIP (Login.New) opens that screen as its button would, so only for a user
+        ' whose menu enables it; the screen takes its form index and mode out of AutoExecInfo itself.
+        If AppGlobal.AutoExecInfo.Count > 0 Then
+            Dim btn() As Control = Me.Controls.Find("BtnMenu" & AppGlobal.AutoExecInfo(0), True)
+            If btn.Length > 0 AndAlso btn(0).Enabled Then
+                Me.BtnMenu_Click(btn(0), EventArgs.Empty)
+            Else
+                AppGlobal.AutoExecInfo.Clear()
+            End If
+        End If
 
     End Sub
 
@@ -462,7 +473,7 @@ Partial Public Class Menu_Basis
                 ' 613 shows its list as a modal dialog and leaves objMenu Nothing, so the menu is
                 ' not closed afterwards.
                 Case 613 : Dim frmImportEntity As New Mirenia.マスタ登録_施設()
-                    Dim objFrmDetail As New 施設一覧(マスタ登録_施設.HomeButton, マスタ登録_施設.HomeCodeTextbox)
+                    Dim objFrmDetail As New 施設一覧(frmImportEntity.HomeButton, frmImportEntity.HomeCodeTextbox)
 
                     objFrmDetail.ShowDialog(frmImportEntity)
 
@@ -700,7 +711,7 @@ Partial Public Class Menu_Basis
         Dim bolIsCreated As Boolean = False
         ' IsCreated is read only when both DB and System exist. Otherwise the check below is
         ' skipped and mIsConstituencyProper stays False, which disables most menus.
-        If Not Mirenia.DB Is Nothing And Not Mirenia.System Is Nothing Then
+        If Not Mirenia.DB Is Nothing And Not AppGlobal.System Is Nothing Then
             bolIsCreated = Mirenia.DB.IsCreated
         Else
             'Nop
@@ -709,7 +720,7 @@ Partial Public Class Menu_Basis
         Me.mIsConstituencyProper = False
         If bolIsCreated Then
             Try
-                Me.mIsConstituencyProper = Mirenia.Constituency.CheckProper(Mirenia.DB, Mirenia.System)
+                Me.mIsConstituencyProper = Mirenia.Constituency.CheckProper(Mirenia.DB, AppGlobal.System)
             Catch ex As MessageDialogErrorException
                 Me.ShowErrorBox(User, String.Empty, ex, ex.SqlString)
                 Me.mIsConstituencyProper = False
@@ -723,7 +734,7 @@ Partial Public Class Menu_Basis
             Select Case Me.mDefaultIndex
                 Case 611
                     Try
-                        Mirenia.System.RetryGetSettingPlaceNumber(Mirenia.DB)
+                        AppGlobal.System.RetryGetSettingPlaceNumber(Mirenia.DB)
                     Catch ex As Exception
                         Me.ShowErrorBox(User, "基本設定の取得中にエラーが発生しました。↓" & My.Resources.Resources.Title & "を再起動してください。", ex)
                     End Try
@@ -904,10 +915,10 @@ Partial Public Class Menu_Basis
             bolEnabledPower = (Mirenia.Terminal.AcceptPlaceCode.Length > 0)
         End If
         bolEnabledMaster = False
-        If Not Mirenia.System Is Nothing Then
+        If Not AppGlobal.System Is Nothing Then
             ' With SystemBefore, the master-level menus follow the accept place code. Otherwise
             ' they follow the polls code.
-            If Mirenia.System.SystemBefore Then
+            If AppGlobal.System.SystemBefore Then
                 bolEnabledMaster = bolEnabledPower
             Else
                 bolEnabledMaster = bolEnabledGuest

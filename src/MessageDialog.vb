@@ -1,6 +1,6 @@
 Option Compare Text
 
-Partial Class MessageDialog
+Partial Public Class MessageDialog
 
     ''' <summary>
     ''' Message dialog state. Content fields are cleared after each Show when MessageClear is on;

@@ -143,6 +143,16 @@ Public Class MessageValue
 
     End Sub
 
+    ''' <summary>
+    ''' コンストラクタ(画面種別：全般)
+    ''' </summary>
+    Public Sub New(ByRef intID As MessageID, ByRef strName As String, ByRef strDefaultText As String, ByRef intDefaultShowKind As MessageShowKind, _
+                   ByRef strExplanation As String, ByRef strEditLevel As Integer, ByRef isEditShowKind As Boolean, ByRef isEditText As Boolean, _
+                   ByRef isEditIcon As Boolean, ByRef isEditFlash As Boolean, ByRef isEditSound As Boolean, ByRef isEditBox As Boolean, ByRef isAlert As Boolean)
+        Me.New(intID, MessageTypeCustomKind.GENERAL, strName, strDefaultText, intDefaultShowKind, strExplanation, strEditLevel, _
+               isEditShowKind, isEditText, isEditIcon, isEditFlash, isEditSound, isEditBox, isAlert)
+    End Sub
+
 #End Region
 #Region " プロパティ "
 

@@ -520,7 +520,7 @@ Module Module1
     '　　　　　　　　　　　　　　　KATAで（2または3）の時、必要
     '-------------------------------------------------------------------------------
     Public Function DispString(ByVal CD As Object, _
-                           ByRef KATA As Byte, ByRef Leg As Short) As String
+                           Optional ByRef KATA As Byte = 1, Optional ByRef Leg As Short = 0) As String
         Dim I As Short
         Dim W1 As String
 
@@ -1019,7 +1019,7 @@ Module Module1
             Se = Left(FMS.Text, kSen)
         End If
         Ka = If(FMK.Text.StartsWith("ALL"), "ALL", Left(FMK.Text, AppGlobal.System.CodeLenCounting))
-        Dim plist() As LemonLib.CodeItemString = MstConstituency.GetPollsArrayFromAreaCombobox(Se, Ka)
+        Dim plist() As CodeItemString = MstConstituency.GetPollsArrayFromAreaCombobox(Se, Ka)
         strTOK = ""
         If plist.Length > 0 Then
             For i As Integer = 0 To plist.GetUpperBound(0)
@@ -1587,12 +1587,12 @@ Module Module1
     Dim sql As String
     sql = "SELECT DISTINCT CodeI FROM 汎用マスタ WHERE ID ='CHR00'"
     Select Case M_KBN
-      Case LemonLib.ElectionListKind.通常 : sql = sql & " OR ID ='CHR01';"
-      Case LemonLib.ElectionListKind.農業委員会 : sql = sql & " OR ID ='CHR11';"
-      Case LemonLib.ElectionListKind.海区 : sql = sql & " OR ID ='CHR21';"
-      Case LemonLib.ElectionListKind.財産区 : sql = sql & " OR ID ='CHR31';"
-      Case LemonLib.ElectionListKind.土地改良区 : sql = sql & " OR ID ='CHR41';"
-      Case LemonLib.ElectionListKind.国民投票 : sql = sql & " OR ID ='CHR91';"
+      Case ElectionListKind.通常 : sql = sql & " OR ID ='CHR01';"
+      Case ElectionListKind.農業委員会 : sql = sql & " OR ID ='CHR11';"
+      Case ElectionListKind.海区 : sql = sql & " OR ID ='CHR21';"
+      Case ElectionListKind.財産区 : sql = sql & " OR ID ='CHR31';"
+      Case ElectionListKind.土地改良区 : sql = sql & " OR ID ='CHR41';"
+      Case ElectionListKind.国民投票 : sql = sql & " OR ID ='CHR91';"
     End Select
     Return AppGlobal.DB.GetDataTable(sql)
   End Function

@@ -8,12 +8,9 @@ Partial Public Class SystemSetting
 
 #Region "Member(System)"
 
-    ''' <summary>
-    ''' Every row this class reads or writes is keyed by this value in [ID] plus a per-setting
-    ''' [CodeI]. The same text goes unquoted into DataTable.Select filters and SQL WHERE clauses,
-    ''' and is also stored as the ID column, so it must be a literal that all three accept.
-    ''' </summary>
-    Private ReadOnly Property WKUn0 As String
+    ' Every row this class reads or writes is keyed by WKUn0 in [ID] plus a per-setting
+    ' [CodeI]. The same text goes unquoted into DataTable.Select filters and SQL WHERE clauses,
+    ' and is also stored as the ID column, so it must be a literal that all three accept.
 
 
 

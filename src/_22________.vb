@@ -1046,7 +1046,7 @@ Partial Public Class _22_時間別投票状況
                 MySql &= " AND 投票情報.投票状態 IN ('1','2','6')"
             End If
 
-            If AppGlobal.System.PluralWard AndAlso Left(_CmbKu_1.Text, 3) <> "ALL" Then
+            If AppGlobal.System.PluralWard AndAlso Strings.Left(_CmbKu_1.Text, 3) <> "ALL" Then
                 Dim kuArray As String = Mirenia.MakeTok(_CmbKu_0, _CmbKu_1)
                 If kuArray <> "" Then
                     MySql &= " AND 選挙人台帳.投票区コード IN (" & kuArray & ")"
@@ -1120,7 +1120,7 @@ Partial Public Class _22_時間別投票状況
                     MySql &= " AND 投票情報.取消日時 IS NULL"
                     MySql &= " AND 投票情報.受付区分='01'"
                     MySql &= " AND 投票情報.投票状態='6'"
-                    If AppGlobal.System.PluralWard AndAlso Left(_CmbKu_1.Text, 3) <> "ALL" Then
+                    If AppGlobal.System.PluralWard AndAlso Strings.Left(_CmbKu_1.Text, 3) <> "ALL" Then
                         Dim kuArray As String = Mirenia.MakeTok(_CmbKu_0, _CmbKu_1)
                         If kuArray <> "" Then
                             MySql &= " AND 選挙人台帳.投票区コード IN (" & kuArray & ")"
@@ -1183,7 +1183,7 @@ Partial Public Class _22_時間別投票状況
                     MySql &= " AND 投票情報.取消日時 IS NULL"
                     MySql &= " AND 投票情報.受付区分='11'"
                     MySql &= " AND 投票情報.投票状態<='2'"
-                    If AppGlobal.System.PluralWard AndAlso Left(_CmbKu_1.Text, 3) <> "ALL" Then
+                    If AppGlobal.System.PluralWard AndAlso Strings.Left(_CmbKu_1.Text, 3) <> "ALL" Then
                         Dim kuArray As String = Mirenia.MakeTok(_CmbKu_0, _CmbKu_1)
                         If kuArray <> "" Then
                             MySql &= " AND 選挙人台帳.投票区コード IN (" & kuArray & ")"
@@ -1236,7 +1236,7 @@ Partial Public Class _22_時間別投票状況
 
                 Dim w_out2 As String
                 If AppGlobal.System.PluralWard Then
-                    If Left(_CmbKu_1.Text, 3) = "ALL" Then
+                    If Strings.Left(_CmbKu_1.Text, 3) = "ALL" Then
                         w_out2 = "(開票区：全開票区) "
                     Else
                         w_out2 = "(開票区：" & _CmbKu_1.Text.Substring(3).Trim & ") "
@@ -1368,7 +1368,7 @@ Partial Public Class _22_時間別投票状況
             NowDate = SenkyoInf(sen_na.SelectedIndex).ExecuteDay
             senkyo_id = SenkyoInf(sen_na.SelectedIndex).ID.ToString
             ' "ALL" in the lower combo means no ward filter.
-            rg = Not Left(_CmbKu_1.Text, 3) = "ALL"
+            rg = Not Strings.Left(_CmbKu_1.Text, 3) = "ALL"
             dt = GetExistsDate(w_cd, NowDate, senkyo_id, rg)
 
             If dt.Rows.Count > 0 Then
@@ -1484,7 +1484,7 @@ Partial Public Class _22_時間別投票状況
                 If wk_in(lpj) = "" Then
                     Exit For
                 End If
-                wk_in(lpj) = Left(wk_in(lpj), Len(wk_in(lpj)) - 1)
+                wk_in(lpj) = Strings.Left(wk_in(lpj), Len(wk_in(lpj)) - 1)
                 out_cnt = lpj
             Next lpj
         End If
@@ -1638,7 +1638,7 @@ L0:
         txt_Renamei = IIf(P_i = 0, lp_pu, w_na(P_i) & "  ") & "(投票場所：" & (Mid(i_honcd.Text, 4)) & ") "
 
         If AppGlobal.System.PluralWard Then
-            If Left(_CmbKu_1.Text, 3) = "ALL" Then
+            If Strings.Left(_CmbKu_1.Text, 3) = "ALL" Then
                 txt_kuName = "(開票区：全開票区) "
             Else
                 txt_kuName = "(開票区：" & _CmbKu_1.Text.Substring(3).Trim & ") "
@@ -1843,7 +1843,7 @@ L0:
         Dim txt_Renamei As String = IIf(P_i = 0, lp_pu, w_na(P_i) & "  ") & "(投票場所：" & (Mid(i_honcd.Text, 4)) & ") "
         Dim txt_kuName As String = ""
         If AppGlobal.System.PluralWard Then
-            If Left(_CmbKu_1.Text, 3) = "ALL" Then
+            If Strings.Left(_CmbKu_1.Text, 3) = "ALL" Then
                 txt_kuName = "(開票区：全開票区) "
             Else
                 txt_kuName = "(開票区：" & _CmbKu_1.Text.Substring(3).Trim & ") "
@@ -1908,7 +1908,7 @@ L0:
         txt_Renamei = IIf(P_i = 0, lp_pu, w_na(P_i) & "  ") & "(投票場所：" & (Mid(i_honcd.Text, 4)) & ") "
 
         If AppGlobal.System.PluralWard Then
-            If Left(_CmbKu_1.Text, 3) = "ALL" Then
+            If Strings.Left(_CmbKu_1.Text, 3) = "ALL" Then
                 txt_kuName = "(開票区：全開票区) "
             Else
                 txt_kuName = "(開票区：" & _CmbKu_1.Text.Substring(3).Trim & ") "
@@ -2198,7 +2198,7 @@ L0:
             " AND t.執行日 = 選挙人台帳.執行日"
         '   投票区情報
         If AppGlobal.System.PluralWard Then
-            If Left(_CmbKu_1.Text, 3) <> "ALL" Then
+            If Strings.Left(_CmbKu_1.Text, 3) <> "ALL" Then
                 Dim kuArray As String = Mirenia.MakeTok(_CmbKu_0, _CmbKu_1)
                 If kuArray <> "" Then
                     '   単一投票区指定なら投票区でチェック
@@ -2560,8 +2560,8 @@ L0:
 
     Private Sub _CmbKu_1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles _CmbKu_1.SelectedIndexChanged
         If AppGlobal.System.PluralWard Then
-            Dim guchi = 選挙区開票区Container.Ku0_SelectedCode()
-            Dim ku = 選挙区開票区Container.Ku1_SelectedCode()
+            Dim guchi = AreaTab.選挙区開票区Container.Ku0_SelectedCode()
+            Dim ku = AreaTab.選挙区開票区Container.Ku1_SelectedCode()
             ' Replacing the DataSource limits the places to the chosen wards and resets the
             ' selection.
             i_honcd.DataSource = 受付場所ComboboxSource_Filter(受付場所マスタ, guchi, ku, False)

@@ -17,6 +17,7 @@ Partial Public Class 署名簿帳票
     ''' Execution date that limits both reports.
     ''' </summary>
     Public p_sDayVal As Date
+    Public p_Tok As String = ""              '投票区コードの一覧(帳票メニューから)
     Public WithEvents _i_day_1 As ControlBasisTextboxDate
     Public WithEvents _i_day_0 As ControlBasisTextboxDate
     Public WithEvents _opt_day_1 As System.Windows.Forms.RadioButton
@@ -208,7 +209,7 @@ Partial Public Class 署名簿帳票
             SaveDlg.FileName = "簿冊別署名数内訳.xlsx"
             SaveDlg.ShowDialog()
         Else
-            Call ExcelPrint(PrevMode)
+            Call ExcelPrint(PrevMode, XLSName)
         End If
 
 ExitTrap:
@@ -427,7 +428,7 @@ ErrTrap:
             SaveDlg.FileName = "保留一覧.xlsx"
             SaveDlg.ShowDialog()
         Else
-            Call ExcelPrint(PrevMode)
+            Call ExcelPrint(PrevMode, XLSName)
         End If
 
         If My.Computer.FileSystem.FileExists(XLSName) Then My.Computer.FileSystem.DeleteFile(XLSName)

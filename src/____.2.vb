@@ -359,6 +359,10 @@ Partial Public Class 施設一覧
             DistrictList.Select()
         End If
     End Sub
+    ' 施設マスタ登録からの呼出し（全施設）
+    Public Sub New(ByVal btnColorRef As ControlBasisButton, ByVal txtColorRef As ControlBasisTextbox)
+        Me.New(TargetKind.ALL, btnColorRef, txtColorRef)
+    End Sub
     ' ============ 20160126 ADD S ===================
     Public Sub New(ByRef enmTarget As TargetKind, ByRef btnColorRef As ControlBasisButton, ByRef txtColorRef As ControlBasisTextbox, ByRef exeDay As DateTime, ByRef f_All As Boolean)
 

@@ -276,6 +276,55 @@ Public Class ラベル設定
         Return True
     End Function
 
+    ''' <summary>
+    ''' Fills the item list from the label item master (CodeI item, DataS text, DataI 1 = may be
+    ''' appended, CodeS display order) and sets column 0 ("*" = may be appended) and column 3 (line
+    ''' text) of mLabelInfoTBL. Item 0, the barcode, is left out: it is always printed, lines take 1-27.
+    ''' </summary>
+    Private Function getLabelItemMasterData() As Boolean
+        Me.ItemDetailListbox.Items.Clear()
+
+        If AppGlobal.DB Is Nothing = True _
+           OrElse AppGlobal.DB.IsCreated = False Then
+            Return False
+        End If
+
+        Dim wSql As String = "SELECT [CodeI],[CodeS],[DataI],[DataS] FROM [ラベル項目マスタ]"
+        wSql = wSql & " WHERE [ID]=" & If(AppGlobal.DB.Kind = DatabaseKind.SqlServer, "@ID", "?")
+        wSql = wSql & " AND [CodeI] > 0 AND [CodeI] < 28 "
+        wSql = wSql & " ORDER BY [CodeI] ASC;"
+
+        Dim wTable As DataTable = Nothing
+        Try
+            Using wCommand As System.Data.Common.DbCommand = AppGlobal.DB.GetConnection().CreateCommand()
+                wCommand.CommandText = wSql
+                Dim wParam As System.Data.Common.DbParameter = wCommand.CreateParameter()
+                wParam.ParameterName = "@ID"
+                wParam.Value = Me.CID_MST_LABEL_ITM
+                Call wCommand.Parameters.Add(wParam)
+                wTable = AppGlobal.DB.GetDataTable(wCommand)
+            End Using
+            ' CodeS is text and may be blank, so the display order is sorted here: blanks last, ties by CodeI.
+            For Each wRow As DataRow In wTable.Rows.Cast(Of DataRow)().OrderBy(Function(r) Me.GetInteger(r("CodeS"), Integer.MaxValue))
+                Dim wCode As Integer = Me.GetInteger(wRow("CodeI"))
+                Dim wText As String = Me.mLabelCharWidth(CType(wCode, LabelItem)) & "：" & Me.GetString(wRow("DataS"))
+                Me.mLabelInfoTBL(wCode, 0) = If(Me.GetInteger(wRow("DataI")) = 1, "*", " ")
+                Me.mLabelInfoTBL(wCode, 3) = " " & wText
+                Call Me.ItemDetailListbox.Items.Add(New Mirenia.CodeItemInteger(Me.mLabelInfoTBL(wCode, 0) & wText, wCode))
+            Next
+        Catch excp As Exception
+            Call Me.ShowErrorBox(AppGlobal.User, "ラベル項目マスタの情報取得中にエラーが発生しました。", excp, wSql)
+            If wTable Is Nothing = False Then
+                wTable.Dispose()
+                wTable = Nothing
+            End If
+            Me.ItemDetailListbox.Items.Clear()
+            Return False
+        End Try
+
+        Return True
+    End Function
+
     Private Sub CloseButton_Click(sender As System.Object, e As System.EventArgs) Handles CloseButton.Click
         Me.DeleteButton.Enabled = False
         Call Me.Close()
@@ -972,6 +1021,7 @@ Public Class ラベル設定
         Dim wCommand() As System.Data.Common.DbCommand = Nothing
         Dim wSqlArray As ArrayList
         Dim wSqlCounter As Integer
+        Dim index As Integer
 
         wSqlArray = New ArrayList
         wSqlCounter = 0
@@ -1086,6 +1136,7 @@ Public Class ラベル設定
         Dim wCommand() As System.Data.Common.DbCommand = Nothing
         Dim wSqlArray As ArrayList
         Dim wSqlCounter As Integer
+        Dim index As Integer
 
         wSqlArray = New ArrayList
         wSqlCounter = 0

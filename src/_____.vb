@@ -227,7 +227,7 @@ Partial Public Class ホスト連携_データ取込Basis
         Dim strログメッセージ As String
 
         blnErrReturn = False
-        udtデータセット = mobj異動データ自動取込設定.get_データ(0)
+        udtデータセット = mobj異動データ自動取込設定.データ(0)
         syncFile監視フォルダ = ""
         syncFile保存先 = ""
         strBackup先フォルダ = ""
@@ -311,7 +311,7 @@ Partial Public Class ホスト連携_データ取込Basis
         Dim strログメッセージ As String
 
         blnErrReturn = False
-        udtデータセット = mobj異動データ自動取込設定.get_データ(0)
+        udtデータセット = mobj異動データ自動取込設定.データ(0)
         syncFile監視フォルダ = ""
         strログメッセージ = ""
         Try
@@ -358,7 +358,7 @@ Partial Public Class ホスト連携_データ取込Basis
         Dim udtデータセット As Cホスト連携_異動データ自動取込設定.st異動データ自動取込設定
 
         strメッセージ = ""
-        udtデータセット = mobj異動データ自動取込設定.get_データ(0)
+        udtデータセット = mobj異動データ自動取込設定.データ(0)
         udtDBErr = New バックアップリストア共通.stエラー情報
 
         '************************************************************

@@ -116,7 +116,7 @@ Partial Public Class 情報修正_個人情報修正
     ''' グリッドコンボボックス変更イベント保留変数
     ''' </summary>
     ''' <remarks></remarks>
-    Private mDataGridViewComboBox_evt As DataGridViewCellEventArgs = Nothing
+    Private mDataGridViewComboBox_evt As DataGridViewComboBoxEditingControl = Nothing
 
 #End Region
 

@@ -54,7 +54,7 @@ Public Class マスタ登録_施設
     ''' <param name="frmOrner">
     ''' この画面を呼んだ画面のオブジェクト
     ''' </param>
-    Public Sub New(ByRef frmOrner As FormBasis, ByRef homeText As String)
+    Public Sub New(Optional ByRef frmOrner As FormBasis = Nothing, Optional ByRef homeText As String = Nothing)
         InitializeComponent()
 
         Try

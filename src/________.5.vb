@@ -3,11 +3,8 @@ Option Compare Text
 Partial Public Class マスタ登録_選挙
     Inherits マスタ登録_Basis
 
-    ''' <summary>
-    ''' This is Integer.MinValue, used as a sentinel: updateData returning it means no ID was
-    ''' produced, so no real election ID may equal it.
-    ''' </summary>
-    Private Const ADD_ITEM_ID As Integer = -2147483648
+    ' ADD_ITEM_ID is Integer.MinValue, used as a sentinel: updateData returning it means no ID was
+    ' produced, so no real election ID may equal it.
 
 #Region "Member"
 #End Region

@@ -9,11 +9,8 @@ Partial Public Class マスタ登録_選挙
     Inherits マスタ登録_Basis
 
     'List用定数
-    ''' <summary>
-    ''' Sentinel ID for the new-entry list item. getExecutionDay also returns it on failure, so a
-    ''' failed lookup can be told apart from a real count of zero.
-    ''' </summary>
-    Private Const ADD_ITEM_ID As Int32 = Int32.MinValue
+    ' ADD_ITEM_ID is the sentinel ID for the new-entry list item. getExecutionDay also returns it on failure, so a
+    ' failed lookup can be told apart from a real count of zero.
 
 
 #Region "内部メンバー"

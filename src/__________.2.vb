@@ -21,7 +21,7 @@ Public Class ホスト連携_実行確認
     Private Sub ホスト連携_実行確認_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Sets up the error box on load; the Disposed handler below releases it, so the two calls
         ' stay paired.
-        InitializeErrorBox(Me, System)
+        InitializeErrorBox(Me, AppGlobal.System)
     End Sub
 
     'DISPOSEイベント処理

@@ -1,5 +1,15 @@
 Public Class マスタ登録_多目的_G_CHR01異動事由一般
 
+    ' The codes of the global ChangeCodeKind01 under the names this screen was written with; its
+    ' default rows take these names. 在外移転 (61) is left out: Login adds that row itself.
+    Private Enum ChangeCodeKind01
+        二五条 = 21
+        法人合併 = 31
+        二六条 = 32
+        二七条 = 33
+        取消戻 = 34
+    End Enum
+
     ''' <summary>
     ''' データチェック（入力された条件に誤りがある場合にエラーとする)
     ''' </summary>

@@ -2,6 +2,32 @@ Option Compare Text
 
 Public Class マスタ登録_多目的_G_CHS00異動事由短縮
 
+    ' The codes of the global ChangeCodeKind00/01/91 under the names this screen was written with.
+    Private Enum ChangeCodeKind00
+        国外転入 = 11
+        県外転入 = 12
+        県内転入 = 13
+        転入届出 = 14
+        死亡 = 41
+        一括失除 = 42
+        強制失除 = 43
+        職権消除 = 51
+        職権記載 = 52
+    End Enum
+    Private Enum ChangeCodeKind01
+        通用ふりがな補正 = 21
+        通用漢字補正 = 31
+        通用二重読み補正 = 32
+        通用必要な外字の設定 = 33
+        通称名１ふりがな補正 = 34
+    End Enum
+    Private Enum ChangeCodeKind91
+        震災関連低所得者の総合施策による給付金 = 21
+        誤載 = 31
+        他市誤電入 = 32
+        補正 = 34
+    End Enum
+
     Private mSourceIDs As CodeItemString()
 
     Protected Overrides Function CheckInputData(ByRef intRow As Integer, _

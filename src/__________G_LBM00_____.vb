@@ -112,7 +112,7 @@ Partial Public Class マスタ登録_多目的_G_LBM00ラベル項目
         End If
 
         Dim query = From r In Me.DgvEdit.Rows.OfType(Of DataGridViewRow)() _
-                    Select r.Cells("CodeS").Value.ToString
+                    Select v = r.Cells("CodeS").Value.ToString
 
         ' Display order may be left blank, so repeats are only checked once at least one row has
         ' an order.

@@ -212,7 +212,7 @@ Public Class マスタ登録_多目的_G_PLY00帳票レイアウト
 
         ' One default row is created per enum member. Only kinds 101, 115 and 118 get a preset row
         ' count; all other rows are left blank.
-        For Each layout In [Enum].GetValues(GetType(LayoutPrintKindItem))
+        For Each layout As Object In [Enum].GetValues(GetType(LayoutPrintKindItem))
             Dim intLayout As Integer = CInt(layout)
             Dim newRow As DataRow = datTable.NewRow
             'デフォルト値設定

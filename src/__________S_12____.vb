@@ -1,4 +1,18 @@
 Public Class マスタ登録_多目的_S_12投票状態
+    ' The codes of the global VoteStateKind under the names this screen was written with.
+    Private Enum VoteStateKind
+        Deliver = 1
+        Receipt = 2
+        [Return] = 3
+        Hold = 4
+        REFUSE = 5
+        Early = 6
+        TODAY = 7
+        クリア = 8
+        クリア2 = 9
+        名簿対照 = 10
+    End Enum
+
     ''' <summary>
     ''' 入力チェック処理（文字列チェック処理）
     ''' </summary>

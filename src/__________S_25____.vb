@@ -2,6 +2,16 @@ Option Compare Text
 
 Public Class マスタ登録_多目的_S_25名簿区分
 
+    ' The codes of the global ElectionListKind under the names this screen was written with.
+    Private Enum ElectionListKind
+        KIHON = 0
+        NOUKAI = 1
+        KAIKU = 2
+        ZAISAN = 3
+        TOKAI = 4
+        KOKUMIN = 9
+    End Enum
+
     ' 入力データがマスタの規定を満たしているかを確認する（継承先側に記述）
     Protected Overrides Function CheckInputData(ByRef intRow As Integer, ByRef intCol As Integer, ByRef strValue As String) As Boolean
 

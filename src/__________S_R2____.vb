@@ -2,6 +2,43 @@ Option Compare Text
 
 Public Class マスタ登録_多目的_S_R2選挙種別
 
+    ' The codes of the global ElectionKind, ElectionWorkKind and ElectionListKind under the names this
+    ' screen was written with; c_ad takes the ElectionKind name.
+    Private Enum ElectionKind
+        SyuiKosen = 1
+        SyuiHirei = 2
+        SyuiHosen = 3
+        SangiKosen = 4
+        SangiHirei = 5
+        SangiHosen = 6
+        TodouChiji = 7
+        TodouKaigiin = 8
+        TodouKaiHosen = 9
+        SityoTyoutyo = 10
+        SityoKaigiin = 11
+        SityoHosen = 12
+        SaikousaiSinsa = 13
+        NougyoIinKai = 14
+        UmikujyoIinKai = 15
+        ZaisankuIinKai = 16
+        TikoukairyouIinKai = 17
+        KokuminTouhyou = 18
+    End Enum
+    Private Enum ElectionWorkKind
+        Kokusei = 1
+        Todoufukenn = 2
+        Sityousonayori = 3
+        農政 = 4
+    End Enum
+    Private Enum ElectionListKind
+        TuujyouSenkyo = 0
+        NougyoIinKai = 1
+        UmikuIinKai = 2
+        ZaisanKuIinKai = 3
+        TikouKaiRyou = 4
+        TyosaTouhyou = 9
+    End Enum
+
 #Region " コンストラクタ "
     Public Sub New()
         ' この呼び出しは、Windows フォーム デザイナで必要です。

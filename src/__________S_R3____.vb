@@ -10,7 +10,7 @@ Public Class マスタ登録_多目的_S_R3拒否理由
     Protected Overrides Sub SetTableDefault(ByRef datTable As DataTable)
         ' Seeds two rows with codes "0" and "1"; the one-character c_key column keeps every code
         ' to a single digit.
-        For index = 0 To 1
+        For index As Integer = 0 To 1
             Dim NewRow = datTable.NewRow
             ' Base defaults are applied first, so the code and text assigned below take
             ' precedence.

@@ -15,7 +15,7 @@ Partial Public Class 情報修正_個人情報修正
 
     'SQLに埋め込む数値項目の書式確認
     '-----------------------------------------------------------------------------
-    Private Function toSqlNumber(ByVal wValue As String) As String
+    Private Function toSqlNumberChecked(ByVal wValue As String) As String
         ' Only validates: the string is returned exactly as given and embedded in the SQL text.
         ' For example, "-12.5" and "007" pass unchanged, while Nothing, "", " 12", "1,000" and
         ' "1e3" throw FormatException, because leading white space, group separators and exponents
@@ -61,13 +61,13 @@ Partial Public Class 情報修正_個人情報修正
                         '異動情報に同一のキーが存在するかチェック
                         str_SQL = "SELECT COUNT(*) " & _
                                     "FROM 選挙人異動情報 " & _
-                                    "WHERE 個人番号=" & toSqlNumber(CStr(PersonInfoDGV(2, 0).Value)) & _
+                                    "WHERE 個人番号=" & toSqlNumberChecked(CStr(PersonInfoDGV(2, 0).Value)) & _
                                     " AND 名簿区分=" & GetSqlStringValue(PersonInfoDGV(2, 1).Value) & _
                                     " AND 執行日=" & GetSqlDayValue(AppGlobal.Format.ParseDate(CStr(PersonInfoDGV(2, 2).Value))) & _
-                                    " AND 異動事由種別=" & toSqlNumber(GetString(wChange.Rows(i).Item("異動事由種別"))) & _
-                                    " AND 異動事由コード=" & toSqlNumber(GetString(wChange.Rows(i).Item("異動事由コード"))) & _
-                                    " AND 異動届出日=" & toSqlNumber(GetString(wChange.Rows(i).Item("異動届出日"))) & _
-                                    " AND 異動日=" & toSqlNumber(GetString(wChange.Rows(i).Item("異動日"))) & " ; "
+                                    " AND 異動事由種別=" & toSqlNumberChecked(GetString(wChange.Rows(i).Item("異動事由種別"))) & _
+                                    " AND 異動事由コード=" & toSqlNumberChecked(GetString(wChange.Rows(i).Item("異動事由コード"))) & _
+                                    " AND 異動届出日=" & toSqlNumberChecked(GetString(wChange.Rows(i).Item("異動届出日"))) & _
+                                    " AND 異動日=" & toSqlNumberChecked(GetString(wChange.Rows(i).Item("異動日"))) & " ; "
 
                         ' The WHERE keys are read from column 2, rows 0–2, of the person grid as
                         ' currently shown, not from the wKey arguments.
@@ -83,11 +83,11 @@ Partial Public Class 情報修正_個人情報修正
 
                             str_SQL = "SELECT COUNT(*) " & _
                                         "FROM 選挙人異動情報 " & _
-                                        "WHERE 個人番号=" & toSqlNumber(CStr(PersonInfoDGV(2, 0).Value)) & _
+                                        "WHERE 個人番号=" & toSqlNumberChecked(CStr(PersonInfoDGV(2, 0).Value)) & _
                                         " AND 名簿区分=" & GetSqlStringValue(PersonInfoDGV(2, 1).Value) & _
                                         " AND 執行日=" & GetSqlDayValue(AppGlobal.Format.ParseDate(CStr(PersonInfoDGV(2, 2).Value))) & _
-                                        " AND 異動事由種別=" & toSqlNumber(GetString(wChange.Rows(i).Item("異動事由種別"))) & _
-                                        " AND 異動事由コード=" & toSqlNumber(GetString(wChange.Rows(i).Item("異動事由コード"))) & " ; "
+                                        " AND 異動事由種別=" & toSqlNumberChecked(GetString(wChange.Rows(i).Item("異動事由種別"))) & _
+                                        " AND 異動事由コード=" & toSqlNumberChecked(GetString(wChange.Rows(i).Item("異動事由コード"))) & " ; "
 
                             dbcmd(0).CommandText = str_SQL
                             cnt = dbcmd(0).ExecuteScalar()
@@ -109,7 +109,7 @@ Partial Public Class 情報修正_個人情報修正
             ShowErrorBox(AppGlobal.User, "個人情報・異動情報の登録/更新中にエラーが発生しました。", exp, str_SQL)
             bln_ret = False
         Catch exp As Exception
-            ' A FormatException from toSqlNumber is caught here before str_SQL is reassigned, so
+            ' A FormatException from toSqlNumberChecked is caught here before str_SQL is reassigned, so
             ' the text shown is the previous query or empty. Rows handled before the failure keep
             ' the settings already written.
             ShowErrorBox(AppGlobal.User, "登録/更新中にエラーが発生しました。", exp, str_SQL)

@@ -209,7 +209,7 @@ Partial Public Class 情報修正_個人情報修正
         End If
     End Sub
 
-    Private Sub PersonInfoDGVTextBox_KeyPress0(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PersonInfoDGV.KeyPress, ChangePersonDGV.KeyPress
+    Private Sub PersonInfoDGVTextBox_KeyPress0(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
 
         ' 数値のみ(0～9)と制御文字の入力を許可する 
         If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And e.KeyChar <> vbBack Then
@@ -217,7 +217,7 @@ Partial Public Class 情報修正_個人情報修正
         End If
     End Sub
 
-    Private Sub PersonInfoDGVTextBox_KeyPress2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PersonInfoDGV.KeyPress, ChangePersonDGV.KeyPress
+    Private Sub PersonInfoDGVTextBox_KeyPress2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
 
         ' 数値のみ(0～9)と特定の英字の入力を許可する 
         If (e.KeyChar < "0"c Or e.KeyChar > "9"c) _

@@ -138,6 +138,11 @@ Partial Public Class 情報修正_投票情報修正
 
 #End Region
 
+    ''' <summary>メニューから開く（個人を特定しない検索モード）</summary>
+    Public Sub New()
+        Me.New(Long.MinValue, String.Empty, Date.MinValue)
+    End Sub
+
     '--------------------------------------
     '　第11.17　関数名：情報修正_投票情報修正
     '　機能　　　　　　：コンストラクタ

@@ -376,6 +376,66 @@ Partial Public Class 情報修正_投票情報修正
         Me.Close()
     End Sub
 
+    ''' <summary>コピー：編集欄の値を、複写欄で選んだ選挙の投票情報として更新できるようにする</summary>
+    ''' <remarks>
+    ''' The chosen election's live row, if there is one, becomes VoteInfo and fills the stored-value column, so
+    ''' 更新 overwrites it; without one, 更新 inserts a row under the NoVote keys. Column 2 keeps the copied values.
+    ''' </remarks>
+    Private Sub BtnCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnCopy.Click
+        Dim datElection As ElectionData = TryCast(Me.CmbCopy.SelectedItem, ElectionData)
+        If datElection Is Nothing OrElse Me.VoteInfo Is Nothing Then Return
+        Dim datTarget As DataTable = Nothing
+        Using cmd As System.Data.Common.DbCommand = AppGlobal.DB.GetConnection().CreateCommand()
+            cmd.CommandText = "SELECT * FROM [投票情報] WHERE [個人番号]=@p0 AND [名簿区分]=@p1 AND [執行日]=@p2 AND [選挙ID]=@p3 AND [取消日時] IS NULL ORDER BY [処理ID] DESC;"
+            For Each objValue As Object In New Object() {GetLong(Me.VoteInfo("個人番号")), GetString(Me.VoteInfo("名簿区分")), GetDate(Me.VoteInfo("執行日")), datElection.ID}
+                Dim prm As System.Data.Common.DbParameter = cmd.CreateParameter()
+                prm.ParameterName = "@p" & cmd.Parameters.Count.ToString
+                prm.Value = objValue
+                cmd.Parameters.Add(prm)
+            Next
+            Try
+                datTarget = AppGlobal.DB.GetDataTable(cmd)
+            Catch ex As Exception
+                ShowErrorBox(AppGlobal.User, "投票情報の取得中にエラーが発生しました。", ex, cmd.CommandText)
+                Return
+            End Try
+        End Using
+        Me.VoteFlg = False
+        Me.NoVote選挙ID = datElection.ID
+        Me.NoVote執行日 = GetDate(Me.VoteInfo("執行日"))
+        Me.NoVote処理ID = 0
+        If datTarget.Rows.Count > 0 Then
+            Me.VoteInfo = datTarget.Rows(0)
+            Me.NoVote処理ID = GetInteger(Me.VoteInfo("処理ID"))
+            Me.showElectionData(Me.VoteInfo, True)
+        End If
+        Me.lblElectionName.Text = datElection.Name
+    End Sub
+
+    Private Sub CmbCopy_Format(ByVal sender As Object, ByVal e As System.Windows.Forms.ListControlConvertEventArgs) Handles CmbCopy.Format
+        e.Value = DirectCast(e.ListItem, ElectionData).Name
+    End Sub
+
+    ''' <summary>複写先の選挙（同じ執行日・名簿の他の選挙のうち、選挙人の開票区で実施するもの）を CmbCopy に並べる</summary>
+    Private Sub getElectionCopyCmb(ByVal intElectionID As Integer, ByVal strPollsCode As String)
+        Dim datElection As ElectionData = AppGlobal.Election.GetElectionData(intElectionID)
+        Dim strCounting As String = Me.MstConstituency.GetCountingCodeFromPolls(strPollsCode)
+        Try
+            If Me._mstDisableVote Is Nothing Then Me._mstDisableVote = AppGlobal.DB.GetDataTable("SELECT [CodeI],[CodeS] FROM [不可能選挙マスタ];")
+        Catch ex As Exception
+            ShowErrorBox(AppGlobal.User, "不可能選挙マスタの取得中にエラーが発生しました。", ex)
+            Me.PnlCopy.Enabled = False
+            Return
+        End Try
+        Dim lstCopy As New List(Of ElectionData)
+        For Each datCopy As ElectionData In AppGlobal.Election.GetElectionDataArray(datElection.ExecuteDay, datElection.ListCode)
+            Dim intCopyID As Integer = datCopy.ID
+            If intCopyID <> intElectionID AndAlso Not Me._mstDisableVote.AsEnumerable().Any(Function(r) GetInteger(r("CodeI")) = intCopyID AndAlso GetString(r("CodeS")) = strCounting) Then lstCopy.Add(datCopy)
+        Next
+        Me.CmbCopy.DataSource = lstCopy
+        Me.PnlCopy.Enabled = lstCopy.Count > 0
+    End Sub
+
     '//**************************************************************************//
     '機能：
     '　　　　セルダブルクリック
@@ -946,7 +1006,7 @@ NEXTFOCUS:
         End If
 
         '投票用紙コード
-        If Me.AppGlobal.System.AcceptTextVote = Nothing Then
+        If AppGlobal.System.AcceptTextVote = Nothing Then
             Me.LblPollsCode.Text = String.Empty
             Me.LblPollsCode.Enabled = False
             Me.TxtPollsCode.Enabled = False
@@ -960,7 +1020,7 @@ NEXTFOCUS:
         End If
 
         '冊番号
-        If Me.AppGlobal.System.AcceptTextBook = Nothing Then
+        If AppGlobal.System.AcceptTextBook = Nothing Then
             Me.LblBookNum.Text = String.Empty
             Me.LblBookNum.Enabled = False
             Me.TxtBookNum.Enabled = False
@@ -972,7 +1032,7 @@ NEXTFOCUS:
         End If
 
         '頁数
-        If Me.AppGlobal.System.AcceptTextPage = Nothing Then
+        If AppGlobal.System.AcceptTextPage = Nothing Then
             Me.LblPageNum.Text = String.Empty
             Me.LblPageNum.Enabled = False
             Me.TxtPageNum.Enabled = False
@@ -984,7 +1044,7 @@ NEXTFOCUS:
         End If
 
         '行数
-        If Me.AppGlobal.System.AcceptTextLine = Nothing Then
+        If AppGlobal.System.AcceptTextLine = Nothing Then
             Me.LblLineNum.Text = String.Empty
             Me.LblLineNum.Enabled = False
             Me.TxtLineNum.Enabled = False
@@ -996,7 +1056,7 @@ NEXTFOCUS:
         End If
 
         '性別コード
-        If Me.AppGlobal.System.AcceptTextSex = Nothing Then
+        If AppGlobal.System.AcceptTextSex = Nothing Then
             Me.LblSexCode.Text = String.Empty
             Me.LblSexCode.Enabled = False
             Me.TxtSexCode.Enabled = False
@@ -1008,7 +1068,7 @@ NEXTFOCUS:
         End If
 
         '選挙人ID
-        If Me.AppGlobal.System.AcceptTextElect = Nothing Then
+        If AppGlobal.System.AcceptTextElect = Nothing Then
             Me.LblExeDayID.Text = String.Empty
             Me.LblExeDayID.Enabled = False
             Me.TxtExeDayID.Enabled = False

@@ -41,15 +41,15 @@ Partial Public Class ホスト連携_データ取込Basis
             Dim intCount As Integer = .取込設定件数
             For intLp = 0 To intCount - 1
                 objComboItem.アイテム追加( _
-                       .get_取込設定(intLp).レイアウト名, _
-                       .get_取込設定(intLp).レイアウト番号)
+                       .取込設定(intLp).レイアウト名, _
+                       .取込設定(intLp).レイアウト番号)
 
                 If intDefault = -1 Then
-                    If .get_取込設定(intLp).取り込みデータ区分 = "" Then
+                    If .取込設定(intLp).取り込みデータ区分 = "" Then
                         ' アイテム数 - 1 is the index of the item just added, so the shift caused by
                         ' "（新規）" is already included.
                         intDefault = objComboItem.アイテム数 - 1
-                    ElseIf .get_取込設定(intLp).取り込みデータ区分 = mint新規異動区分.ToString("d") Then
+                    ElseIf .取込設定(intLp).取り込みデータ区分 = mint新規異動区分.ToString("d") Then
                         intDefault = objComboItem.アイテム数 - 1
                     End If
                 End If
@@ -97,7 +97,7 @@ Partial Public Class ホスト連携_データ取込Basis
         Dim IsExist名簿区分 As Boolean = False
         Dim st取込設定 As Cホスト連携管理.st取込設定 = New Cホスト連携管理.st取込設定
         If intIndex >= 0 Then
-            st取込設定 = mobjホスト連携管理.get_取込設定(intIndex)
+            st取込設定 = mobjホスト連携管理.取込設定(intIndex)
         End If
 
         Dim intPoint As Integer
@@ -223,13 +223,13 @@ Partial Public Class ホスト連携_データ取込Basis
                     Else
                         Call Me.一覧クリア(Me.dgv取込項目, .取込項目件数)
                         Dim BcheckBoxColumn As DataGridViewCheckBoxColumn
-                        ' Column 11 must be a DataGridViewCheckBoxColumn; otherwise DirectCast
-                        ' throws.
-                        BcheckBoxColumn = DirectCast(Me.dgv取込項目.Columns(11), DataGridViewCheckBoxColumn)
-                        BcheckBoxColumn.ThreeState = False
+                        ' The designer makes column 11 (Null不可) a text column holding "1" or "", so
+                        ' the check-box setting applies only if it is ever a check-box column.
+                        BcheckBoxColumn = TryCast(Me.dgv取込項目.Columns(11), DataGridViewCheckBoxColumn)
+                        If BcheckBoxColumn IsNot Nothing Then BcheckBoxColumn.ThreeState = False
                         For intLp = 0 To .取込項目件数 - 1
                             '取込項目に設定
-                            With .get_取込項目(intLp)
+                            With .取込項目(intLp)
                                 Me(global_cfrmホスト連携_データ取込.aryColumns.コード, intLp) = .項目コード
                                 Me(global_cfrmホスト連携_データ取込.aryColumns.項目属性, intLp) = .項目属性
                                 Me(global_cfrmホスト連携_データ取込.aryColumns.個別属性, intLp) = .個別属性
@@ -294,7 +294,7 @@ Partial Public Class ホスト連携_データ取込Basis
 
         With mobjホスト連携管理
             For intLp = 0 To .日付形式データ件数 - 1
-                objCell.Items.Add(.get_日付形式データ(intLp).日付表示用)
+                objCell.Items.Add(.日付形式データ(intLp).日付表示用)
             Next
         End With
         objCell.DropDownWidth = 300
@@ -619,7 +619,7 @@ AfterWork:
         With mobjホスト連携管理
             Dim intCount = .バッチパターン設定データ件数
             For intLp = 0 To intCount - 1
-                objComboItem.アイテム追加(.get_バッチパターン設定データ(intLp).バッチパターン名, .get_バッチパターン設定データ(intLp).バッチパターン番号)
+                objComboItem.アイテム追加(.バッチパターン設定データ(intLp).バッチパターン名, .バッチパターン設定データ(intLp).バッチパターン番号)
             Next
         End With
 

@@ -404,7 +404,7 @@ Partial Public Class ホスト連携_ホスト転送
 
     End Function
 
-    Private Property 転送項目一覧データ(ByVal intCol As Integer, ByVal intRow As Integer) As String
+    Default Protected Property 転送項目一覧データ(ByVal intCol As Integer, ByVal intRow As Integer) As String
         Set(ByVal Value As String)
             dgv転送項目(intCol, intRow).Value = Value
         End Set

@@ -1,6 +1,6 @@
 Option Compare Text
 
-Imports IO.Path
+Imports System.IO.Path
 Imports ExcelCreator
 Imports Mirenia.CDataGrid
 

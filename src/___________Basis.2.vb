@@ -758,7 +758,7 @@ Partial Public Class ホスト連携_データ取込Basis
     ''' <summary>
     ''' A cell whose value is Nothing reads as "".
     ''' </summary>
-    Private Property 取込項目一覧データ(ByVal intCol As Integer, ByVal intRow As Integer) As String
+    Default Protected Property 取込項目一覧データ(ByVal intCol As Integer, ByVal intRow As Integer) As String
         Get
             Dim objVal As Object = dgv取込項目.Item(intCol, intRow).Value
             If objVal Is Nothing Then

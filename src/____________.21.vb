@@ -52,7 +52,7 @@ Partial Public Class 上流連携_当日用分割処理
             ' DateTime.Compare is positive only when the start is later than the end, so a start
             ' equal to the end is accepted. When the box is unchecked, revisionStart stays
             ' Integer.MinValue and the check below cannot fire.
-            revisionStart = DateTime.Compare(CDate(ToGG(TxtRevisionStart.Text)), CDate(ToGG(TxtRevisionEnd.Text)))
+            revisionStart = DateTime.Compare(CDate(Format.ToGG(TxtRevisionStart.Text)), CDate(Format.ToGG(TxtRevisionEnd.Text)))
         End If
 
         If revisionStart > 0 Then
@@ -233,19 +233,19 @@ Partial Public Class 上流連携_当日用分割処理
             ' The elector book carries 投票区コード itself, so no join is needed here.
             If isAllOrCommonPolls(tohyoKu) = False Then
                 sql = sql & " WHERE [投票区コード] = ?" & _
-                             " AND 選挙人台帳.執行日=#" & ToGG(ExecuteDateCombobox.Text) & "#"
+                             " AND 選挙人台帳.執行日=#" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
                 ' OLE DB parameters are positional. This is the only "?" in the statement, and a
                 ' null district becomes an empty string.
                 aCmd.Parameters.AddWithValue("@tohyoKu", If(tohyoKu, String.Empty))
             Else
-                sql = sql & " WHERE 選挙人台帳.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                sql = sql & " WHERE 選挙人台帳.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
             End If
 
             If ChkRevision.CheckState = CheckState.Checked Then
-                sql = sql & " AND 選挙人台帳.UpdateTime >= #" & ToGG(TxtRevisionStart.Text) & "#"
+                sql = sql & " AND 選挙人台帳.UpdateTime >= #" & Format.ToGG(TxtRevisionStart.Text) & "#"
                 ' Adding 1 to the end date makes the end day inclusive. An end day D selects rows
                 ' up to, but not including, midnight at the start of D+1.
-                sql = sql & " AND 選挙人台帳.UpdateTime < #" & ToGG(TxtRevisionEnd.Text) & "# +1"
+                sql = sql & " AND 選挙人台帳.UpdateTime < #" & Format.ToGG(TxtRevisionEnd.Text) & "# +1"
             End If
 
             ' A timeout of 0 lets a large district copy run without a time limit.
@@ -301,15 +301,15 @@ Partial Public Class 上流連携_当日用分割処理
                 sql = sql & " LEFT JOIN " & DB.ConcatDatabaseName("選挙人台帳") & " ON" & _
                       " [選挙人異動情報].個人番号 = [選挙人台帳].個人番号"
                 sql = sql & " WHERE [投票区コード] = ?" & _
-                            " AND 選挙人異動情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                            " AND 選挙人異動情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
                 aCmd.Parameters.AddWithValue("@tohyoKu", If(tohyoKu, String.Empty))
             Else
-                sql = sql & " WHERE 選挙人異動情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                sql = sql & " WHERE 選挙人異動情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
             End If
 
             If ChkRevision.CheckState = CheckState.Checked Then
-                sql = sql & " AND 選挙人異動情報.UpdateTime >= #" & ToGG(TxtRevisionStart.Text) & "#"
-                sql = sql & " AND 選挙人異動情報.UpdateTime < #" & ToGG(TxtRevisionEnd.Text) & "# +1"
+                sql = sql & " AND 選挙人異動情報.UpdateTime >= #" & Format.ToGG(TxtRevisionStart.Text) & "#"
+                sql = sql & " AND 選挙人異動情報.UpdateTime < #" & Format.ToGG(TxtRevisionEnd.Text) & "# +1"
             End If
 
             aCmd.CommandTimeout = 0
@@ -357,15 +357,15 @@ Partial Public Class 上流連携_当日用分割処理
                 sql = sql & " LEFT JOIN " & DB.ConcatDatabaseName("選挙人台帳") & " ON" & _
                       " [入場券返送情報].個人番号 = [選挙人台帳].個人番号"
                 sql = sql & " WHERE [投票区コード] = ?" & _
-                             " AND 入場券返送情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                             " AND 入場券返送情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
                 aCmd.Parameters.AddWithValue("@tohyoKu", If(tohyoKu, String.Empty))
             Else
-                sql = sql & " WHERE 入場券返送情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                sql = sql & " WHERE 入場券返送情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
             End If
 
             If ChkRevision.CheckState = CheckState.Checked Then
-                sql = sql & " AND 入場券返送情報.UpdateTime >= #" & ToGG(TxtRevisionStart.Text) & "#"
-                sql = sql & " AND 入場券返送情報.UpdateTime < #" & ToGG(TxtRevisionEnd.Text) & "# +1"
+                sql = sql & " AND 入場券返送情報.UpdateTime >= #" & Format.ToGG(TxtRevisionStart.Text) & "#"
+                sql = sql & " AND 入場券返送情報.UpdateTime < #" & Format.ToGG(TxtRevisionEnd.Text) & "# +1"
             End If
 
             aCmd.CommandTimeout = 0
@@ -421,15 +421,15 @@ Partial Public Class 上流連携_当日用分割処理
                 sql = sql & " LEFT JOIN " & DB.ConcatDatabaseName("選挙人台帳") & " ON" & _
                       " [投票情報].個人番号 = [選挙人台帳].個人番号"
                 sql = sql & " WHERE [投票区コード] = ?" & _
-                             " AND 投票情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                             " AND 投票情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
                 aCmd.Parameters.AddWithValue("@tohyoKu", If(tohyoKu, String.Empty))
             Else
-                sql = sql & " WHERE 投票情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                sql = sql & " WHERE 投票情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
             End If
 
             If ChkRevision.CheckState = CheckState.Checked Then
-                sql = sql & " AND 投票情報.UpdateTime >= #" & ToGG(TxtRevisionStart.Text) & "#"
-                sql = sql & " AND 投票情報.UpdateTime < #" & ToGG(TxtRevisionEnd.Text) & "# +1"
+                sql = sql & " AND 投票情報.UpdateTime >= #" & Format.ToGG(TxtRevisionStart.Text) & "#"
+                sql = sql & " AND 投票情報.UpdateTime < #" & Format.ToGG(TxtRevisionEnd.Text) & "# +1"
             End If
 
 
@@ -480,10 +480,10 @@ Partial Public Class 上流連携_当日用分割処理
                 sql = sql & " LEFT JOIN " & DB.ConcatDatabaseName("選挙人台帳") & " ON" & _
                       " [選挙人台帳付帯情報].個人番号 = [選挙人台帳].個人番号"
                 sql = sql & " WHERE [投票区コード] = ?" & _
-                             " AND 選挙人台帳付帯情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                             " AND 選挙人台帳付帯情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
                 aCmd.Parameters.AddWithValue("@tohyoKu", If(tohyoKu, String.Empty))
             Else
-                sql = sql & " WHERE 選挙人台帳付帯情報.執行日 = #" & ToGG(ExecuteDateCombobox.Text) & "#"
+                sql = sql & " WHERE 選挙人台帳付帯情報.執行日 = #" & Format.ToGG(ExecuteDateCombobox.Text) & "#"
             End If
 
             aCmd.CommandTimeout = 0

@@ -458,7 +458,7 @@ Public Class 端末情報登録_管轄区設定
                 AppGlobal.DB.ExecuteCommandSql(Cmds, sqlStr)
 
                 ' Every value of TerminalAcceptCodeKind is visited and its integer value is stored
-                ' in CodeI. Kinds other than WARD and COUNTING get no codes and write no rows. The
+                ' in CodeI. Kinds other than 行政区 and 開票区 get no codes and write no rows. The
                 ' DirectCast requires the enum's underlying type to be Integer.
                 Dim codeKinds() As Integer = _
                     DirectCast([Enum].GetValues(GetType(Constituency.TerminalAcceptCodeKind)), Integer())
@@ -466,9 +466,9 @@ Public Class 端末情報登録_管轄区設定
                 For Each codeKind As Integer In codeKinds
                     Dim codeDatas() As CodeItemString = Nothing
                     Select Case codeKind
-                        Case Constituency.TerminalAcceptCodeKind.WARD
+                        Case Constituency.TerminalAcceptCodeKind.行政区
                             codeDatas = datWards
-                        Case Constituency.TerminalAcceptCodeKind.COUNTING
+                        Case Constituency.TerminalAcceptCodeKind.開票区
                             codeDatas = datCountings
                     End Select
 

@@ -406,7 +406,7 @@ Partial Public Class 端末情報登録_サブ接続設定
 
     End Sub
 
-    Private Sub TextInput_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtToSubPassword.TextChanged, TxtSqlPassword.TextChanged, TxtSqlPassword.TextChanged, TxtSqlUserID.TextChanged, TxtSqlCatalog.TextChanged, TxtSqlPort.TextChanged, TxtSqlServer.TextChanged
+    Private Sub TextInput_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtToSubPassword.TextChanged, TxtSqlPassword.TextChanged, TxtSqlUserID.TextChanged, TxtSqlCatalog.TextChanged, TxtSqlPort.TextChanged, TxtSqlServer.TextChanged
         'テキストボックスのテキスト変更時
         mFlagEdit = True
 

@@ -35,7 +35,7 @@ Public Class 情報修正_選挙人属性管理一覧
 
 #Region " イニシャライズ "
 
-    Public Sub New(ByRef datRows As DataRowCollection, ByRef mstConstituency As Constituency, ByRef mstSex() As CodeItemInteger, ByRef frmOwner As FormBasisContents, ByRef isFamilyCode As Boolean, ByRef isFamilyBarCode As Boolean)
+    Public Sub New(ByRef datRows As DataRowCollection, ByRef mstConstituency As Constituency, ByRef mstSex() As CodeItemInteger, ByRef frmOwner As FormBasisContents, Optional ByRef isFamilyCode As Boolean = False, Optional ByRef isFamilyBarCode As Boolean = False)
 
         ' この呼び出しは、Windows フォーム デザイナで必要です。
         InitializeComponent()

@@ -631,9 +631,11 @@ Public Class アカウント設定_ログインユーザー表示
         ' 選択中のグループを記憶
         Dim Group As String = CStr(cmbGroup.SelectedItem)
         ' モーダルフォームのオープン
-        Dim Form As アカウントグループ設定
+        Dim Form As アカウントグループ設定old
 
-        Form = New アカウントグループ設定
+        Form = New アカウントグループ設定old
+        ' The dialog edits the group named in its text box; "（新規登録）" asks it for a new group.
+        Form.GroupTextbox.Text = If(cmbGroup.SelectedIndex > 0, Group, "（新規登録）")
         Form.StartPosition = FormStartPosition.CenterParent
         Form.ShowDialog(Me)
         Form.Dispose()

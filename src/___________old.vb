@@ -387,33 +387,15 @@ Public Class アカウントグループ設定old
         Dim cmd() As System.Data.Common.DbCommand = Nothing
         If mGroupName = ADD_ITEM_TEXT Then
             'データ追加
-            sql = "INSERT INTO [グループ情報]([グループ],[レベル],[R期日前受付]"
-            sql = sql & ",[R期日前代理登録],[R期日前入場券再発行],[R期日前返票]"
-            sql = sql & ",[R当日投票受付],[R当日代理登録],[R当日入場券再発行]"
-            sql = sql & ",[R当日返票],[R入場券返戻],[R入場券返戻世帯]"
-            sql = sql & ",[R不在登録地],[R不在滞在地],[R不在船員]"
-            sql = sql & ",[R不在施設],[R不在施設一括],[R不在国外]"
-            sql = sql & ",[R不在南極],[R不在郵便],[R不在返票]"
-            sql = sql & ",[Rホスト連携],[Rサーバー管理],[R情報修正]"
-            sql = sql & ",[Rマスタ登録],[Rバーコード設計],[Rラベル設計]"
-            sql = sql & ",[Rメッセージ設定],[R受付画面制御],[Rアカウント設定]"
-            sql = sql & ",[R動作区分],[R詳細設定],[R端末情報登録]"
-            sql = sql & ",[UpdateTime],[UpdateUser]"
+            ' The columns follow the group table as Login rebuilds it (UserAccount's control
+            ' fields); each control column takes UserAccount's default, as Login gives new ones.
+            Dim fields As String() = AppGlobal.User.getGroupTableControlFieldNames()
+            sql = "INSERT INTO [グループ情報]([グループ],[レベル],[" & String.Join("],[", fields) & "],[UpdateTime],[UpdateUser]"
             sql = sql & ")VALUES("
-            ' The value order must match the column list above. After the name and level come 23
-            ' values of 255 (R期日前受付 through Rマスタ登録), then 8 values of 1 (Rバーコード設計 through
-            ' R端末情報登録), then the server time and user.
-            sql = sql & GetSqlStringValue(Me.GroupTextbox.Text) & "," & getLevel() & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 255 & "," & 255
-            sql = sql & "," & 255 & "," & 1 & "," & 1
-            sql = sql & "," & 1 & "," & 1 & "," & 1
-            sql = sql & "," & 1 & "," & 1 & "," & 1
+            sql = sql & GetSqlStringValue(Me.GroupTextbox.Text) & "," & getLevel()
+            For Each field As String In fields
+                sql = sql & "," & AppGlobal.User.getGroupTableControlFieldDefaultValue(field)
+            Next
             sql = sql & "," & AppGlobal.DB.GetServerNowSql & "," & GetSqlStringValue(AppGlobal.User.UserID)
             sql = sql & ");"
         Else

@@ -201,6 +201,11 @@ Public Class clsBa7nIf
 		Public m_Action As Byte
 	End Structure
 
+	'動作命令の値 (T_ACTION.m_Action)。2 は男用紙の交付 (DeliverProc は男 2、女 4)。
+	Public Enum E_ACT_PREPARE As Byte
+		acSPECIAL = 2
+	End Enum
+
 	'===================================================
 	'　アプリ情報
 	'===================================================

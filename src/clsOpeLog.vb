@@ -49,6 +49,15 @@ Public Class clsOpeLog
     End Property
 
     '*****************************************************
+    '* 機能   ： 既定値設定（有効、起動フォルダ\Log、７日保存）
+    '*****************************************************
+    Public Shared Sub DefaultSetting()
+        m_Enabled = 1
+        m_OutputDir = System.IO.Path.Combine(Application.StartupPath, "Log")
+        m_KeepCnt = 7
+    End Sub
+
+    '*****************************************************
     '* 機能   ： ログ出力
     '* 返却値 ： True - 成功, False - 失敗
     '* 備考   ： 

@@ -83,7 +83,7 @@ Partial Public Class ホスト連携_データ取込Basis
     ''' This joins the messages for every set flag in a fixed order with no separator, for one
     ''' item's log line.
     ''' </summary>
-    Private Function エラー指定エラーメッセージ(ByVal obj項目別エラー As Cホスト項目設定管理.st取込エラー) As String
+    Friend Shared Function エラー指定エラーメッセージ(ByVal obj項目別エラー As Cホスト項目設定管理.st取込エラー) As String
 
         Dim strエラーメッセージ As String = ""
 
@@ -213,7 +213,7 @@ Partial Public Class ホスト連携_データ取込Basis
                     ' follows the numeric key. For example, key "12" with column 9 "A" gives
                     ' "00012A", and a blank key gives "99999A", which sorts to the end. Keys
                     ' longer than five characters are cut to their last five.
-                    .Cells(10).Value = Right("00000" & strkey, 5) & .Cells(9).Value.ToString
+                    .Cells(10).Value = Strings.Right("00000" & strkey, 5) & .Cells(9).Value.ToString
                 End With
             Next
 
@@ -508,7 +508,7 @@ Partial Public Class ホスト連携_データ取込Basis
         Dim acceptBase As DateTime = DateTime.MaxValue
         Dim i As Integer
         ' The first 13 characters are read as the date part of the text built by 執行日コンボ表示データ編集.
-        Dim e執行日 As Date = AppGlobal.Format.ParseDate(Left(cmb執行日.Text, 13))
+        Dim e執行日 As Date = AppGlobal.Format.ParseDate(Strings.Left(cmb執行日.Text, 13))
 
         For i = 0 To election.GetUpperBound(0)
             If election(i).ExecuteDay = e執行日 Then
@@ -520,7 +520,7 @@ Partial Public Class ホスト連携_データ取込Basis
             End If
         Next
         _06_異動者一覧.p_kDate = acceptBase
-        _06_異動者一覧.p_sDayVal = AppGlobal.Format.ParseDate(Left(cmb執行日.Text, 13))
+        _06_異動者一覧.p_sDayVal = AppGlobal.Format.ParseDate(Strings.Left(cmb執行日.Text, 13))
         _06_異動者一覧.ShowDialog(Me)
     End Sub
 
@@ -548,7 +548,7 @@ Partial Public Class ホスト連携_データ取込Basis
             Dim strメッセージ As String = ""
 
             With mobj項目設定管理
-                .選挙情報取得(AppGlobal.Format.ParseDate(Left(cmb執行日.Text, 13)), intKubun)
+                .選挙情報取得(AppGlobal.Format.ParseDate(Strings.Left(cmb執行日.Text, 13)), intKubun)
 
                 ' Items are reloaded only when the list kind actually changes, and never in
                 ' automatic mode.
@@ -729,7 +729,7 @@ Partial Public Class ホスト連携_データ取込Basis
                 cmb自動_使用レイアウト.SelectedIndex = レイアウトコンボIndex
             End If
         Else
-            objDATA = mobj異動データ自動取込設定.get_データ(intIndex)
+            objDATA = mobj異動データ自動取込設定.データ(intIndex)
 
             With objDATA
                 txt自動_異動データファイル.Text = .異動データファイル名

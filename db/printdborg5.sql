@@ -1,0 +1,85 @@
+-- Print template RPT\printdborg5.mdb (Jet .mdb stand-in: an SQLite file): the tables the program fills before it hands the
+-- file to the report program. Make it with:  sqlite3 RPT/printdborg5.mdb < db/printdborg5.sql
+-- [設定] receives the print request (Set1 1 print / 2 preview, Set2 report name, Set3 font, Set4 copies).
+BEGIN;
+CREATE TABLE [設定] (Set1 text(255), Set2 text(255), Set3 text(255), Set4 text(255));
+CREATE TABLE snk_com (
+  lp_key text(255),
+  lp_wk text(255),
+  lp_wk1 text(255),
+  lp_wk2 text(255),
+  lp_wk3 text(255),
+  lp_wk4 text(255),
+  lp_wk5 text(255),
+  lp_wk6 text(255)
+);
+-- 時間別: receptions per day and hour (lp_m male, lp_w female; 07 = up to 7 o'clock, 20 = from 20 o'clock)
+CREATE TABLE lp_tim (
+  lp_tday text(255),
+  lp_sen text(255),
+  lp_m07 text(255),
+  lp_w07 text(255),
+  lp_m08 text(255),
+  lp_w08 text(255),
+  lp_m09 text(255),
+  lp_w09 text(255),
+  lp_m10 text(255),
+  lp_w10 text(255),
+  lp_m11 text(255),
+  lp_w11 text(255),
+  lp_m12 text(255),
+  lp_w12 text(255),
+  lp_m13 text(255),
+  lp_w13 text(255),
+  lp_m14 text(255),
+  lp_w14 text(255),
+  lp_m15 text(255),
+  lp_w15 text(255),
+  lp_m16 text(255),
+  lp_w16 text(255),
+  lp_m17 text(255),
+  lp_w17 text(255),
+  lp_m18 text(255),
+  lp_w18 text(255),
+  lp_m19 text(255),
+  lp_w19 text(255),
+  lp_m20 text(255),
+  lp_w20 text(255),
+  lp_wk text(255)
+);
+CREATE TABLE lp_tim_all (
+  lp_acd text(255),
+  lp_awk text(255),
+  lp_tday text(255),
+  lp_sen text(255),
+  lp_m07 text(255),
+  lp_w07 text(255),
+  lp_m08 text(255),
+  lp_w08 text(255),
+  lp_m09 text(255),
+  lp_w09 text(255),
+  lp_m10 text(255),
+  lp_w10 text(255),
+  lp_m11 text(255),
+  lp_w11 text(255),
+  lp_m12 text(255),
+  lp_w12 text(255),
+  lp_m13 text(255),
+  lp_w13 text(255),
+  lp_m14 text(255),
+  lp_w14 text(255),
+  lp_m15 text(255),
+  lp_w15 text(255),
+  lp_m16 text(255),
+  lp_w16 text(255),
+  lp_m17 text(255),
+  lp_w17 text(255),
+  lp_m18 text(255),
+  lp_w18 text(255),
+  lp_m19 text(255),
+  lp_w19 text(255),
+  lp_m20 text(255),
+  lp_w20 text(255),
+  lp_wk text(255)
+);
+COMMIT;

@@ -1,0 +1,4 @@
+''' <summary>ユーザー権限を調べる機能。</summary>
+Public Enum UserAccountFunction
+    ALL = 0
+End Enum
