@@ -4,8 +4,8 @@
 ''' <remarks>
 ''' The settings live in the exe's config file (Mirenia.exe.config): the kinds, the sub server
 ''' switch and the option keys under appSettings, the connection strings of the main and sub server
-''' under connectionStrings. Reads go through ConfigurationManager (the option form refreshes the
-''' appSettings section before it reads); writes save the file and refresh the section.
+''' under connectionStrings. Reads and writes go to the file itself; writes also refresh the section
+''' for the callers that read ConfigurationManager.
 ''' </remarks>
 Partial Public Class Database
 
@@ -181,9 +181,9 @@ Partial Public Class Database
     ''' <summary>appSettings の値を取得します</summary>
     ''' <returns>キーがあれば True(なければ strValue は空文字)</returns>
     Public Function GetAppSettings(ByVal strKey As String, ByRef strValue As String) As Boolean
-        Dim strSetting As String = Configuration.ConfigurationManager.AppSettings(strKey)
-        strValue = If(strSetting, String.Empty)
-        Return strSetting IsNot Nothing
+        Dim setting As Configuration.KeyValueConfigurationElement = openConfig().AppSettings.Settings(strKey)
+        strValue = If(setting Is Nothing, String.Empty, setting.Value)
+        Return setting IsNot Nothing
     End Function
 
     Public Sub SaveAppSettings(ByVal strKey As String, ByVal strValue As String)
@@ -191,11 +191,12 @@ Partial Public Class Database
     End Sub
 
     Private Shared Function getAppSetting(ByVal strKey As String) As String
-        Return If(Configuration.ConfigurationManager.AppSettings(strKey), String.Empty)
+        Dim setting As Configuration.KeyValueConfigurationElement = openConfig().AppSettings.Settings(strKey)
+        Return If(setting Is Nothing, String.Empty, setting.Value)
     End Function
 
     Private Shared Sub saveAppSetting(ByVal strKey As String, ByVal strValue As String)
-        Dim config As Configuration.Configuration = Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.None)
+        Dim config As Configuration.Configuration = openConfig()
         With config.AppSettings.Settings
             If .Item(strKey) Is Nothing Then
                 .Add(strKey, strValue)
@@ -207,13 +208,20 @@ Partial Public Class Database
         Configuration.ConfigurationManager.RefreshSection("appSettings")
     End Sub
 
+    ''' <summary>The config file that ConfigurationManager reads (the exe's own, Mirenia.exe.config), read afresh:
+    ''' Mono's RefreshSection does not drop what ConfigurationManager has cached.</summary>
+    Private Shared Function openConfig() As Configuration.Configuration
+        Dim map As New Configuration.ExeConfigurationFileMap() With {.ExeConfigFilename = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}
+        Return Configuration.ConfigurationManager.OpenMappedExeConfiguration(map, Configuration.ConfigurationUserLevel.None)
+    End Function
+
     Private Shared Function getConnectionString(ByVal strName As String) As String
-        Dim setting As Configuration.ConnectionStringSettings = Configuration.ConfigurationManager.ConnectionStrings(strName)
+        Dim setting As Configuration.ConnectionStringSettings = openConfig().ConnectionStrings.ConnectionStrings(strName)
         Return If(setting Is Nothing, String.Empty, setting.ConnectionString)
     End Function
 
     Private Shared Sub saveConnectionString(ByVal strName As String, ByVal strValue As String, ByVal strProvider As String)
-        Dim config As Configuration.Configuration = Configuration.ConfigurationManager.OpenExeConfiguration(Configuration.ConfigurationUserLevel.None)
+        Dim config As Configuration.Configuration = openConfig()
         With config.ConnectionStrings.ConnectionStrings
             .Remove(strName)
             .Add(New Configuration.ConnectionStringSettings(strName, strValue, strProvider))
