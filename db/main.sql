@@ -120,9 +120,9 @@ CREATE TABLE メッセージマスタ (
   PRIMARY KEY (ID, 画面種別));
 
 CREATE TABLE KEN_add (
-  ID INTEGER, f1 text(5) COLLATE NOCASE, f2 text(5) COLLATE NOCASE, f3 text(7) COLLATE NOCASE, f4 text(255) COLLATE NOCASE,
+  ID INTEGER, f1 INTEGER, f2 text(5) COLLATE NOCASE, f3 text(7) COLLATE NOCASE, f4 text(255) COLLATE NOCASE,
   f5 text(255) COLLATE NOCASE, f6 text(255) COLLATE NOCASE, f7 text(255) COLLATE NOCASE, f8 text(255) COLLATE NOCASE, f9 text(255) COLLATE NOCASE,
-  f10 text(1), f11 text(1), f12 text(1), f13 text(1), f14 text(1), f15 text(1));
+  f10 INTEGER, f11 INTEGER, f12 INTEGER, f13 INTEGER, f14 INTEGER, f15 INTEGER);
 CREATE TABLE KEN_add2 (
   h1 text(20) COLLATE NOCASE, h2 text(255) COLLATE NOCASE, h3 text(255) COLLATE NOCASE, h4 text(255) COLLATE NOCASE,
   h5 text(255) COLLATE NOCASE, h6 text(255) COLLATE NOCASE, h7 text(255) COLLATE NOCASE);
@@ -265,5 +265,35 @@ INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '1', '186
 INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '2', '19120730', '大正', 'T');
 INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '3', '19261225', '昭和', 'S');
 INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '4', '19890108', '平成', 'H');
+
+-- The host import items (ホスト連携情報 Z2: roll data, Z3: change data; c_skey 0 = ordinary rolls) as the import code
+-- reads them: c_key item code, c_data name, c_wk attribute (number = length, n number, z full-width, c<master> code,
+-- date/dateI, jiyu reason), c_swk reason kind (0 住基, 1 選管) or code length, c_ad display order, c_seki 1 = required.
+-- Z4 holds the date formats the layout grid offers (c_data name, c_wk example, c_swk format).
+INSERT INTO ホスト連携情報 (c_id, c_key, c_skey, c_data, c_wk, c_swk, c_ad, c_seki) VALUES
+ ('Z2','001','0','個人番号','15','','001','1'), ('Z2','003','0','バーコード','18','','003',''),
+ ('Z2','021','0','投票区','c02','','021',''), ('Z2','022','0','簿冊番号','5','','022',''),
+ ('Z2','023','0','頁番号','5','','023',''), ('Z2','024','0','行番号','5','','024',''),
+ ('Z2','026','0','名簿登録日','dateI','','026',''), ('Z2','041','0','性別','1','','041',''),
+ ('Z2','042','0','カナ氏名','100','','042',''), ('Z2','043','0','漢字氏名','z50','','043',''),
+ ('Z2','044','0','生年月日','dateI','','044',''), ('Z2','061','0','世帯コード','15','','061',''),
+ ('Z2','062','0','続柄コード','cA1','','062',''), ('Z2','063','0','世帯主名','z50','','063',''),
+ ('Z2','082','0','住所コード','cA5','','082',''), ('Z2','101','0','郵便番号','7','','101',''),
+ ('Z2','102','0','現住所１','z60','','102',''), ('Z2','103','0','現住所２','z60','','103',''),
+ ('Z2','121','0','転入届出日','dateI','','121',''), ('Z2','122','0','転入日','dateI','','122',''),
+ ('Z2','141','0','異動日','dateI','','141',''), ('Z2','142','0','異動届出日','dateI','','142',''),
+ ('Z2','201','0','選挙人属性','c15','','201',''), ('Z2','221','0','異動先自治体コード','6','','221',''),
+ ('Z2','223','0','異動先住所１','z80','','223',''),
+ ('Z2','311','0','異動事由：国外転出','jiyu','0','400',''), ('Z2','312','0','異動事由：県外転出','jiyu','0','401',''),
+ ('Z2','313','0','異動事由：県内転出','jiyu','0','402',''), ('Z2','314','0','異動事由：転出取消','jiyu','0','403',''),
+ ('Z2','321','0','異動事由：１１条','jiyu','1','406',''), ('Z2','331','0','異動事由：誤載','jiyu','1','407',''),
+ ('Z2','332','0','異動事由：新住所地','jiyu','1','408',''), ('Z2','333','0','異動事由：４ヶ月抹消','jiyu','1','409',''),
+ ('Z2','334','0','異動事由：補正登録','jiyu','1','410',''), ('Z2','341','0','異動事由：死亡','jiyu','0','411',''),
+ ('Z2','342','0','異動事由：国籍喪失','jiyu','0','412',''), ('Z2','351','0','異動事由：職権消除','jiyu','0','414',''),
+ ('Z2','352','0','異動事由：職権回復','jiyu','0','415',''),
+ ('Z4','001','0','西暦８桁','20250420','yyyymmdd','',''), ('Z4','002','0','西暦（／区切り）','2025/04/20','yyyy/mm/dd','',''),
+ ('Z4','003','0','和暦７桁','5070420','nyymmdd','',''), ('Z4','004','0','和暦８桁','05070420','nnyymmdd','','');
+INSERT INTO ホスト連携情報 (c_id, c_key, c_skey, c_data, c_wk, c_swk, c_ad, c_seki)
+ SELECT 'Z3', c_key, c_skey, c_data, c_wk, c_swk, c_ad, c_seki FROM ホスト連携情報 WHERE c_id = 'Z2';
 
 COMMIT;

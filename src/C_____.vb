@@ -242,7 +242,7 @@ Public Class C管理ベース
 
     ''' <summary>
     ''' The result is inserted unquoted, so it is parsed and re-rendered in invariant culture.
-    ''' "1,234.5" becomes "1234.5". Empty or Nothing becomes NULL. Anything else throws.
+    ''' "1,234.5" becomes "1234.5". Empty or Nothing becomes NULL. Anything else is passed through as it is.
     ''' </summary>
     Friend Function SqlNumeric(ByVal strValue As String) As String
         Dim strResult As String
@@ -252,7 +252,9 @@ Public Class C管理ベース
         ElseIf Decimal.TryParse(strValue, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, decValue) Then
             strResult = decValue.ToString(CultureInfo.InvariantCulture)
         Else
-            Throw New ArgumentException("数値ではありません。", "strValue")
+            ' Callers also pass SQL expressions such as ValueUpdateTime (Now() / GETDATE()), which go
+            ' into the statement unchanged, as does any other text.
+            strResult = strValue
         End If
         Return strResult
     End Function

@@ -163,7 +163,9 @@ Public Class C管理ベース2
         ElseIf Decimal.TryParse(strValue, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, decValue) Then
             strResult = decValue.ToString(CultureInfo.InvariantCulture)
         Else
-            Throw New ArgumentException("数値ではありません。", "strValue")
+            ' Callers also pass SQL expressions such as ValueUpdateTime (Now() / GETDATE()), which go
+            ' into the statement unchanged, as does any other text.
+            strResult = strValue
         End If
         Return strResult
     End Function

@@ -500,6 +500,7 @@ Public Class ControlEditDataGrid
             End If
         Next idxRow
         ' Header width follows the number of digits, for example when rows go from 9 to 10.
-        MyBase.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToDisplayedHeaders)
+        ' With no rows Mono sizes the headers to 0 and throws (a width under 4), so it is skipped.
+        If MyBase.RowCount > 0 Then MyBase.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToDisplayedHeaders)
     End Sub
 End Class

@@ -154,6 +154,15 @@ Public Class Fキー設定
         txtKijitsuzenMaxWidth = SumColumnWidth(KF1.Index, KC11.Index) + 1
         txtKizenSubMaxWidth = SumColumnWidth(KF1.Index, KF11.Index) + 1     '標準幅
         txtTouSubMaxWidth = SumColumnWidth(TF1.Index, TF11.Index) + 1
+        ' Mono's AutoSize leaves the header padding (where the caption boxes sit) and the wrapped
+        ' text out of the header height, so the boxes would cover the first row; measured here.
+        Dim hdrStyle As DataGridViewCellStyle = dgvFunctionKey.ColumnHeadersDefaultCellStyle
+        Dim hdrHeight As Integer = dgvFunctionKey.ColumnHeadersHeight
+        For Each col As DataGridViewColumn In dgvFunctionKey.Columns
+            If col.Visible Then hdrHeight = Math.Max(hdrHeight, hdrStyle.Padding.Vertical + 6 + TextRenderer.MeasureText(col.HeaderText, hdrStyle.Font, New Size(col.Width - 6, 0), TextFormatFlags.WordBreak).Height)
+        Next
+        dgvFunctionKey.ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
+        dgvFunctionKey.ColumnHeadersHeight = hdrHeight
 
     End Sub
 
@@ -241,7 +250,8 @@ Public Class Fキー設定
                 num = num Mod 100
             End If
             Dim targetName As String = funcs + idx + num.ToString
-            gridRow.Cells(targetName).Value = rowView("DataI")
+            ' Stored as a Boolean like rowCheckAll's values; Mono's check box cell shows a number as unchecked.
+            gridRow.Cells(targetName).Value = (CInt(rowView("DataI")) <> 0)
         Next
 
         ' Filling the cells above raises CellValueChanged, which sets changed; it is reset here so

@@ -222,10 +222,25 @@ Partial Public Class FormBasis
 
         MyBase.OnFormClosed(e)
 
-        If Not Me.IsDisposed Then
+        If Not Me.IsDisposed AndAlso Not (mInShown AndAlso Me.Modal) Then
             Me.Dispose()
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Mono raises Shown before its modal loop runs, and the loop then needs the handle: a dialog that
+    ''' closes from its Shown handler is left for the caller of ShowDialog to dispose.
+    ''' </summary>
+    Private mInShown As Boolean = False
+
+    Protected Overrides Sub OnShown(ByVal e As System.EventArgs)
+        mInShown = True
+        Try
+            MyBase.OnShown(e)
+        Finally
+            mInShown = False
+        End Try
     End Sub
 
     ''' <summary>

@@ -921,13 +921,13 @@ Public Class FormBasisContents
             Case SystemDataKind.一般
                 strSql = String.Concat(strSql, " IN('", CByte(CodeInExclusion.一般), "','", CByte(CodeInExclusion.除外), "')")
             Case SystemDataKind.農業委員会
-                strSql = String.Concat(strSql, "='", CByte(CodeListKind.農業委員), "'")
+                strSql = String.Concat(strSql, "='", CByte(CodeListKind.農業委員).ToString, "'")
             Case SystemDataKind.海区
-                strSql = String.Concat(strSql, "='", CByte(CodeListKind.海区委員), "'")
+                strSql = String.Concat(strSql, "='", CByte(CodeListKind.海区委員).ToString, "'")
             Case SystemDataKind.財産区
-                strSql = String.Concat(strSql, "='", CByte(CodeListKind.財産区), "'")
+                strSql = String.Concat(strSql, "='", CByte(CodeListKind.財産区).ToString, "'")
             Case SystemDataKind.土地改良区
-                strSql = String.Concat(strSql, "='", CByte(CodeListKind.土地改良区), "'")
+                strSql = String.Concat(strSql, "='", CByte(CodeListKind.土地改良区).ToString, "'")
         End Select
         strSql = String.Concat(strSql, ")")
 
@@ -1090,14 +1090,14 @@ Public Class FormBasisContents
                 strSql = String.Concat(strSql, "[CodeS] IN (")
                 For intI = 0 To Mstバーコード名簿区分.Length - 1
                     If (intI > 0) Then
-                        strSql = String.Concat(strSql, ",'", Mstバーコード名簿区分(intI).Code, "'")
+                        strSql = String.Concat(strSql, ",'", Mstバーコード名簿区分(intI).Code.ToString, "'")
                     Else
-                        strSql = String.Concat(strSql, "'", Mstバーコード名簿区分(intI).Code, "'")
+                        strSql = String.Concat(strSql, "'", Mstバーコード名簿区分(intI).Code.ToString, "'")
                     End If
                 Next
                 strSql = String.Concat(strSql, ")")
             Else
-                strSql = String.Concat(strSql, "[CodeS]='", Mstバーコード名簿区分(0).Code, "'")
+                strSql = String.Concat(strSql, "[CodeS]='", Mstバーコード名簿区分(0).Code.ToString, "'")
             End If
 
             strSql = String.Concat(strSql, " ORDER BY [CodeS]ASC;")

@@ -1692,7 +1692,7 @@ Public Class Login
                     strSQLPerson = strSQLPerson & "CONSTRAINT [PK_選挙人属性管理情報] PRIMARY KEY CLUSTERED ([ヘッダー] ASC,[個人番号] ASC,[管理コード] ASC) "
                     strSQLPerson = strSQLPerson & "WITH (PAD_INDEX  = OFF, STATISTICS_NORECOMPUTE  = OFF, IGNORE_DUP_KEY = OFF, ALLOW_ROW_LOCKS  = ON, ALLOW_PAGE_LOCKS  = ON) "
                     strSQLPerson = strSQLPerson & "ON [PRIMARY]) ON [PRIMARY];"
-                Case DatabaseKind.MdbJet
+                Case DatabaseKind.MdbJet, DatabaseKind.MdbJetDouble
                     strSQLPerson = "CREATE TABLE [選挙人属性管理情報]([ヘッダー] text(4) NOT NULL,[個人番号] INTEGER NOT NULL,"
                     strSQLPerson = strSQLPerson & "[申請年月日] SMALLINT NULL,[交付年月日] SMALLINT NULL,[有効期限] SMALLINT NULL,"
                     strSQLPerson = strSQLPerson & "[管理コード] text(15) NOT NULL,[手帳区分] text(2) NULL,[等級] text(5) NULL,[手帳番号] text(50) NULL,"
@@ -1914,7 +1914,7 @@ Public Class Login
             Select Case AppGlobal.DB.Kind
                 Case DatabaseKind.SqlServer
                     strSql_up_J = "ALTER TABLE [投票情報] ADD 引続き証明持参者 Tinyint NULL;"
-                Case DatabaseKind.MdbJet
+                Case DatabaseKind.MdbJet, DatabaseKind.MdbJetDouble
                     strSql_up_J = "ALTER TABLE [投票情報] ADD 引続き証明持参者 BYTE NULL;"
             End Select
             ' Added once, only when the column is missing.

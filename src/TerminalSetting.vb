@@ -21,25 +21,26 @@ Public Class TerminalSetting
     Private Const KEY_SYSTEM_KIND As String = "SystemKind"
     Private Const KEY_MODE_KIND As String = "TerminalMode"
 
-    ' WKUn1 の CodeI
+    ' WKUn1 の CodeI. As in SystemSetting, the early-voting items are numbered from 101; the two
+    ' label layouts must be 104 and 112, the codes ラベル設定 reads to keep a layout in use.
     Private Const CODE_POLLS As Integer = 1
     Private Const CODE_ACCEPT_PLACE As Integer = 2
     Private Const CODE_PRINTER As Integer = 3
     Private Const CODE_LABEL_PRINTER As Integer = 4
-    Private Const CODE_PRINT_LABEL_ABSENT As Integer = 5
-    Private Const CODE_OATH_ABSENT As Integer = 6
-    Private Const CODE_OATH_REPRESENT_NAME As Integer = 7
-    Private Const CODE_PRINT_LABEL_ABSENT_S As Integer = 8
-    Private Const CODE_OATH_ABSENT_S As Integer = 9
-    Private Const CODE_OATH_REPRESENT_NAME_S As Integer = 10
-    Private Const CODE_LABEL_LAYOUT_ABSENT As Integer = 11
-    Private Const CODE_CHECK_LIST_BEFORE As Integer = 12
-    Private Const CODE_ACCEPT_VOTE_BEFORE As Integer = 13
-    Private Const CODE_ACCEPT_RESTRICT_BEFORE As Integer = 14
-    Private Const CODE_PRINT_LABEL_BEFORE As Integer = 15
-    Private Const CODE_OATH_BEFORE As Integer = 16
-    Private Const CODE_OATH_REPRESENT_BEFORE As Integer = 17
-    Private Const CODE_LABEL_LAYOUT_BEFORE As Integer = 18
+    Private Const CODE_PRINT_LABEL_ABSENT As Integer = 101
+    Private Const CODE_OATH_ABSENT As Integer = 102
+    Private Const CODE_OATH_REPRESENT_NAME As Integer = 103
+    Private Const CODE_LABEL_LAYOUT_ABSENT As Integer = 104
+    Private Const CODE_PRINT_LABEL_ABSENT_S As Integer = 105
+    Private Const CODE_OATH_ABSENT_S As Integer = 106
+    Private Const CODE_OATH_REPRESENT_NAME_S As Integer = 107
+    Private Const CODE_CHECK_LIST_BEFORE As Integer = 108
+    Private Const CODE_ACCEPT_VOTE_BEFORE As Integer = 109
+    Private Const CODE_ACCEPT_RESTRICT_BEFORE As Integer = 110
+    Private Const CODE_PRINT_LABEL_BEFORE As Integer = 111
+    Private Const CODE_LABEL_LAYOUT_BEFORE As Integer = 112
+    Private Const CODE_OATH_BEFORE As Integer = 113
+    Private Const CODE_OATH_REPRESENT_BEFORE As Integer = 114
     ' WKZn1 の CodeI
     Private Const CODE_USE_PLURAL_WARD As Integer = 1
     Private Const CODE_BA7N As Integer = 2

@@ -68,6 +68,8 @@ Partial Public Class 帳票_Basis
     Protected Overrides Sub OnFormClosed(e As System.Windows.Forms.FormClosedEventArgs)
         ' The form disposes itself once closed, so a caller must not show or reuse the instance
         ' afterwards. The background image is disposed and released first.
+        ' The base raises FormClosed and, under Mono, re-enables the forms a ShowDialog disabled.
+        MyBase.OnFormClosed(e)
         If Me.BackgroundImage IsNot Nothing Then
             Me.BackgroundImage.Dispose()
             Me.BackgroundImage = Nothing

@@ -282,8 +282,8 @@ Public Class 接続解除
     End Structure
 
     Private Sub ZIP圧縮(ByVal pPathFile As String, ByVal pPathZip As String, ByVal pPass As String)
-        ' The entry name is the text after the last backslash, so the zip holds no folder part.
-        Dim intPos As Integer = pPathFile.LastIndexOf("\")
+        ' The entry name is the text after the last path separator, so the zip holds no folder part.
+        Dim intPos As Integer = pPathFile.LastIndexOf(IO.Path.DirectorySeparatorChar)
         Dim strDir As String = pPathFile.Substring(1, intPos - 1)
         Dim strFileName As String = pPathFile.Substring(intPos + 1)
 

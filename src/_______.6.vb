@@ -155,8 +155,8 @@ Public Class プリンター設定
             PrinterList.Items.Add(CType(print("Name"), String))
         Next
         printerObj.Dispose()
-        ' Assumes at least one installed printer, because index 0 must exist.
-        PrinterList.SelectedIndex = 0
+        ' A machine with no printer leaves the list empty and nothing selected.
+        If PrinterList.Items.Count > 0 Then PrinterList.SelectedIndex = 0
 
         'ドライバー名リストに無い場合、color変更
         Dim n As Integer

@@ -824,7 +824,8 @@ Public Class 自治体情報設定
                 Case CInt(TargetUSER02.振込指定日)   '振込指定日
                     ' The date cell holds text, which is converted here. Empty text was allowed by
                     ' the check in BtnUpdate_Click.
-                    dFurikomiData.振込指定日 = GetDate(wInfo2.EditValueString)
+                    ' Parsed as the check parsed it, so the era text the screen shows survives a save.
+                    Call AppGlobal.Format.TryParseDate(wInfo2.EditValueString, dFurikomiData.振込指定日)
             End Select
             If (Not wBolResult) Then
                 DgvUSER02.CurrentCell = wInfo2.EditCell

@@ -1015,7 +1015,7 @@ Partial Class マスタ登録_選挙
         DataGridViewCellStyle4.WrapMode = System.Windows.Forms.DataGridViewTriState.[True]
         Me.ElectionDataDGV.RowHeadersDefaultCellStyle = DataGridViewCellStyle4
         Me.ElectionDataDGV.RowHeadersVisible = False
-        Me.ElectionDataDGV.RowTemplate.Height = 21
+        Me.ElectionDataDGV.RowTemplate.Height = 28
         Me.ElectionDataDGV.RowTemplate.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.ElectionDataDGV.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
         Me.ElectionDataDGV.Size = New System.Drawing.Size(787, 232)

@@ -181,8 +181,9 @@ Partial Public Class マスタ登録_選挙
     End Sub
 
     '下段の選挙データGridView選択時（UpdateButtonは使用不可）
-    Private Sub ElectionDataDGV_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ElectionDataDGV.CellContentDoubleClick
-        If mIsEdit Then
+    Private Sub ElectionDataDGV_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ElectionDataDGV.CellDoubleClick
+        ' CellDoubleClick, not CellContentDoubleClick: Mono's grid never raises the content event.
+        If mIsEdit OrElse e.RowIndex < 0 Then
             Return
         End If
 

@@ -21,10 +21,10 @@ Partial Public Class マスタ登録_多目的
     ''' </summary>
     Private Const CSV_SLEEP_COMPLETE As Integer = 1200
     'CSV出力：テキストファイルのエンコード
-    Private CSV_TEXT_ENCODEING As System.Text.Encoding
+    Private CSV_TEXT_ENCODEING As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
     'CSV出力：その他（ビュー）
-    Private CSV_OTHER_TORMEDEX() As String
-    Private CSV_OTHER_GENERAL() As String
+    Private CSV_OTHER_TORMEDEX() As String = {"施設マスタ"}
+    Private CSV_OTHER_GENERAL() As String = {"執行日IDマスタ", "不可能選挙マスタ", "バーコード設計マスタ", "ラベルレイアウトマスタ", "F表記期日前マスタ", "F表記当日マスタ"}
 
     'ボタン
     Private mMenuButtonRef() As ArrayList
@@ -34,7 +34,7 @@ Partial Public Class マスタ登録_多目的
     ''' <summary>
     ''' フォームロード時にデフォルト設定を行う
     ''' </summary>
-    Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Call Me.InitializeErrorBox(Me, AppGlobal.System)
 
@@ -93,7 +93,7 @@ Partial Public Class マスタ登録_多目的
     ''' <summary>
     ''' フォームが表示された際に再チェック
     ''' </summary>
-    Private Sub Form_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         Call Me.setMenuButtonState(0, 1)
         ' Handlers are attached exactly once here. A second call with True would open each dialog
@@ -122,7 +122,7 @@ Partial Public Class マスタ登録_多目的
     ''' <summary>
     ''' フォームを閉じる際に再チェック
     ''' </summary>
-    Private Sub Form_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub Form_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' Closing is refused while BtnClose is disabled or hidden. createCsvFile disables it
         ' during export, so the title-bar close is blocked then too.
@@ -137,7 +137,7 @@ Partial Public Class マスタ登録_多目的
     ''' <summary>
     ''' フォームを閉じる際の後処理
     ''' </summary>
-    Private Sub Form_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub Form_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
 
         ' Handlers must be removed while mMenuButtonRef is still populated, because
         ' addEventToMenuButton indexes slots 0 and 1 directly.

@@ -176,7 +176,7 @@ Partial Class マスタ登録_多目的_Basis
         'マスタ登録_多目的_Basis
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 15.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(574, 600)
         Me.Controls.Add(Me.BtnItemUnlock)
         Me.Controls.Add(Me.LblTitle)

@@ -850,8 +850,26 @@ Public Class マスタ登録_多目的_Basis
         If (e.ColumnIndex < 0 Or e.ColumnIndex >= Me.mDataGrid.ColumnCount) Then Return
         If (e.RowIndex < 0 Or e.RowIndex >= Me.mDataGrid.RowCount) Then Return
 
+        Me.setComboCellValue(Me.mDataGrid(e.ColumnIndex, e.RowIndex))
         Me.OnDataGridCellValueChanged(e)
         Me.IsEdit = True
+    End Sub
+
+    ''' <summary>
+    ''' Mono's grid keeps the text a combo cell shows, not the item's ValueMember value; the item
+    ''' showing that text gives the value back. A value that is already an item's value stays.
+    ''' </summary>
+    Private Sub setComboCellValue(ByVal objCell As DataGridViewCell)
+        Dim cmbCell As DataGridViewComboBoxCell = TryCast(objCell, DataGridViewComboBoxCell)
+        If cmbCell Is Nothing OrElse Not TypeOf cmbCell.DataSource Is IList OrElse String.IsNullOrEmpty(cmbCell.ValueMember) Then Return
+        Dim objValue As Object = cmbCell.Value
+        Dim strValue As String = Me.GetString(objValue)
+        Dim objFound As Object = Nothing
+        For Each objItem As Object In DirectCast(cmbCell.DataSource, IList)
+            If Me.GetString(CallByName(objItem, cmbCell.ValueMember, CallType.Get)).Equals(strValue) Then Return
+            If objFound Is Nothing AndAlso Me.GetString(CallByName(objItem, cmbCell.DisplayMember, CallType.Get)).Equals(strValue) Then objFound = objItem
+        Next
+        If objFound IsNot Nothing Then cmbCell.Value = CallByName(objFound, cmbCell.ValueMember, CallType.Get)
     End Sub
 
     Private Sub DataGrid_CurrentCellDirtyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -1615,6 +1633,7 @@ Public Class マスタ登録_多目的_Basis
 
 
         End If
+        Me.BtnDeleteRow.Enabled = (blnDeleteEnabled AndAlso Me.mDataGrid.ReadOnly = False)
 
 
     End Sub

@@ -213,7 +213,8 @@ Public Class サーバー管理_リストア
                                                         strZipファイル, _
                                                         Bl_ZipHanni_Bar, _
                                                         My.Application.Info.DirectoryPath, _
-                                                        "BackupWk.mdb")
+                                                        "BackupWk.mdb", _
+                                                        mobj共通.Zipパスワード取得())
                             If stcエラー.Isエラー Then
                                 ShowErrorBox(AppGlobal.User, stcエラー.strメッセージ, stcエラー.objException)
                                 blnOK = False

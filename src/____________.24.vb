@@ -734,7 +734,7 @@ Public Class 端末情報登録_管轄区設定
             sqlStr = sqlStr _
                    & "LEFT JOIN 行政区情報 AS T04 ON T02.行政区コード = T04.行政区コード) "
             sqlStr = sqlStr _
-                   & "WHERE T01.ID = 'TMK10' AND T01.CodeI = 2 "
+                   & "WHERE T01.ID = '" & mMstConstituency.TerminalRestrictionID & "' AND T01.CodeI = 2 "
             sqlStr = sqlStr _
                    & "ORDER BY T01.設定端末,T01.CodeS;"
             tblPrint = AppGlobal.DB.GetDataTable(sqlStr)
@@ -812,7 +812,8 @@ Public Class 端末情報登録_管轄区設定
                 SaveDlg.Filter = "Excelファイル(*.xls)|*.xls|すべてのファイル(*.*)|*.*"
                 SaveDlg.FilterIndex = 1
                 SaveDlg.FileName = FileSaveName & "_" & Now().ToString("yyyyMMddhhmmss") & ".xlsx"
-                SaveDlg.ShowDialog()
+                ' The chosen file gets a copy of the list before the temporary copy goes.
+                If SaveDlg.ShowDialog() = DialogResult.OK Then My.Computer.FileSystem.CopyFile(TempName, SaveDlg.FileName, True)
 
                 ' The temporary copy is removed after printing.
                 My.Computer.FileSystem.DeleteFile(TempName)

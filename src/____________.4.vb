@@ -58,7 +58,8 @@ Public Class バックアップリストア共通
     Friend Function Zip圧縮( _
         ByVal zipPath As String, _
         ByVal filePaths() As String, _
-        ByVal fileNames() As String _
+        ByVal fileNames() As String, _
+        Optional ByVal password As String = Nothing _
         ) As stエラー情報
 
         Dim stError As stエラー情報 = Nothing
@@ -89,6 +90,8 @@ Public Class バックアップリストア共通
                 strProcess = "ＺＩＰ圧縮の準備4"
                 '同期圧縮・展開
                 zip.ParallelDeflateThreshold = -1
+                ' Nothing (no password) leaves the entries unencrypted; it must be set before AddFile.
+                zip.Password = password
 
                 strProcess = "ＺＩＰ圧縮"
                 Dim _
@@ -148,7 +151,8 @@ Public Class バックアップリストア共通
         ByVal extractFileName As String, _
         ByRef isExists As Boolean, _
         Optional ByVal filePath As String = "", _
-        Optional ByVal fileName As String = "" _
+        Optional ByVal fileName As String = "", _
+        Optional ByVal password As String = Nothing _
         ) As stエラー情報
 
         Dim strProcess As String = ""
@@ -179,6 +183,7 @@ Public Class バックアップリストア共通
 
                 'すでに解凍先に同名のファイルが存在しても、上書き解凍できる
                 zipView.ExtractExistingFile = Ionic.Zip.ExtractExistingFileAction.OverwriteSilently
+                zipView.Password = password
 
                 strProcess = "ＺＩＰ内のファイルチェック"
 
@@ -220,6 +225,17 @@ Public Class バックアップリストア共通
 
         Return stError
 
+    End Function
+
+    ''' <summary>
+    ''' The password the code gives its password zips (汎用マスタ WKU00/17 DataS, set on the split screen and used by
+    ''' 接続解除): Nothing when none is stored. Trimmed, as パスワード確認 trims what is typed.
+    ''' </summary>
+    Friend Function Zipパスワード取得() As String
+        Using tblData As DataTable = AppGlobal.DB.GetDataTable("SELECT DataS FROM 汎用マスタ WHERE ID = 'WKU00' AND CodeI = 17")
+            If tblData.Rows.Count = 0 OrElse IsDBNull(tblData.Rows(0)(0)) OrElse tblData.Rows(0)(0).ToString.Trim = "" Then Return Nothing
+            Return tblData.Rows(0)(0).ToString.Trim
+        End Using
     End Function
 
     Private Function EpochToDate(ByVal lngEpoch As Long) As DateTime

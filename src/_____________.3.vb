@@ -1310,6 +1310,12 @@ Partial Public Class 情報修正_個人情報一括修正
         ElseIf managedCode.Equals(99) = False And PersonInfoDGV.Columns("col_MemoNow") IsNot Nothing Then
             PersonInfoDGV.Columns.Remove("col_MemoNow")
         End If
+        ' Mono gives the new (*) row no cell for a column added after the row was made, and painting it then fails.
+        If PersonInfoDGV.NewRowIndex >= 0 Then
+            Do While PersonInfoDGV.Rows(PersonInfoDGV.NewRowIndex).Cells.Count < PersonInfoDGV.ColumnCount
+                PersonInfoDGV.Rows(PersonInfoDGV.NewRowIndex).Cells.Add(New DataGridViewTextBoxCell)
+            Loop
+        End If
     End Sub
 
 End Class

@@ -159,7 +159,8 @@ Public Class サーバー管理_メンテナンスデータ処理
         Me.Enabled = True
 
         '上記ファイル読込終了後、コントロールのテーブル情報も入れる。
-        If cmbテーブル名.GetItemText(cmbテーブル名.SelectedItem) = "" Then
+        ' No selection is tested directly: .NET's GetItemText gives "" for Nothing, Mono's throws.
+        If cmbテーブル名.SelectedItem Is Nothing Then
 
             ' This runs only on the first read, while the combo has no selection. Setting Text to
             ' "KEN_add" selects that item and raises SelectedIndexChanged, which loads the server
@@ -1104,20 +1105,13 @@ Public Class サーバー管理_メンテナンスデータ処理
             tran = accn.BeginTransaction()
             cmd.Transaction = tran
 
-            Dim strArray As System.Data.SqlClient.SqlConnectionStringBuilder = DB.GetConnectionStringSql(-1)
-
             ' This 120-second limit covers the whole copy, which runs as one statement.
             cmd.CommandTimeout = 120
 
-            ' Jet reads this as an append into the server table, reached through the ODBC connect
-            ' string in the first brackets. The source [file].[table] uses accn.DataSource, which
-            ' for the Jet provider is the MDB path.
-            cmd.CommandText = "INSERT INTO [odbc;" & _
-                                 "Driver=sql server;" & _
-                                 "server=" & strArray.DataSource & ";" & _
-                                 "database=" & strArray.InitialCatalog & ";" & _
-                                 "uid=" & strArray.UserID & ";" & _
-                                 "pwd=" & strArray.Password & ";].[" & wMDBtb & "] SELECT * FROM" & " [" & accn.DataSource & "].[" & wMDBtb & "]"
+            ' Jet reads this as an append into the connected database's table, reached through the connect string in the
+            ' first brackets (DB.ConcatDatabaseName: the ODBC link for SQL Server, the .mdb file for the Jet kinds). The
+            ' source [file].[table] uses accn.DataSource, which for the Jet provider is the MDB path.
+            cmd.CommandText = "INSERT INTO" & DB.ConcatDatabaseName(wMDBtb) & " SELECT * FROM" & " [" & accn.DataSource & "].[" & wMDBtb & "]"
 
             Dim rows = cmd.ExecuteNonQuery()
 
@@ -1187,16 +1181,9 @@ Public Class サーバー管理_メンテナンスデータ処理
             tran = accn.BeginTransaction()
             cmd.Transaction = tran
 
-            Dim strArray As System.Data.SqlClient.SqlConnectionStringBuilder = DB.GetConnectionStringSql(-1)
-
             cmd.CommandTimeout = 120
 
-            cmd.CommandText = "INSERT INTO [odbc;" & _
-                                 "Driver=sql server;" & _
-                                 "server=" & strArray.DataSource & ";" & _
-                                 "database=" & strArray.InitialCatalog & ";" & _
-                                 "uid=" & strArray.UserID & ";" & _
-                                 "pwd=" & strArray.Password & ";].[" & wMDBtb & "] SELECT * FROM" & " [" & accn.DataSource & "].[" & wMDBtb & "_OLD]"
+            cmd.CommandText = "INSERT INTO" & DB.ConcatDatabaseName(wMDBtb) & " SELECT * FROM" & " [" & accn.DataSource & "].[" & wMDBtb & "_OLD]"
 
             Dim rows = cmd.ExecuteNonQuery()
 

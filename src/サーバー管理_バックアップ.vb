@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Copies the database into the backup folder (汎用マスタ BUP00) as &lt;name&gt;_yyyyMMddHHmmss.mdb, or as a .zip of the
-''' same name holding &lt;name&gt;_yyyyMMddHHmmss.MDB, the entry サーバー管理_リストア looks for. A start with BACKUP_MDB or
-''' BACKUP_ZIP (Login.New, AppGlobal.AutoExecInfo) runs it at once in that mode, without the question.
+''' same name holding &lt;name&gt;_yyyyMMddHHmmss.MDB, the entry サーバー管理_リストア looks for, under the password-zip
+''' password (汎用マスタ WKU00/17) when one is stored. A start with BACKUP_MDB or BACKUP_ZIP (Login.New,
+''' AppGlobal.AutoExecInfo) runs it at once in that mode, without the question.
 ''' </summary>
 Public Class サーバー管理_バックアップ
     Private mobj共通 As バックアップリストア共通 = Nothing
@@ -126,7 +127,7 @@ Public Class サーバー管理_バックアップ
             If blnOK AndAlso optZip.Checked Then
                 stp処理 = "ＺＩＰ圧縮"
                 状態表示(stp処理)
-                stcエラー = mobj共通.Zip圧縮(strバックアップ, New String() {str一時MDB}, New String() {strファイル名 & ".MDB"})
+                stcエラー = mobj共通.Zip圧縮(strバックアップ, New String() {str一時MDB}, New String() {strファイル名 & ".MDB"}, mobj共通.Zipパスワード取得())
                 If stcエラー.Isエラー Then
                     ShowErrorBox(AppGlobal.User, stcエラー.strメッセージ, stcエラー.objException)
                     blnOK = False

@@ -47,11 +47,13 @@ Public Class マスタ登録_管轄区選挙区設定
                 Next
                 If ret = False Then Exit For
 
-                ' An unset kind is the "(共通)" entry, Integer.MinValue, which is ElectionKind.NONE.
-                Dim kind As ElectionKind = ElectionKind.NONE
-                If dr.Cells("ColKind").Value IsNot Nothing Then
-                    kind = CType(CInt(dr.Cells("ColKind").Value), ElectionKind)
-                End If
+                ' An unset kind is the "(共通)" entry, Integer.MinValue, which is ElectionKind.NONE. Mono
+                ' keeps the shown text in the cell, so the entry showing it gives the code back.
+                Dim objKind As Object = dr.Cells("ColKind").Value
+                For Each itmKind As CodeItemInteger In Me.MstElectionKind
+                    If itmKind.Text.Equals(Me.GetString(objKind)) Then objKind = itmKind.Code
+                Next
+                Dim kind As ElectionKind = CType(Me.GetInteger(objKind), ElectionKind)
 
                 'データを設定する
                 data = New ArrayList(Me.IndexConstituencyLength + (Me.DataCounting.Count * 2))
@@ -102,6 +104,9 @@ Public Class マスタ登録_管轄区選挙区設定
             .ValueMember = "Code"
             .ValueType = GetType(Integer)
         End With
+        ' Mono hands the column's list only to rows made after it is set, so the new-row line is remade.
+        Me.DgvConstituency.AllowUserToAddRows = False
+        Me.DgvConstituency.AllowUserToAddRows = True
 
         Dim idx As Integer
         '行列を生成する(開票区選択列)

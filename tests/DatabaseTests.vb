@@ -33,4 +33,71 @@ Public Class DatabaseTests
             Next
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LoginRefusesAnUnknownIdAndAdmitsAnAddedUserAtItsGroupLevel()
+        Using tdb As New TestDatabase()
+            Dim ex As Exception = Record.Exception(Sub() AppGlobal.User.Login("999", "", AppGlobal.DB, True))
+            Assert.Equal("指定されたユーザーIDは登録されていません。", ex.Message)
+            Dim names As String() = AppGlobal.User.getGroupTableControlFieldNames()
+            AppGlobal.DB.OpenConnection()
+            Dim cmds() As Common.DbCommand = AppGlobal.DB.GetDataCommand()
+            AppGlobal.DB.ExecuteCommandSql(cmds, "INSERT INTO グループ情報 (グループ,レベル,[" & String.Join("],[", names) & "]) VALUES ('UKE',0" & String.Concat(names.Select(Function(n) ",1")) & ")")
+            AppGlobal.DB.ExecuteCommandSql(cmds, "INSERT INTO ユーザー情報 (ID,パスワード,グループ) VALUES ('101','pw','UKE')")
+            AppGlobal.DB.CloseConnection()
+            AppGlobal.User.Login("101", "pw", AppGlobal.DB, True)
+            Assert.Equal(UserAccount.LEVEL_GUESTUSER, AppGlobal.User.Level)
+            Assert.False(AppGlobal.User.IsMaster())
+        End Using
+    End Sub
+
+    ''' <summary>Jet has no ALTER VIEW: ChangeoverData still commits the moved masters, then reports the failure.</summary>
+    <Fact>
+    Public Sub ChangeoverMovesTheOldPollsMasterThoughJetRefusesAlterView()
+        Using tdb As New TestDatabase()
+            AppGlobal.DB.OpenConnection()
+            AppGlobal.DB.ExecuteCommandSql(AppGlobal.DB.GetDataCommand(), "INSERT INTO TORMEDEX (c_id,c_key,c_data) VALUES ('02','01','第一投票区')")
+            AppGlobal.DB.CloseConnection()
+            Dim ex As Exception = Record.Exception(Sub() Constituency.ChangeoverData(AppGlobal.DB, AppGlobal.User))
+            Assert.StartsWith("ALTER VIEW", DirectCast(ex, MessageDialogErrorException).SqlString)
+            Assert.Equal("第一投票区", tdb.Query("SELECT 投票区名 FROM 投票区情報 WHERE 投票区コード='01'").Rows(0)(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnreachableMainReportsServerNotFoundAndTheSubServerIsUsedOnce()
+        Using tdb As New TestDatabase()
+            Dim subPath As String = tdb.MakeDatabase("sub.mdb")
+            AppGlobal.DB.SaveConnectionStringMdb(0, "\\mainsrv\share\main.mdb", "")
+            AppGlobal.DB.SaveSettingSubServerDbKind(DatabaseKind.MdbJet)
+            AppGlobal.DB.SaveConnectionStringMdb(DatabaseKind.MdbJet, subPath, "")
+            AppGlobal.DB.SaveSettingUseSubServer(True)
+            AppGlobal.DB.CreatConnection(0)
+            Dim ex As Exception = Record.Exception(Sub() AppGlobal.DB.GetDataTable("SELECT TOP 1 * FROM TORMEDEX;"))
+            Assert.Contains("サーバーが見つからないかアクセスできません。", ex.Message)
+            Assert.True(AppGlobal.DB.CanChangeToSubServer)
+            AppGlobal.DB.CreatConnection(1)
+            AppGlobal.DB.SaveSettingUseSubServer(False)
+            Assert.Equal(subPath, AppGlobal.DB.GetConnectionStringMdb(0, False).DataSource)
+            Assert.Equal(1, AppGlobal.DB.GetDataTable("SELECT TOP 1 * FROM TORMEDEX").Rows.Count)
+        End Using
+    End Sub
+
+    ''' <summary>The second file of MdbJetDouble opens with the first one's password: the dialog closes from Shown.</summary>
+    <Fact>
+    Public Sub PasswordZipIsUnlockedWithAPresetPassword()
+        Using tdb As New TestDatabase()
+            Dim zipPath As String = Path.ChangeExtension(tdb.Paths(0), "zip")
+            Using z As New Ionic.Zip.ZipFile()
+                z.Password = "secret"
+                z.AddFile(tdb.Paths(0), "")
+                z.Save(zipPath)
+            End Using
+            File.Delete(tdb.Paths(0))
+            Using frm As New パスワード確認() With {.pZipPath = zipPath, .pMDBPath = tdb.Paths(0), .pPWD = "secret"}
+                Assert.Equal(DialogResult.Yes, frm.ShowDialog())
+            End Using
+            Assert.NotEmpty(tdb.Query("SELECT * FROM TORMEDEX").Rows)
+        End Using
+    End Sub
 End Class

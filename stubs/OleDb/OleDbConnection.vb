@@ -235,6 +235,8 @@ Namespace Global.System.Data.OleDb
         ' Another .mdb named in the SQL ([path].[table]) is attached under a name of its own.
         Friend Function Attach(path As String) As String
             Dim name As String = Nothing
+            ' The connection's own file is its main schema: attached a second time, the two would lock each other.
+            If String.Equals(IO.Path.GetFullPath(path), IO.Path.GetFullPath(JetSql.FilePath(DataSource))) Then Return "main"
             If Not mAttached.TryGetValue(path, name) Then
                 If Not IO.File.Exists(path) Then Throw JetSql.Failure("ファイル '" & path & "' が見つかりません。", -1811, "3024")
                 name = "jet" & (mAttached.Count + 1)

@@ -1,0 +1,163 @@
+''' <summary>データ管理 → 4.サーバー管理: backup, restore, initialisation and the postal-code master replacement.</summary>
+<Collection("Database")>
+Public Class ServerAdminTests
+
+    ''' <summary>
+    ''' Answers the program's modal message boxes with はい/OK while a handler runs and records the error boxes;
+    ''' OnForm gets each other open form once (the admin re-check).
+    ''' </summary>
+    Private Class Answerer
+        Implements IDisposable
+        Public ReadOnly Errors As New List(Of String)
+        Public OnForm As Action(Of Windows.Forms.Form)
+        Private WithEvents mTimer As New Windows.Forms.Timer With {.Interval = 50, .Enabled = True}
+        Private ReadOnly mSeen As New HashSet(Of Windows.Forms.Form)
+
+        Private Sub Tick(sender As Object, e As EventArgs) Handles mTimer.Tick
+            For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                If f.IsDisposed OrElse Not f.Visible Then Continue For
+                If TypeOf f Is MessageDialog Then
+                    If TypeOf f Is MessageDialogError Then Errors.Add(CType(f, MessageDialog).MessageText)
+                    Member(f, "actionButtonClick", {Member(f, "ButtonOK", Nothing)})
+                ElseIf OnForm IsNot Nothing AndAlso mSeen.Add(f) Then
+                    ' Posted, so that the boxes it opens are answered by later ticks (a tick does not run inside another).
+                    f.BeginInvoke(Sub() OnForm(f))
+                End If
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mTimer.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>Calls a method (handlers with sender and e) or reads a field, private ones of base classes too.</summary>
+    Private Shared Function Member(ByVal obj As Object, ByVal name As String, ByVal args() As Object) As Object
+        Dim t As Type = obj.GetType()
+        Do
+            Dim found() As Reflection.MemberInfo = t.GetMember(name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or
+                                                                 Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+            If found.Length > 0 Then
+                If TypeOf found(0) Is Reflection.FieldInfo Then Return CType(found(0), Reflection.FieldInfo).GetValue(obj)
+                Return CType(found(0), Reflection.MethodInfo).Invoke(obj, If(args, {Nothing, EventArgs.Empty}))
+            End If
+            t = t.BaseType
+        Loop
+    End Function
+
+    Private Shared Function Sql(ByVal file As String, ByVal text As String) As Object
+        Using conn As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & file), cmd As Mono.Data.Sqlite.SqliteCommand = conn.CreateCommand()
+            conn.Open()
+            cmd.CommandText = text
+            Return If(text.StartsWith("SELECT"), cmd.ExecuteScalar(), cmd.ExecuteNonQuery())
+        End Using
+    End Function
+
+    ''' <summary>An election and the backup folder and zip password in 汎用マスタ; then a start with BACKUP_ZIP.</summary>
+    Private Shared Function BackupZip(ByVal tdb As TestDatabase) As String
+        Dim folder As String = Path.Combine(tdb.Folder, "bk")
+        Directory.CreateDirectory(folder)
+        Sql(tdb.Paths(0), "INSERT INTO 汎用マスタ (ID,CodeI,DataS) VALUES ('BUP00',0,'" & folder & "'),('WKU00',17,'pw6');" &
+                          "INSERT INTO 選挙情報 (ID,選挙名称) VALUES (1,'参議院議員選挙')")
+        AppGlobal.AutoExecInfo.AddRange({FormIndex.管理_バックアップ.ToString("d"), "ZIP"})
+        Using ans As New Answerer(), frm As New サーバー管理_バックアップ()
+            frm.Show()
+            Windows.Forms.Application.DoEvents()
+        End Using
+        Return Directory.GetFiles(folder, "*.zip").Single()
+    End Function
+
+    <Fact>
+    Public Sub BackupZipSwitchMakesAPasswordZipWithoutAClick()
+        Using tdb As New TestDatabase()
+            Dim zip As String = BackupZip(tdb)
+            Assert.Empty(AppGlobal.AutoExecInfo)
+            Using z As Ionic.Zip.ZipFile = Ionic.Zip.ZipFile.Read(zip)
+                Dim entry As Ionic.Zip.ZipEntry = z.Entries.Single()
+                Assert.True(entry.UsesEncryption)
+                entry.ExtractWithPassword(tdb.Folder, "pw6")
+                Assert.Equal(1L, Sql(Path.Combine(tdb.Folder, entry.FileName), "SELECT COUNT(*) FROM 選挙情報"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RestoreOfTheZipBringsBackTheRowsOfTheBackup()
+        Using tdb As New TestDatabase()
+            Dim zip As String = BackupZip(tdb)
+            Sql(tdb.Paths(0), "DELETE FROM 選挙情報; INSERT INTO 選挙情報 (ID,選挙名称) VALUES (2,'変更後')")
+            ' What リストア's 実行 does for a .zip on a Jet database: extract BackupWk.mdb with the password, copy it over.
+            Dim common As New バックアップリストア共通()
+            Dim args() As Object = {zip, Path.GetFileNameWithoutExtension(zip) & ".MDB", False, tdb.Folder, "BackupWk.mdb",
+                                    Member(common, "Zipパスワード取得", {})}
+            Member(common, "Zip解凍", args)
+            Assert.True(CBool(args(2)))
+            File.Copy(Path.Combine(tdb.Folder, "BackupWk.mdb"), CStr(Member(common, "サーバー接続文字列", Nothing)), True)
+            Assert.Equal("参議院議員選挙", tdb.Query("SELECT 選挙名称 FROM 選挙情報").Rows.Cast(Of DataRow).Single()(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ZipWithAnotherPasswordIsRefused()
+        Using tdb As New TestDatabase()
+            Dim zip As String = BackupZip(tdb)
+            Sql(tdb.Paths(0), "UPDATE 汎用マスタ SET DataS='other' WHERE ID='WKU00'")
+            Dim common As New バックアップリストア共通()
+            Dim args() As Object = {zip, Path.GetFileNameWithoutExtension(zip) & ".MDB", False, tdb.Folder, "BackupWk.mdb",
+                                    Member(common, "Zipパスワード取得", {})}
+            Assert.True(CBool(Member(Member(common, "Zip解凍", args), "Isエラー", Nothing)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InitialisationRunsOnlyPastTheAdminRecheck()
+        Using tdb As New TestDatabase(), ans As New Answerer()
+            Sql(tdb.Paths(0), "INSERT INTO 選挙情報 (ID) VALUES (1); INSERT INTO 汎用マスタ (ID,CodeI) VALUES ('EXD00',1),('BUP00',0);" &
+                              "INSERT INTO 選挙人台帳 (個人番号,名簿区分,執行日) VALUES (1001,'1','2025-07-20 00:00:00')")
+            AppGlobal.LoginRef = New Login()
+            Dim attempt As Integer = 0
+            ans.OnForm = Sub(f As Windows.Forms.Form)
+                             If Not TypeOf f Is サーバー管理_パスワード確認 Then Return
+                             f.Controls.Find("TxtLoginID", True)(0).Text = "634"
+                             f.Controls.Find("TxtPassword", True)(0).Text = If(attempt = 0, "wrong", "")
+                             attempt += 1
+                             Member(f, "BtnSet_Click", Nothing)
+                             If attempt = 1 Then Member(f, "BtnCancel_Click", Nothing)
+                         End Sub
+            Using frm As New サーバー管理_初期化()
+                frm.Show()
+                Member(frm, "cmd実行_Click", Nothing)
+                Assert.Equal(1L, Sql(tdb.Paths(0), "SELECT COUNT(*) FROM 選挙人台帳"))
+                Member(frm, "cmd実行_Click", Nothing)
+            End Using
+            Assert.Equal(2, attempt)
+            Assert.Equal(0L, Sql(tdb.Paths(0), "SELECT COUNT(*) FROM 選挙人台帳") + Sql(tdb.Paths(0), "SELECT COUNT(*) FROM 選挙情報"))
+            Assert.Equal("BUP00", Sql(tdb.Paths(0), "SELECT group_concat(ID) FROM 汎用マスタ WHERE ID IN ('EXD00','BUP00')"))
+            Assert.Empty(ans.Errors)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PostalMastersAreReplacedFromAMaintenanceMdbAndRestored()
+        Using tdb As New TestDatabase(), ans As New Answerer()
+            Dim maint As String = tdb.MakeDatabase("maint.mdb")
+            Sql(maint, "INSERT INTO KEN_add (ID,f1,f3,f8) VALUES (1,13101,'1000001','千代田区'),(2,13102,'1030001','中央区');" &
+                       "INSERT INTO KEN_add2 (h1,h2) VALUES ('131016','千代田区')")
+            Sql(tdb.Paths(0), "INSERT INTO KEN_add (ID,f1,f3,f8) VALUES (9,1101,'0600000','札幌市中央区');" &
+                              "INSERT INTO KEN_add2 (h1,h2) VALUES ('011002','札幌市')")
+            Using frm As New サーバー管理_メンテナンスデータ処理()
+                frm.Show()
+                frm.Controls.Find("txtファイル", True)(0).Text = maint
+                ' What 参照 leaves for 読込: the chosen file without ".mdb".
+                GetType(サーバー管理_メンテナンスデータ処理).GetField("mdbFileName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                    .SetValue(frm, maint.Substring(0, maint.Length - 4))
+                Member(frm, "cmd読込_Click", Nothing)
+                Member(frm, "cmd実行_Click", Nothing)
+                Assert.Equal("1,2|131016", Sql(tdb.Paths(0), "SELECT group_concat(ID) FROM KEN_add") & "|" & Sql(tdb.Paths(0), "SELECT group_concat(h1) FROM KEN_add2"))
+                Member(frm, "cmd復元_Click", Nothing)
+                Assert.Equal("9,1101|011002", Sql(tdb.Paths(0), "SELECT group_concat(ID || ',' || f1) FROM KEN_add") & "|" & Sql(tdb.Paths(0), "SELECT group_concat(h1) FROM KEN_add2"))
+            End Using
+            Assert.Empty(ans.Errors)
+        End Using
+    End Sub
+End Class
