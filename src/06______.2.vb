@@ -54,8 +54,8 @@ Partial Public Class _06_異動者一覧
                 " LEFT JOIN 異動事由コードマスタ AS j" &
                 " ON j.名簿区分 = i.名簿区分 AND j.異動事由種別 = i.異動事由種別 AND j.異動事由コード = i.異動事由コード)" &
                 " LEFT JOIN 投票区マスタ AS t ON t.c_key = s.投票区コード" &
-                " WHERE i.執行日 = " & addParameter(cmd, senkyo.ExecuteDay.Date) &
-                " AND i.名簿区分 = " & addParameter(cmd, CInt(senkyo.ListCode).ToString)
+                " WHERE i.執行日 = " & Database.AddParameter(cmd, senkyo.ExecuteDay.Date) &
+                " AND i.名簿区分 = " & Database.AddParameter(cmd, CInt(senkyo.ListCode).ToString)
 
             ' District: the polls handed over by the report menu, else the ward tab, else the code range.
             Dim 投票区() As String = Nothing
@@ -65,14 +65,14 @@ Partial Public Class _06_異動者一覧
                 投票区 = AreaTab.選挙区開票区Container.LoadTokSpanCodes().DefaultIfEmpty("").ToArray()
             End If
             If 投票区 IsNot Nothing Then
-                sql &= " AND s.投票区コード IN (" & String.Join(",", 投票区.Select(Function(c) addParameter(cmd, c))) & ")"
+                sql &= " AND s.投票区コード IN (" & String.Join(",", 投票区.Select(Function(c) Database.AddParameter(cmd, c))) & ")"
             Else
-                If _i_tok_0.Text.Trim <> "" Then sql &= " AND s.投票区コード >= " & addParameter(cmd, _i_tok_0.Text.Trim)
-                If _i_tok_1.Text.Trim <> "" Then sql &= " AND s.投票区コード <= " & addParameter(cmd, _i_tok_1.Text.Trim)
+                If _i_tok_0.Text.Trim <> "" Then sql &= " AND s.投票区コード >= " & Database.AddParameter(cmd, _i_tok_0.Text.Trim)
+                If _i_tok_1.Text.Trim <> "" Then sql &= " AND s.投票区コード <= " & Database.AddParameter(cmd, _i_tok_1.Text.Trim)
             End If
             If p_mDate <> DateTime.MinValue Then
                 sql &= " AND EXISTS (SELECT 1 FROM 一括登録４抹情報 AS m WHERE m.個人番号 = s.個人番号 AND m.名簿区分 = s.名簿区分" &
-                       " AND m.執行日 = s.執行日 AND m.指定抹消対象日 = " & addParameter(cmd, CInt(AppGlobal.Format.ToGG(p_mDate, "yyyyMMdd"))) & ")"
+                       " AND m.執行日 = s.執行日 AND m.指定抹消対象日 = " & Database.AddParameter(cmd, CInt(AppGlobal.Format.ToGG(p_mDate, "yyyyMMdd"))) & ")"
             End If
             If chk_Yuko.Checked OrElse chk_Muko.Checked Then
                 sql &= " AND EXISTS (SELECT 1 FROM 署名簿情報 AS g WHERE g.個人番号 = s.個人番号 AND g.名簿区分 = s.名簿区分 AND g.執行日 = s.執行日" &
@@ -89,16 +89,16 @@ Partial Public Class _06_異動者一覧
                     Tuple.Create(_chkTaisho_2, 1, CInt(ChangeCodeKind01.誤載)), Tuple.Create(_chkTaisho_5, 1, CInt(ChangeCodeKind01.新住所地)),
                     Tuple.Create(_chkTaisho_8, 1, CInt(ChangeCodeKind01.四ヶ月抹消)), Tuple.Create(_chkTaisho_6, 1, CInt(ChangeCodeKind01.補正登録)),
                     Tuple.Create(_chkTaisho_ZaigaiIten, 1, CInt(ChangeCodeKind01.在外移転))}
-                If m.Item1.Checked Then w &= If(w = "", "(", " OR ") & "(" & a & "異動事由種別 = " & addParameter(cmd, m.Item2) & " AND " & a & "異動事由コード = " & addParameter(cmd, m.Item3) & ")"
+                If m.Item1.Checked Then w &= If(w = "", "(", " OR ") & "(" & a & "異動事由種別 = " & Database.AddParameter(cmd, m.Item2) & " AND " & a & "異動事由コード = " & Database.AddParameter(cmd, m.Item3) & ")"
             Next
             If w = "" OrElse Not (chk_jType_0.Checked OrElse chk_jType_1.Checked) Then Return New DataTable
             w &= ")"
             If _opt_day_0.Checked Then
-                w &= " AND " & a & "異動日 BETWEEN " & addParameter(cmd, CInt(AppGlobal.Format.ToGG(AppGlobal.Format.ParseDate(_i_day_0.Text), "yyyyMMdd"))) &
-                     " AND " & addParameter(cmd, CInt(AppGlobal.Format.ToGG(AppGlobal.Format.ParseDate(_i_day_1.Text), "yyyyMMdd")))
+                w &= " AND " & a & "異動日 BETWEEN " & Database.AddParameter(cmd, CInt(AppGlobal.Format.ToGG(AppGlobal.Format.ParseDate(_i_day_0.Text), "yyyyMMdd"))) &
+                     " AND " & Database.AddParameter(cmd, CInt(AppGlobal.Format.ToGG(AppGlobal.Format.ParseDate(_i_day_1.Text), "yyyyMMdd")))
             ElseIf _opt_day_1.Checked Then
-                w &= " AND " & a & "異動処理日 BETWEEN " & addParameter(cmd, AppGlobal.Format.ParseDate(_i_day_0.Text).Add(New TimeSpan(Val(_i_tim_2.Text), Val(_i_tim2_0.Text), 0))) &
-                     " AND " & addParameter(cmd, AppGlobal.Format.ParseDate(_i_day_1.Text).Add(New TimeSpan(Val(_i_tim_3.Text), Val(_i_tim2_1.Text), 59)))
+                w &= " AND " & a & "異動処理日 BETWEEN " & Database.AddParameter(cmd, AppGlobal.Format.ParseDate(_i_day_0.Text).Add(New TimeSpan(Val(_i_tim_2.Text), Val(_i_tim2_0.Text), 0))) &
+                     " AND " & Database.AddParameter(cmd, AppGlobal.Format.ParseDate(_i_day_1.Text).Add(New TimeSpan(Val(_i_tim_3.Text), Val(_i_tim2_1.Text), 59)))
             End If
             ' 修正区分: 選管 entries carry "1", 住基 (host import) entries "0" or nothing.
             If chk_jType_0.Checked <> chk_jType_1.Checked Then
@@ -141,15 +141,4 @@ Partial Public Class _06_異動者一覧
         Return XLSName
     End Function
 
-    ''' <summary>
-    ''' Adds a parameter in the order of the SQL text and returns its marker: Jet takes parameters
-    ''' by position as "?", SQL Server by name.
-    ''' </summary>
-    Private Shared Function addParameter(ByVal cmd As System.Data.Common.DbCommand, ByVal objValue As Object) As String
-        Dim param As System.Data.Common.DbParameter = cmd.CreateParameter()
-        param.ParameterName = "@p" & cmd.Parameters.Count
-        param.Value = objValue
-        cmd.Parameters.Add(param)
-        Return If(AppGlobal.DB.Kind = DatabaseKind.SqlServer, param.ParameterName, "?")
-    End Function
 End Class

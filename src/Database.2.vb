@@ -209,6 +209,14 @@ Partial Public Class Database
         param.Value = objValue
         cmd.Parameters.Add(param)
     End Sub
+
+    ''' <summary>Adds a positional parameter to the command and returns its marker for the SQL text:
+    ''' @pN on SQL Server, ? on Jet.</summary>
+    Public Shared Function AddParameter(ByVal cmd As Common.DbCommand, ByVal objValue As Object) As String
+        Dim strName As String = "@p" & cmd.Parameters.Count
+        addParameter(cmd, strName, objValue)
+        Return If(AppGlobal.DB.Kind = DatabaseKind.SqlServer, strName, "?")
+    End Function
 #End Region
 
 End Class

@@ -60,7 +60,7 @@ Public Module iClass
     Public Function ConvMado_Kai(ByVal str受付場所コード As String) As DataTable
         Using cmd As System.Data.Common.DbCommand = AppGlobal.DB.GetConnection().CreateCommand()
             cmd.CommandText = "SELECT k.開票区コード, k.開票区名 FROM 受付可能開票区情報 AS u INNER JOIN 開票区情報 AS k ON u.開票区コード = k.開票区コード" &
-                              " WHERE u.受付場所コード = " & addParameter(cmd, str受付場所コード) & " ORDER BY k.開票区コード;"
+                              " WHERE u.受付場所コード = " & Database.AddParameter(cmd, str受付場所コード) & " ORDER BY k.開票区コード;"
             Return AppGlobal.DB.GetDataTable(cmd)
         End Using
     End Function
@@ -71,22 +71,11 @@ Public Module iClass
     Public Function ConvKai_Tok(ByVal str開票区コード As String) As String
         If String.IsNullOrEmpty(str開票区コード) OrElse str開票区コード = "00" Then Return ""
         Using cmd As System.Data.Common.DbCommand = AppGlobal.DB.GetConnection().CreateCommand()
-            cmd.CommandText = "SELECT 投票区コード FROM 投票区情報 WHERE 開票区コード = " & addParameter(cmd, str開票区コード) & " ORDER BY 投票区コード;"
+            cmd.CommandText = "SELECT 投票区コード FROM 投票区情報 WHERE 開票区コード = " & Database.AddParameter(cmd, str開票区コード) & " ORDER BY 投票区コード;"
             Dim codes As String() = (From row As DataRow In AppGlobal.DB.GetDataTable(cmd).Rows Select "'" & Convert.ToString(row("投票区コード")).Replace("'", "''") & "'").ToArray()
             ' A district without polling districts matches nothing rather than everything.
             Return If(codes.Length > 0, String.Join(",", codes), "''")
         End Using
-    End Function
-
-    ''' <summary>
-    ''' パラメータを追加し、SQLに書く記号を返す(Jetは位置で"?"、SQL Serverは名前で)
-    ''' </summary>
-    Private Function addParameter(ByVal cmd As System.Data.Common.DbCommand, ByVal objValue As Object) As String
-        Dim param As System.Data.Common.DbParameter = cmd.CreateParameter()
-        param.ParameterName = "@p" & cmd.Parameters.Count
-        param.Value = objValue
-        cmd.Parameters.Add(param)
-        Return If(AppGlobal.DB.Kind = DatabaseKind.SqlServer, param.ParameterName, "?")
     End Function
 
 End Module

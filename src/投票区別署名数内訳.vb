@@ -36,8 +36,8 @@ Public Class 投票区別署名数内訳
             Dim sql As String = "SELECT d.投票区コード, t.投票区名, COUNT(*) AS 署名数, SUM(" & AppGlobal.DB.QueryCaseWhen("s.照合 = 0", "1", "1 = 1", "0") & ") AS 有効数" &
                 " FROM (署名簿情報 AS s INNER JOIN 選挙人台帳 AS d ON s.個人番号 = d.個人番号 AND s.名簿区分 = d.名簿区分 AND s.執行日 = d.執行日)" &
                 " LEFT JOIN 投票区情報 AS t ON d.投票区コード = t.投票区コード" &
-                " WHERE s.執行日 = " & addParameter(cmd, p_sDayVal.Date)
-            If p_Tok <> "" Then sql &= " AND d.投票区コード IN (" & String.Join(",", p_Tok.Split(","c).Select(Function(c) addParameter(cmd, c.Trim().Trim("'"c))).ToArray()) & ")"
+                " WHERE s.執行日 = " & Database.AddParameter(cmd, p_sDayVal.Date)
+            If p_Tok <> "" Then sql &= " AND d.投票区コード IN (" & String.Join(",", p_Tok.Split(","c).Select(Function(c) Database.AddParameter(cmd, c.Trim().Trim("'"c))).ToArray()) & ")"
             cmd.CommandText = sql & " GROUP BY d.投票区コード, t.投票区名 ORDER BY d.投票区コード;"
             Table = AppGlobal.DB.GetDataTable(cmd)
         End Using
@@ -84,17 +84,6 @@ Public Class 投票区別署名数内訳
             TBox.CloseBook(True)
         End Using
         Return XLSName
-    End Function
-
-    ''' <summary>
-    ''' パラメータを追加し、SQLに書く記号を返す(Jetは位置で"?"、SQL Serverは名前で)
-    ''' </summary>
-    Private Shared Function addParameter(ByVal cmd As System.Data.Common.DbCommand, ByVal objValue As Object) As String
-        Dim param As System.Data.Common.DbParameter = cmd.CreateParameter()
-        param.ParameterName = "@p" & cmd.Parameters.Count
-        param.Value = objValue
-        cmd.Parameters.Add(param)
-        Return If(AppGlobal.DB.Kind = DatabaseKind.SqlServer, param.ParameterName, "?")
     End Function
 
 End Class

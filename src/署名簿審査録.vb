@@ -35,8 +35,8 @@ Public Class 署名簿審査録
         Using cmd As System.Data.Common.DbCommand = AppGlobal.DB.GetConnection().CreateCommand()
             Dim sql As String = "SELECT s.照合, COUNT(*) AS 件数" &
                 " FROM 署名簿情報 AS s LEFT JOIN 選挙人台帳 AS d ON s.個人番号 = d.個人番号 AND s.名簿区分 = d.名簿区分 AND s.執行日 = d.執行日" &
-                " WHERE s.執行日 = " & addParameter(cmd, p_sDayVal.Date)
-            If p_Tok <> "" Then sql &= " AND d.投票区コード IN (" & String.Join(",", p_Tok.Split(","c).Select(Function(c) addParameter(cmd, c.Trim().Trim("'"c))).ToArray()) & ")"
+                " WHERE s.執行日 = " & Database.AddParameter(cmd, p_sDayVal.Date)
+            If p_Tok <> "" Then sql &= " AND d.投票区コード IN (" & String.Join(",", p_Tok.Split(","c).Select(Function(c) Database.AddParameter(cmd, c.Trim().Trim("'"c))).ToArray()) & ")"
             cmd.CommandText = sql & " GROUP BY s.照合;"
             Table = AppGlobal.DB.GetDataTable(cmd)
         End Using
@@ -78,17 +78,6 @@ Public Class 署名簿審査録
             TBox.CloseBook(True)
         End Using
         Return XLSName
-    End Function
-
-    ''' <summary>
-    ''' パラメータを追加し、SQLに書く記号を返す(Jetは位置で"?"、SQL Serverは名前で)
-    ''' </summary>
-    Private Shared Function addParameter(ByVal cmd As System.Data.Common.DbCommand, ByVal objValue As Object) As String
-        Dim param As System.Data.Common.DbParameter = cmd.CreateParameter()
-        param.ParameterName = "@p" & cmd.Parameters.Count
-        param.Value = objValue
-        cmd.Parameters.Add(param)
-        Return If(AppGlobal.DB.Kind = DatabaseKind.SqlServer, param.ParameterName, "?")
     End Function
 
 End Class
