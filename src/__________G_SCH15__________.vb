@@ -5,6 +5,9 @@ Public Class マスタ登録_多目的_G_SCH15ホスト変換選挙人属性
 
 #Region "ローカルメンバー変数の定義 --------------"
     Private mSourceInner() As CodeItemString
+    ' The master whose codes are mapped, and its name in messages; G_SCH04 maps 投票事由 instead.
+    Protected mSourceMaster As String = "選挙人属性マスタ"
+    Protected mSourceName As String = "選挙人属性"
 #End Region
 
 #Region "テーブルの編集処理の実装 SET/DISP/GET ----"
@@ -102,7 +105,7 @@ Public Class マスタ登録_多目的_G_SCH15ホスト変換選挙人属性
         Dim strSQL As String
         Dim tblResult As DataTable = Nothing
 
-        strSQL = "SELECT [c_key]AS[Code],[c_data]AS[Text] FROM 選挙人属性マスタ ORDER BY [c_key] ASC;"
+        strSQL = "SELECT [c_key]AS[Code],[c_data]AS[Text] FROM " & mSourceMaster & " ORDER BY [c_key] ASC;"
 
         Try
             Dim strKey As String
@@ -125,7 +128,7 @@ Public Class マスタ登録_多目的_G_SCH15ホスト変換選挙人属性
             End If
         Catch ex As Exception
             ' On failure the list is cleared so a partly filled array is never used.
-            ShowErrorBox(AppGlobal.User, "選挙人属性の取得中にエラーが発生しました。", ex, strSQL)
+            ShowErrorBox(AppGlobal.User, mSourceName & "の取得中にエラーが発生しました。", ex, strSQL)
             mSourceInner = Nothing
         Finally
             ' Runs on success or failure, since only the string values in mSourceInner are kept.
