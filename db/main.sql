@@ -266,6 +266,18 @@ INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '2', '191
 INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '3', '19261225', '昭和', 'S');
 INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('38', '4', '19890108', '平成', 'H');
 
+-- The municipality (SystemSetting reads the other settings only once both rows are there): c_id 17 the prefecture,
+-- c_id 18 the municipality, name in c_data and code in c_wk (2 digits; 6 digits, the first two the prefecture's).
+-- The office puts its own name and code here (README).
+INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('17', '1', '0', '○○県', '00');
+INSERT INTO TORMEDEX (c_id, c_key, c_skey, c_data, c_wk) VALUES ('18', '1', '0', '○○市', '000000');
+
+-- The check states of a signature: 0 valid, the invalid states that the reports count as 照合 = n (name the same
+-- codes in the 汎用マスタ SGJ00 reasons), and 未登録, which the signature screens select first.
+INSERT INTO 照合マスタ (ID, CodeI, CodeS) VALUES
+ ('SGN00', 0, '有効'), ('SGN00', 1, '名簿不登載'), ('SGN00', 2, '重複署名'), ('SGN00', 3, '自署でない'),
+ ('SGN00', 4, '記載不備'), ('SGN00', 99, '未登録');
+
 -- The host import items (ホスト連携情報 Z2: roll data, Z3: change data; c_skey 0 = ordinary rolls) as the import code
 -- reads them: c_key item code, c_data name, c_wk attribute (number = length, n number, z full-width, c<master> code,
 -- date/dateI, jiyu reason), c_swk reason kind (0 住基, 1 選管) or code length, c_ad display order, c_seki 1 = required.

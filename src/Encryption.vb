@@ -178,7 +178,7 @@ Public Class Encryption
             RtnVal = enmEndState.Completed
 
         Catch ex As Exception
-            If ex.Message = "パディングは無効なので、削除できません。" Then
+            If TypeOf ex Is CryptographicException Then
                 RtnVal = enmEndState.PasswordNotMatch
             Else
                 Throw

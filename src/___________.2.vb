@@ -328,7 +328,7 @@ Public Class サーバー管理_リストア
             strエラー = "リストアするファイルを指定してください。"
 
         Else
-            Dim pos As Integer = strPutPath.LastIndexOf("\")
+            Dim pos As Integer = strPutPath.LastIndexOfAny({"\"c, "/"c})
             If pos < 2 Then
                 strエラー = "リストアするファイルを指定してください。"
             Else

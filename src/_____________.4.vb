@@ -118,7 +118,7 @@ Partial Public Class 端末情報登録_サブ接続設定
             tSQLLoginID = TxtSqlUserID.Text.Trim
             If RdoSqlLoginServer.Checked Then
                 '----ログインIDを必須とする
-                If tSQLLoginID.Length < 1 Then
+                If tFlagUseSqlServer AndAlso tSQLLoginID.Length < 1 Then
                     tMsg = LblSqlUserID.Text & PREFIX_NO_VALUE
                     tFocusObject = TxtSqlUserID
                 End If

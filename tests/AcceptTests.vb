@@ -67,11 +67,9 @@ Public Class AcceptTests
     ''' </summary>
     Private Shared Function OpenScreen(ByVal tdb As TestDatabase, ByVal ans As Answerer, Optional ByVal extraSql As String = "") As 署名簿_検索登録
         Const D As String = "'2027-01-31 00:00:00'"
-        Exec(tdb, "INSERT INTO TORMEDEX(c_id,c_key,c_data,c_wk) VALUES('17','1','東京都','13'),('18','1','見本市','132000');" &
-             "INSERT INTO 汎用マスタ(ID,CodeI,DataI) VALUES('WKU00',0,5);" &
+        Exec(tdb, "INSERT INTO 汎用マスタ(ID,CodeI,DataI) VALUES('WKU00',0,5);" &
              "INSERT INTO 汎用マスタ(ID,CodeI,DataI,DataS) VALUES('BCD00',0,1,'000'),('BCD00',1,2,'0000'),('BCD00',2,3,'0000'),('BCD00',3,4,'0000');" &
              "INSERT INTO 選挙情報(ID,執行日,選挙種別,選挙名称) VALUES(1," & D & ",'1','解職請求署名');" &
-             "INSERT INTO 照合マスタ(ID,CodeI,CodeS) VALUES('SGN00',0,'有効'),('SGN00',1,'未登録'),('SGN00',2,'署名なし');" &
              "INSERT INTO 選挙人台帳(個人番号,名簿区分,執行日,投票区コード,簿冊番号,頁番号,行番号,性別,カナ氏名,漢字氏名,生年月日) VALUES" &
              "(1001,'5'," & D & ",'001',1,1,1,1,'ﾔﾏﾀﾞ ﾀﾛｳ','山田　太郎',19700401),(1002,'5'," & D & ",'001',1,1,2,2,'ﾔﾏﾀﾞ ﾊﾅｺ','山田　花子',19720815)," &
              "(1003,'5'," & D & ",'002',2,1,1,1,'ｽｽﾞｷ ｲﾁﾛｳ','鈴木　一郎',19850310);" & extraSql)
@@ -186,7 +184,8 @@ Public Class AcceptTests
             Member(frm, "OnFunction06Click")
         End Sub, "INSERT INTO 署名簿情報(個人番号,名簿区分,執行日,照合,受付場所,署名簿受付日) VALUES" &
             "(1001,'5','2027-01-31 00:00:00'" & today & ",(1002,'5','2027-01-31 00:00:00'" & today & ";")
-        Assert.Equal({"有効    2(    1,    1)", "未登録    0(    0,    0)", "署名なし    0(    0,    0)"}, cells.ToArray())
+        Assert.Equal({"有効    2(    1,    1)", "名簿不登載    0(    0,    0)"}, cells.Take(2).ToArray())
+        Assert.Equal("未登録    0(    0,    0)", cells.Last())
     End Sub
 
     ''' <summary>With UseBA7N set, Login's start-up check and the Ctrl+click test issue go to the stand-in DLL.</summary>

@@ -113,8 +113,6 @@ Public Class SystemDesignTests
     Public Sub AcceptSearchLimitIsCheckedSavedAndReloaded()
         Using tdb As New TestDatabase(), boxes As New Boxes()
             AppGlobal.User.Login("634", "", AppGlobal.DB, False)
-            ' Without the municipality rows SystemSetting stays uninitialised and ignores the rest.
-            Exec(tdb, "INSERT INTO TORMEDEX(c_id,c_key,c_skey,c_data,c_wk) VALUES('17','0','0','北海道','01'),('18','0','0','札幌市','011002')")
             AppGlobal.System.GetSetting(AppGlobal.DB)
             Using frm As 受付画面制御設定 = Open(Of 受付画面制御設定)()
                 Dim target As Object = CType(C(frm, "mTargets"), ArrayList).Cast(Of Object)().First(Function(x) x.ID = 101)
@@ -164,6 +162,9 @@ Public Class SystemDesignTests
             Press(frm, "CmdSave")
             Assert.Equal(CInt(SystemDataKind.農業委員会), CInt(tdb.Query("SELECT DataI FROM 汎用マスタ WHERE ID='WKU00' AND CodeI=0").Rows(0)(0)))
             Assert.Equal("農業委員会選挙", C(frm, "LblNow").Text)
+            Dim reloaded As New SystemSetting()
+            reloaded.GetSetting(AppGlobal.DB)
+            Assert.Equal(SystemDataKind.農業委員会, reloaded.SystemData)
         End Using
     End Sub
 
