@@ -222,9 +222,10 @@ Public Class FormatValue
 
     ''' <summary>
     ''' 和暦の文字列に変換します。g は元号（enmKind の表記）、y は元号の年。
-    ''' JapaneseCalendar の範囲外（明治より前）は西暦で返します。
+    ''' JapaneseCalendar の範囲外（明治より前）は西暦で返します。日付なし（Date.MinValue）は空文字。
     ''' </summary>
     Public Function ToJP(ByVal datValue As Date, Optional ByVal strFormat As String = FORMAT_JP, Optional ByVal enmKind As EraNameTextKind = EraNameTextKind.NORMAL) As String
+        If datValue = Nothing Then Return String.Empty
         Try
             Return toJPText(datValue, strFormat, enmKind)
         Catch ex As ArgumentOutOfRangeException

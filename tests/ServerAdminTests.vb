@@ -110,6 +110,29 @@ Public Class ServerAdminTests
     End Sub
 
     <Fact>
+    Public Sub RestoreCheckTakesTheSlashPathTheBrowseDialogReturns()
+        Using tdb As New TestDatabase(), frm As New サーバー管理_リストア()
+            frm.Show()
+            frm.Controls.Find("txtファイル", True)(0).Text = tdb.Folder & "/main.mdb"
+            Dim args() As Object = {"", "", ""}
+            Assert.Equal("", Member(frm, "バックアップ先チェック", args))
+            Assert.Equal({tdb.Folder & "/", "main", ".mdb"}, args)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TlcDecryptedWithAnotherPasswordIsPasswordNotMatch()
+        Using tdb As New TestDatabase()
+            Dim tlc As String = Path.ChangeExtension(tdb.Paths(0), Encryption.FILE_EXT), back As String = Path.Combine(tdb.Folder, "back.mdb")
+            Dim enc As New Encryption()
+            enc.EncryptFile2(tdb.Paths(0), tlc, "pw6")
+            Assert.Equal(Encryption.enmEndState.PasswordNotMatch, enc.DecryptFile2(tlc, back, "other"))
+            Assert.Equal(Encryption.enmEndState.Completed, enc.DecryptFile2(tlc, back, "pw6"))
+            Assert.Equal(File.ReadAllBytes(tdb.Paths(0)), File.ReadAllBytes(back))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InitialisationRunsOnlyPastTheAdminRecheck()
         Using tdb As New TestDatabase(), ans As New Answerer()
             Sql(tdb.Paths(0), "INSERT INTO 選挙情報 (ID) VALUES (1); INSERT INTO 汎用マスタ (ID,CodeI) VALUES ('EXD00',1),('BUP00',0);" &

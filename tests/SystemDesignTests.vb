@@ -110,6 +110,21 @@ Public Class SystemDesignTests
     End Sub
 
     <Fact>
+    Public Sub AccessSubServerIsSavedWithoutASqlLoginID()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            Using frm As 端末情報登録_サブ接続設定 = Open(Of 端末情報登録_サブ接続設定)()
+                C(frm, "ChkUseSubServer").Checked = True : C(frm, "RdoKindMdb").Checked = True
+                C(frm, "TxtMdbPath").Text = tdb.Paths(0)
+                C(frm, "RdoSqlLoginServer").Checked = True : C(frm, "TxtSqlUserID").Text = ""
+                Press(frm, "BtnUpdate")
+            End Using
+            AppGlobal.DB.SaveSettingUseSubServer(False)      ' the other tests run without a sub server
+            Assert.Equal({"設定を保存しました。"}, boxes.Texts)
+            Assert.Equal(DatabaseKind.MdbJet, AppGlobal.DB.GetSettingSubServerDbKind())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AcceptSearchLimitIsCheckedSavedAndReloaded()
         Using tdb As New TestDatabase(), boxes As New Boxes()
             AppGlobal.User.Login("634", "", AppGlobal.DB, False)
@@ -126,6 +141,7 @@ Public Class SystemDesignTests
             Dim reloaded As New SystemSetting()
             reloaded.GetSetting(AppGlobal.DB)
             Assert.Equal(50, reloaded.AcceptSearchMax)
+            Assert.Equal(Date.MinValue, reloaded.AcceptTransDate)         ' the untouched, unset transfer date stays unset
         End Using
     End Sub
 
