@@ -1783,7 +1783,7 @@ Public Class 情報修正_一覧形式_一括登録Basis
     ''' strエラー内容, when there are none, when the earliest entry is later than the listed date, or
     ''' when a deletion entry with the current code already exists.
     ''' </summary>
-    Private Function 登録状況確認(ByVal obj処理対象 As 情報修正_一覧形式_一括登録Basis.st処理対象, _
+    Private Function 登録状況確認(ByRef obj処理対象 As 情報修正_一覧形式_一括登録Basis.st処理対象, _
                                   ByVal dbcCommand As DbCommand, _
                                   ByRef strSQL As String) As Boolean
 
@@ -2163,6 +2163,7 @@ Public Class 情報修正_一覧形式_一括登録Basis
         Dim cellCurrent As System.Windows.Forms.DataGridViewCell
 
         ' Toggles the tick column of the current row.
+        If dgv対象者.CurrentRow Is Nothing Then Exit Sub
         cellCurrent = dgv対象者.CurrentRow.Cells(0)
 
         cellCurrent.Value = Not CBool(cellCurrent.Value)
