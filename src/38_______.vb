@@ -162,7 +162,7 @@ Public Class _38_入場券再発行
                 SenCnt = SenCnt + 1
             End If
         Next
-        mSenCNT = SenkyoInf.GetUpperBound(0)
+        mSenCNT = SenCnt - 1
 
         Dim dtbFukaSnk As DataTable = Nothing
         Try
@@ -585,7 +585,7 @@ Public Class _38_入場券再発行
             For id_n = 1 To mSenCNT + 1
                 If TempCollumns.Contains("TP_s_sen_se" & id_n) = False Then
                     ShowInformationBox(Me, "登録されている選挙数が帳票に表示できる最大数を超えています")
-                    mSenCNT = id_n - 1
+                    mSenCNT = id_n - 2
                     Exit For
                 End If
             Next
@@ -967,6 +967,9 @@ Airi:
                     ShowErrorBox(AppGlobal.User, "印刷用MDBファイル操作時にエラーが発生しました。", ex)
                     dtbSenkyoInf.Dispose()
                     dtbTohyo.Dispose()
+                    If mDatabase IsNot Nothing AndAlso mDatabase.mConnection IsNot Nothing Then
+                        mDatabase.mConnection.Close()
+                    End If
                 Case 3, 4
 
                     ShowErrorBox(AppGlobal.User, "印刷情報書込み時にエラーが発生しました。", ex)
@@ -1146,7 +1149,7 @@ Airi:
 
                             text = Nothing
                             retText = String.Empty
-                            Exit For
+                            Return retText
 
                         Else
                             retText &= text
