@@ -1085,7 +1085,7 @@ Error_End:
     End Sub
     ''' <summary>
     ''' Rebuilds the removal reasons for the chosen roll kind and keeps master order. Ordinary roll
-    ''' ("0") takes 31, 32, 33 and 21. Referendum roll ("9") takes 31, 33 and 21.
+    ''' ("0") takes 31, 32, 33 and 21. Referendum roll ("9") takes 31, 32, 33 and 21.
     ''' </summary>
     Private Sub 抹消異動事由情報設定(ByVal str名簿区分 As String)
         Dim intIDX As Integer
@@ -1115,7 +1115,8 @@ Error_End:
                         Select Case Me.mobj異動事由マスタ(intIDX).異動事由コード
                             Case mstr異動事由コード_誤載 _
                               , Is = mstr異動事由コード_４ヶ月抹消 _
-                              , mstr異動事由コード_４条
+                              , mstr異動事由コード_４条 _
+                              , mstr異動事由コード_他市登録
 
                                 bln対象 = True
                         End Select
