@@ -298,7 +298,7 @@ Partial Public Class _39_二重登録通知書
         j_bar.Value = 90
         '更新
         Dim oleCB As OleDb.OleDbCommandBuilder
-        Dim iUpdate As Short
+        Dim iUpdate As Integer
         oleCB = New OleDb.OleDbCommandBuilder(mAdapter)
         iUpdate = 0
         ' Only the rows added in the loop are inserted. The count returned here, not the number of
@@ -482,7 +482,7 @@ Partial Public Class _39_二重登録通知書
         mDataRow = mDataTable.NewRow()
         ' One row per run under key "01" holds the values shared by all printed records.
         mDataRow.Item("lp_key") = mstrKey_通知
-        mDataRow.Item("lp_wk1") = ""
+        mDataRow.Item("lp_wk1") = DspWhere & TempWhere
         mDataRow.Item("lp_wk4") = strTemp
 
         '手交方法を追加 H13/05/11
@@ -534,6 +534,9 @@ Err_Renamed:
         Select Case errorNo
             Case 1
                 ShowErrorBox(AppGlobal.User, "印刷用MDB操作中にエラーが発生しました。")
+                If mDatabase IsNot Nothing AndAlso mDatabase.mConnection IsNot Nothing Then
+                    mDatabase.mConnection.Close()
+                End If
             Case 2
                 ' The failing SQL text is included in the message when one has been built.
                 If MySql <> "" Then
@@ -541,8 +544,6 @@ Err_Renamed:
                 Else
                     ShowErrorBox(AppGlobal.User, "印刷データ取得中にエラーが発生しました。")
                 End If
-                ' Case 1 does not close the connection, because the failure may come before it was
-                ' opened.
                 mDatabase.mConnection.Close()
             Case 3
                 ShowErrorBox(AppGlobal.User, "印刷データ書込み中にエラーが発生しました。")
