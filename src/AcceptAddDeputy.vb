@@ -108,7 +108,9 @@ Public Class AcceptAddDeputy
         If Me.mOwner IsNot Nothing Then
 
             ' 代理事由の入力を確認する
-            strCode = CType(Me.CmbDeputy.SelectedItem, CodeItemString).Code
+            If Me.CmbDeputy.SelectedItem IsNot Nothing Then
+                strCode = CType(Me.CmbDeputy.SelectedItem, CodeItemString).Code
+            End If
             ' A list entry whose Code is Nothing counts as no reason chosen.
             If strCode Is Nothing Then
                 Me.ShowInformationBox(Me, "代理事由を選択してください。")
@@ -190,7 +192,7 @@ Public Class AcceptAddDeputy
 
         ' 代理人補助者２の利用有無をチェックする
         ' - 代理人補助者２は、聴覚障がい者の場合のみ利用する
-        Me.mNeedsDeputy2 = Not (Me.mElectorAttribute = "4" And Me.mOwner.Index = 420)
+        Me.mNeedsDeputy2 = Not (Me.mElectorAttribute = "4" AndAlso Me.mOwner IsNot Nothing AndAlso Me.mOwner.Index = 420)
 
         Call Me.InitializeErrorBox(frmOwner, AppGlobal.System)
 
