@@ -142,7 +142,7 @@ Public Class AcceptAddListDeputy : Inherits FormBasis
         End If
 
         '必要であれば画面の制限作る
-        mNeedsDeputy2 = Not (datVoter("選挙人属性").ToString = "4" And Me.mOwner.Index = 420)
+        mNeedsDeputy2 = Not (datVoter("選挙人属性").ToString = "4" AndAlso Me.mOwner IsNot Nothing AndAlso Me.mOwner.Index = 420)
         If mNeedsDeputy2 = False Then
             '非表示にできればよいがいろいろ問題があるので・・・
             With Me.DgvDeputy
@@ -270,7 +270,7 @@ Public Class AcceptAddListDeputy : Inherits FormBasis
         ' The master ID and place code chosen here scope both the helper list query and the INSERT
         ' in RegisterDeputyMaster. Newly registered names therefore show up when the list is
         ' reloaded.
-        Select Case mOwner.Index
+        Select Case If(mOwner IsNot Nothing, mOwner.Index, -1)
             Case 200, 201, 202, 203
                 mDeputyMasterID = "PVH22"
                 mVotingPlaceCode = AppGlobal.Terminal.PollsCode
@@ -399,6 +399,7 @@ Public Class AcceptAddListDeputy : Inherits FormBasis
                 '変更されていない場合は何もしない
                 wMsg = "代理補助者１" & CType(IIf(mNeedsDeputy2, "、 代理補助者２", ""), String).ToString & "、代理事由のどれも変更されておりません。"
             Else
+                Dim lstEdit As New List(Of stMyVoteInfo)(Me.mDeputyList)
                 For Each row As DataGridViewRow In DgvDeputy.Rows
                     If row.Cells(0).Value Is Nothing Then
                         Continue For
@@ -434,14 +435,20 @@ Public Class AcceptAddListDeputy : Inherits FormBasis
                     ' Filler rows are skipped above, which leaves only the data rows. Those were
                     ' added first and in the same order as mDeputyList, so the row index is also
                     ' the list index.
-                    Dim objDeputy As stMyVoteInfo = Me.mDeputyList.Item(row.Index)
+                    Dim objDeputy As stMyVoteInfo = lstEdit.Item(row.Index)
                     objDeputy.Deputy1Name = wDeputy1Name
                     objDeputy.Deputy2Name = wDeputy2Name
                     objDeputy.DeputyReason = wDeputyReason
                     ' stMyVoteInfo is a structure, so the edited copy must be stored back.
-                    ' mDeputyList is the caller's List object, so the caller sees the change.
-                    mDeputyList.Item(row.Index) = objDeputy
+                    ' The edits are held in a copy and stored into mDeputyList, the caller's
+                    ' List object, only after every row passes.
+                    lstEdit.Item(row.Index) = objDeputy
                 Next
+                If wMsg.Length = 0 Then
+                    For i As Integer = 0 To lstEdit.Count - 1
+                        mDeputyList.Item(i) = lstEdit.Item(i)
+                    Next i
+                End If
             End If
         End If
 
