@@ -202,7 +202,7 @@ Public Class AcceptCalendar
         End If
         objFormBasisForm = Nothing
         If (frmOwner IsNot Nothing) Then
-            If (TypeOf frmOwner Is 帳票_期日前_Basis) Then
+            If (TypeOf frmOwner Is 帳票_Basis) Then
                 objFormBasisForm = DirectCast(frmOwner, 帳票_Basis)
             End If
         End If
