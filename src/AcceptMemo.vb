@@ -448,6 +448,10 @@ Public Class AcceptMemo
                 mVoter("メモ") = strMemo
 
             Catch ex As Exception
+
+                Me.ShowErrorBox(AppGlobal.User, "情報の表示中にエラーが発生しました。", ex)
+                blnUpdateSuccess = False
+
             End Try
         End If
 
