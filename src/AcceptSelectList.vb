@@ -136,10 +136,10 @@ Public Class AcceptSelectList
             Me.mOwner.VoterDataRow = Nothing
             If (
                 (Me.DgvVoter.SelectedRows.Count = 1) AndAlso
-                (Me.DgvVoter.CurrentRow.Tag IsNot Nothing) AndAlso
-                (TypeOf Me.DgvVoter.CurrentRow.Tag Is DataRow)
+                (Me.DgvVoter.SelectedRows(0).Tag IsNot Nothing) AndAlso
+                (TypeOf Me.DgvVoter.SelectedRows(0).Tag Is DataRow)
             ) Then
-                Me.mOwner.VoterDataRow = DirectCast(Me.DgvVoter.CurrentRow.Tag, DataRow)
+                Me.mOwner.VoterDataRow = DirectCast(Me.DgvVoter.SelectedRows(0).Tag, DataRow)
             End If
         End If
         '***** 閉じる
