@@ -94,6 +94,7 @@ Public MustInherit Class CDB
         抽出Scalar実行 = True
 
         Try
+            objDbCommand.CommandTimeout = intCommandTimeout
             'Scalar実行
             objValue = objDbCommand.ExecuteScalar()
 
