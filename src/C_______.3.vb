@@ -393,6 +393,7 @@ Public Class Cホスト転送管理
                     ' per distinct number.
                     ReDim Preserve obj転送設定(intレイアウトループ常態)
                     obj転送設定(intレイアウトループ常態).レイアウト番号 = strレイアウト番号ループ
+                    intID選挙 = -1
 
                     strレイアウト番号前回 = strレイアウト番号ループ
                 End If
@@ -686,7 +687,7 @@ Public Class Cホスト転送管理
         ' is the failing SQL.
         If exErr IsNot Nothing Then
             発生例外 = exErr
-            実行SQL = objCommand1.CommandText
+            If objCommand1 IsNot Nothing Then 実行SQL = objCommand1.CommandText
             blnReturn = False
         End If
 
@@ -725,7 +726,7 @@ Public Class Cホスト転送管理
             Next
             objCommand = Nothing
         End If
-        objCommand1.Dispose()
+        If objCommand1 IsNot Nothing Then objCommand1.Dispose()
         objCommand1 = Nothing
 
 
