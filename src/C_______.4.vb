@@ -1202,6 +1202,7 @@ Public Class Cホスト連携管理
 
         ' Rows come back ordered by c_key descending. All sub-keys of one pattern are
         ' therefore adjacent, and a new entry starts whenever c_key changes.
+        mobjバッチパターン設定 = New stバッチパターン設定() {}
         fncRtn = ホスト連携情報データ検索(データID_バッチパターン, ary共通)
 
         If fncRtn = True Then
