@@ -385,9 +385,8 @@ Public Class Cテキスト固定長改行なし
 
         Try
             mEncoding = GetEncoding(enmEncoding)
-            ' This FileStream overload asks for read and write access, so a read-only file fails
-            ' to open.
-            mobjStream = New IO.FileStream(strFileName, IO.FileMode.Open)
+            ' The file is opened for reading only and may stay open in other processes.
+            mobjStream = New IO.FileStream(strFileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             ファイルサイズ = mobjStream.Length
             mobjReader = New IO.BinaryReader(mobjStream, GetEncoding(enmEncoding))
         Catch ex As Exception
@@ -488,7 +487,7 @@ Public Class Cテキスト固定長改行なしByte
 
         Try
             mEncoding = GetEncoding(enmEncoding)
-            mobjStream = New System.IO.FileStream(strFileName, IO.FileMode.Open)
+            mobjStream = New System.IO.FileStream(strFileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             ファイルサイズ = mobjStream.Length
             mobjReader = New System.IO.BinaryReader(mobjStream, mEncoding)
             ' 一行文字数 must be set before Open, since the row size is copied from it here.
@@ -569,10 +568,10 @@ Public Class Cテキスト固定長改行なしByte
                                     End If
                             End Select
                         End If
-                        ' The row kept here is the decoded, trimmed record, while the other
-                        ' readers keep the raw line.
+                        ' The row kept here is the decoded record, which GetData encodes again
+                        ' and cuts by bytes.
                         If Not blnEOF Then
-                            行別データ保存(mEncoding.GetString(byt１行データ).Trim)
+                            行別データ保存(mEncoding.GetString(byt１行データ))
                             DivideByte(byt１行データ, str項目別データ)
                         End If
                     End If
@@ -590,6 +589,11 @@ Public Class Cテキスト固定長改行なしByte
             Return blnReadRet
         End With
     End Function
+
+    Friend Overrides Sub GetData(ByVal int行Index As Integer, ByRef str項目別データ() As String)
+        Dim byt１行データ() As Byte = mEncoding.GetBytes(行別データ(int行Index))
+        Call DivideByte(byt１行データ, str項目別データ)
+    End Sub
 
     Friend Overrides Sub Close()
         If Not mobjReader Is Nothing Then
