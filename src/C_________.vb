@@ -352,8 +352,8 @@ Friend Class Cホスト項目設定管理
         Public bln結合後クリア済み As Boolean       '項目結合後のクリア済(True)
         Public int複数項目条件 As Integer            '複数項目の条件 16=16項目のデータが全てブランクの場合　0 15=15項目のデータが全てブランクの場合 
         ''' <summary>
-        ''' Positions hold start positions until 項目別設定情報作成 rewrites them to item indexes. Position 0
-        ''' means the item itself.
+        ''' Positions hold start positions until 項目別設定情報作成 rewrites them to item indexes plus one.
+        ''' Position 0 means the item itself.
         ''' </summary>
         Public 複数項目条件情報() As st複数項目条件
         Public str登録デフォルト値 As String        '該当値指定、typeが日付で「今」を設定した場合 ""+"*"
@@ -625,6 +625,7 @@ Friend Class Cホスト項目設定管理
                     ReDim Preserve Me.m項目別設定情報(intIndex)
                 End If
                 Me.mint項目長配列(intIndex) = Me.mint項目長配列(intIndex) + 1
+                Me.m桁別設定情報(i).項目Index = intIndex
             Else
                 ' In CSV every unconfigured column still gets its own empty item, so the item
                 ' index stays the column number minus one.
@@ -634,6 +635,7 @@ Friend Class Cホスト項目設定管理
                 ReDim Preserve Me.mstr項目属性配列(intIndex)
                 Me.mstr項目属性配列(intIndex) = ""
                 ReDim Preserve Me.m項目別設定情報(intIndex)
+                Me.m桁別設定情報(i).項目Index = intIndex
             End If
         Next
         For i = 0 To Me.m項目別設定情報.Length - 1
@@ -642,10 +644,11 @@ Friend Class Cホスト項目設定管理
                     If Me.m項目別設定情報(i).項目詳細(0).複数項目条件情報(k).int位置 <> 0 Then
                         Dim int As Integer = Me.m項目別設定情報(i).項目詳細(0).複数項目条件情報(k).int位置
                         ' Condition positions were written as start positions and are rewritten
-                        ' here to item indexes. This needs a second pass because 項目Index exists
+                        ' here to item indexes plus one, so 0 still means the item itself. This
+                        ' needs a second pass because 項目Index exists
                         ' only after the first loop has visited every position. The detail arrays
                         ' are reference types, so the rewrite is seen through m桁別設定情報 as well.
-                        Me.m項目別設定情報(i).項目詳細(0).複数項目条件情報(k).int位置 = Me.m桁別設定情報(int).項目Index
+                        Me.m項目別設定情報(i).項目詳細(0).複数項目条件情報(k).int位置 = Me.m桁別設定情報(int).項目Index + 1
                     End If
                 Next
             End If
@@ -835,7 +838,7 @@ Friend Class Cホスト項目設定管理
                                                 str項目別エラー(i) = Me.m項目別設定情報(i).strエラー
                                                 For j = 0 To Me.m項目別設定情報(i)(0).複数項目条件情報.Length - 1
                                                     If Me.m項目別設定情報(i)(0).複数項目条件情報(j).int位置 <> 0 Then
-                                                        str項目別エラー(Me.m項目別設定情報(i)(0).複数項目条件情報(j).int位置) = Me.m項目別設定情報(i).strエラー
+                                                        str項目別エラー(Me.m項目別設定情報(i)(0).複数項目条件情報(j).int位置 - 1) = Me.m項目別設定情報(i).strエラー
                                                     End If
                                                 Next
                                             End If
@@ -1015,14 +1018,14 @@ Friend Class Cホスト項目設定管理
         Dim blnend As Boolean = False
         Dim blnあり As Boolean = True
         ' Conditions are tried in order. Position 0 reads this item's own data; any other position
-        ' is an item index set in 項目別設定情報作成. The first condition whose read value equals the
+        ' is an item index plus one set in 項目別設定情報作成. The first condition whose read value equals the
         ' trimmed data supplies its registration value.
         For i As Integer = 0 To 項目詳細.複数項目条件情報.Length - 1
 
             If 項目詳細.複数項目条件情報(i).int位置 = 0 Then
                 str置換えデータ = str項目別データ(int項目Index).Trim
             Else
-                str置換えデータ = str項目別データ(項目詳細.複数項目条件情報(i).int位置).Trim
+                str置換えデータ = str項目別データ(項目詳細.複数項目条件情報(i).int位置 - 1).Trim
             End If
             If str置換えデータ <> "" Then
                 blnあり = False
@@ -1423,15 +1426,16 @@ Friend Class Cホスト項目設定管理
         str時刻データ2 = ""
         str時刻フォーマット = ""
         blnPARSE時刻 = False
+        Dim str形式桁 As String = str形式.Replace(":", "")
         With str時刻データ
-            ' With a colon in the format, the data must split into exactly three parts for
+            ' With a colon in the data, it must split into exactly three parts for
             ' "hh:mm:ss" or two for "hh:mm".
-            If str形式.IndexOf(":") > 0 Then
+            If .IndexOf(":") > 0 Then
                 Dim astr As String() = str時刻データ.Split(":")
-                Select Case str形式
-                    Case "hh:mm:ss"
+                Select Case str形式桁
+                    Case "hhmmss"
                         blnPARSE時刻 = (astr.Length = 3)
-                    Case "hh:mm"
+                    Case "hhmm"
                         blnPARSE時刻 = (astr.Length = 2)
                 End Select
                 If blnPARSE時刻 Then
@@ -1439,14 +1443,14 @@ Friend Class Cホスト項目設定管理
                         astr時刻(i) = astr(i)
                     Next
                 End If
-            ElseIf .Length = str形式.Length OrElse .Length = str形式.Length - 1 Then
-                Select Case str形式
-                    Case "hh:mm:ss"
+            ElseIf .Length = str形式桁.Length OrElse .Length = str形式桁.Length - 1 Then
+                Select Case str形式桁
+                    Case "hhmmss"
                         astr時刻(0) = .Substring(0, .Length - 4)
                         astr時刻(1) = .Substring(.Length - 4, 2)
                         astr時刻(2) = .Substring(.Length - 2, 2)
                         blnPARSE時刻 = True
-                    Case "hh:mm"
+                    Case "hhmm"
                         astr時刻(0) = .Substring(0, .Length - 2)
                         astr時刻(1) = .Substring(.Length - 2, 2)
                         astr時刻(2) = "00"
@@ -2219,14 +2223,14 @@ Friend Class Cホスト項目設定管理
     End Function
     Private Function 投票情報2保存共通処理(ByVal str項目CD As String) As Integer
         投票情報2保存共通処理 = CInt(Right(str項目CD, 2)) - 1
+        If IsNothing(mobj選挙人台帳.投票情報2) Then
+            ReDim mobj選挙人台帳.投票情報2(99)
+        End If
         ' Only suffixes within the election array set the slot's election ID and the maximum
         ' index.
         If 投票情報2保存共通処理 <= Me.mobjElectionData配列.GetUpperBound(0) Then
             If mobj選挙人台帳.投票情報2Index最大 < 投票情報2保存共通処理 Then
                 mobj選挙人台帳.投票情報2Index最大 = 投票情報2保存共通処理
-            End If
-            If IsNothing(mobj選挙人台帳.投票情報2) Then
-                ReDim mobj選挙人台帳.投票情報2(99)
             End If
             mobj選挙人台帳.投票情報2(投票情報2保存共通処理).選挙ID = Me.mobjElectionData配列(投票情報2保存共通処理).ID
         End If
