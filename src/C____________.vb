@@ -316,6 +316,9 @@ Public Class Cホストデータ取り込みログ
                     mstrエラー内容 = .エラー内容
                 End If
             End With
+            If blnRet = False Then
+                mobjログ = Nothing
+            End If
         End If
 
         Return blnRet
@@ -339,6 +342,9 @@ Public Class Cホストデータ取り込みログ
                     mstrエラー内容 = .エラー内容
                 End If
             End With
+            If blnRet = False Then
+                objログ = Nothing
+            End If
         End If
 
         Return blnRet
@@ -370,6 +376,9 @@ Public Class Cホストデータ取り込みログ
                     mstrエラー内容 = .エラー内容
                 End If
             End With
+            If blnRet = False Then
+                mobjログ = Nothing
+            End If
         End If
 
         Return blnRet
