@@ -46,8 +46,8 @@ Public Class CodeItemInteger
             Return mPlace
         End Get
         Set(ByVal value As Integer)
-            If mPlace < 0 Then
-                mPlace = 0
+            If value < 0 Then
+                value = 0
             End If
             mPlace = value
         End Set
