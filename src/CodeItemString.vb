@@ -98,7 +98,7 @@ Partial Public Class CodeItemString
 
     Public Function Clone() As CodeItemString
 
-        Return New CodeItemString(Text, Code, TextWithCode, Separate)
+        Return New CodeItemString(Text, Code, CodeShow, TextWithCode, Separate)
 
     End Function
 
