@@ -396,8 +396,8 @@ Public Class Constituency
                                 ' chairperson come from that row's c_seki.
                                 intOldIndex = OldMasters.開票区マスタ
                             ' The loop stops at the first table that has no old master to copy
-                            ' from. The relation tables after 行政区情報 are filled by the separate
-                            ' steps below.
+                            ' from. 行政区内開票区情報 is filled together with each ward row; the other
+                            ' relation tables after 行政区情報 are filled by the separate steps below.
                             Case Else
                                 '該当なし
                                 Exit For
@@ -621,6 +621,19 @@ Public Class Constituency
                                 strSql &= dbOperate.GetServerNowSql & ","
                                 strSql &= "'" & infUser.UserID.Replace("'", "''") & "');"
                                 dbOperate.ExecuteCommandSql(objCommand, strSql)
+                                ' Each migrated ward contains the counting district it was built from.
+                                If intLoop = TableNames.行政区情報 Then
+                                    For Each cmdWard As DbCommand In objCommand
+                                        strSql = "INSERT INTO " & strCochangeoverGroup(TableNames.行政区内開票区情報)
+                                        strSql &= "([行政区コード],[開票区コード],[UpdateTime],[UpdateUser])VALUES("
+                                        strSql &= Database.AddParameter(cmdWard, (intLoopRow + 1).ToString.PadLeft(5, "0"c)) & ","
+                                        strSql &= Database.AddParameter(cmdWard, getString(row("c_key"))) & ","
+                                        strSql &= dbOperate.GetServerNowSql & ","
+                                        strSql &= Database.AddParameter(cmdWard, infUser.UserID) & ");"
+                                        dbOperate.ExecuteCommandSql(cmdWard, strSql)
+                                        cmdWard.Parameters.Clear()
+                                    Next cmdWard
+                                End If
 
                                 'リストクリア
                                 lstFieldName.Clear()
@@ -2427,6 +2440,7 @@ Public Class Constituency
             End If
             If objError Is Nothing Then
                 Try
+                    Dim lstInsertedWard As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
                     For intLoopRow As Integer = 0 To dat.Rows.Count - 1
                         Dim row As DataRow = dat.Rows(intLoopRow)
                         Dim strCode As String = getString(row("行政区コード"))
@@ -2440,20 +2454,20 @@ Public Class Constituency
                                 Dim lstValue As New ArrayList
                                 strSql = String.Empty
                                 Select Case intLoop
-                                    ' Each counting row inserts its own 行政区情報 row, so a ward code
-                                    ' shared by several counting districts is inserted once per
-                                    ' district. Where 行政区コード is the primary key from
-                                    ' createTableKeySql, the repeat fails and the whole move is
-                                    ' rolled back.
+                                    ' A ward code shared by several counting districts gets one
+                                    ' 行政区情報 row, taken from the first counting row that carries
+                                    ' it. Later rows add only their relation row.
                                     Case TableNames.行政区情報
-                                        lstFieldName.Add("行政区コード")
-                                        lstValue.Add(strCode)
-                                        lstFieldName.Add("行政区名")
-                                        lstValue.Add(strName)
-                                        lstFieldName.Add("選挙管理委員長名")
-                                        lstValue.Add(strChairperson)
-                                        lstFieldName.Add("検索時背景色")
-                                        lstValue.Add(Integer.MinValue)
+                                        If lstInsertedWard.Add(strCode) Then
+                                            lstFieldName.Add("行政区コード")
+                                            lstValue.Add(strCode)
+                                            lstFieldName.Add("行政区名")
+                                            lstValue.Add(strName)
+                                            lstFieldName.Add("選挙管理委員長名")
+                                            lstValue.Add(strChairperson)
+                                            lstFieldName.Add("検索時背景色")
+                                            lstValue.Add(Integer.MinValue)
+                                        End If
                                     Case TableNames.行政区内開票区情報
                                         lstFieldName.Add("行政区コード")
                                         lstValue.Add(strCode)
@@ -3051,6 +3065,7 @@ Public Class Constituency
             mListCommonPolls(intLoop).Polls.Clear()
         Next intLoop
         mListCommonPolls.Clear()
+        mListTerminal.Clear()
 
         mCodeDigitNumConstituency = 0
         mCodeDigitNumCounting = 0
