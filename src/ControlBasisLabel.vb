@@ -7,6 +7,7 @@ Public Class ControlBasisLabel
 
     Private mUseFitFont As Boolean = False
     Private mFontBasis As System.Drawing.Font = Nothing
+    Private mFitFont As System.Drawing.Font = Nothing
 
     ''' <summary>
     ''' Shadows, so the font is refitted only when Text is set through a ControlBasisLabel
@@ -35,6 +36,8 @@ Public Class ControlBasisLabel
     Private Function getFitBaseFont() As Drawing.Font
         Dim fontBasis As System.Drawing.Font = Nothing
         Dim ctrl As System.Windows.Forms.Control = Me
+        ' The shrunk font set by setFont is not a basis; keep the previous basis.
+        If mFitFont IsNot Nothing AndAlso Me.Font Is mFitFont Then Return mFontBasis
         ' Walks up the parents while the font equals the default. It stops at the first
         ' non-default font or at the top control's font.
         While fontBasis Is Nothing
@@ -71,7 +74,10 @@ Public Class ControlBasisLabel
                 Else
                     ' 文字幅の方が広いので縮める
                     Dim sizeNew As New System.Drawing.Font(mFontBasis.FontFamily, mFontBasis.Size * (Me.ClientRectangle.Width / textSize.Width), mFontBasis.Unit)
+                    Dim oldFit As System.Drawing.Font = mFitFont
                     MyBase.Font = sizeNew
+                    mFitFont = sizeNew
+                    If oldFit IsNot Nothing Then oldFit.Dispose()
                 End If
             End If
         Else
