@@ -52,6 +52,7 @@ Public Class ControlBasisTextbox
 #Region " フォント調整用変数 "
     Private mUseFitFont As Boolean = False
     Private mFontBasis As Font = Nothing
+    Private mFontFit As Font = Nothing
 #End Region
 
 #End Region
@@ -351,6 +352,7 @@ Public Class ControlBasisTextbox
 
                         End Select
 
+                        If chrInput <> vbNullChar Then
                         Dim sonentexto As String = String.Empty
                         ' Text before the character being merged. It is empty when that character
                         ' is the first.
@@ -366,6 +368,7 @@ Public Class ControlBasisTextbox
                         ' The caret goes right after the merged character.
                         Me.SelectionStart = sonentexto.Length + 1
                         Me.SelectionLength = 0
+                        End If
 
                     End If
 
@@ -383,7 +386,7 @@ Public Class ControlBasisTextbox
                 ' Narrowing a voiced kana yields the base kana and the mark as two characters, and
                 ' only the first fits in a Char, so the mark is sent as a second WM_CHAR. Example:
                 ' ガ typed in KatakanaHalf mode is inserted as ｶ then ﾞ.
-                If keyChar <> eV.KeyChar Then
+                If keyChar <> eV.KeyChar AndAlso CHARS_SONANT.IndexOf(eV.KeyChar) < 0 AndAlso CHARS_P_SOUND.IndexOf(eV.KeyChar) < 0 Then
                     If CHARS_SONANT.IndexOf(keyChar) >= 0 Then
                         m.WParam = New IntPtr(CType(&HFF9E, Integer))
                         MyBase.WndProc(m)
@@ -543,7 +546,9 @@ Public Class ControlBasisTextbox
         Return CBool(strParmit.IndexOf(chrTarget) >= 0)
     End Function
     Private Sub setFont()
-        mFontBasis = getFitBaseFont()
+        If mFontFit Is Nothing OrElse MyBase.Font IsNot mFontFit Then
+            mFontBasis = getFitBaseFont()
+        End If
 
         ' Empty or whitespace-only text always uses the base font.
         If mUseFitFont = False OrElse String.IsNullOrEmpty(Me.Text) OrElse Me.Text.Trim.Length < 1 Then
@@ -559,7 +564,10 @@ Public Class ControlBasisTextbox
                 ' The font size is scaled by the width ratio. Example: base 12pt, client width 100
                 ' and text width 150 give 12 × 100 / 150 = 8pt.
                 Dim fitFont As New Font(mFontBasis.FontFamily, mFontBasis.Size * (Me.ClientRectangle.Width / sizeText.Width), mFontBasis.Unit)
+                Dim oldFit As Font = mFontFit
                 MyBase.Font = fitFont
+                mFontFit = fitFont
+                If oldFit IsNot Nothing Then oldFit.Dispose()
 
                 ' The caret and selection are saved and put back after the font change.
                 Dim selstart As Integer = Me.SelectionStart
