@@ -90,6 +90,7 @@ Public Class ControlBasisTextboxDate
 
         Dim dlg As New AcceptCalendar(Me, Form)
         Dim dr As DialogResult = dlg.ShowDialog(Form)
+        dlg.Dispose()
 
         If dr = Windows.Forms.DialogResult.OK Then
             OnLostFocus(New EventArgs)
