@@ -100,7 +100,7 @@ Public Class ControlButtonMasterEditMenu : Inherits ControlBasisButton : Impleme
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         ' Sorts ascending by ItemCode. Objects of any other type compare as equal.
         If TypeOf (obj) Is ControlButtonMasterEditMenu Then
-            Return Me.mItemCode - CType(obj, ControlButtonMasterEditMenu).ItemCode
+            Return Me.mItemCode.CompareTo(CType(obj, ControlButtonMasterEditMenu).ItemCode)
         Else
             Return 0
         End If
