@@ -22,6 +22,8 @@ Public Class ControlButtonMenu : Inherits Button
 
     ''' <summary>選択中か</summary>
     Private mSelect As Boolean = False
+    ''' <summary>フォーカスありの色を適用済みか</summary>
+    Private mFocusShown As Boolean = False
 
 #Region "カスタマイズ表示"
     ''' <summary>フォーカスありの色</summary>
@@ -172,10 +174,13 @@ Public Class ControlButtonMenu : Inherits Button
         '選択状況による背景色の変更
         Dim clr As Color
         If (Me.mSelect) Then
-            ' While focused, the current colours are saved as the normal colours, so losing
-            ' focus can restore them.
-            Me.mForeNormal = Me.ForeColor
-            Me.mBackNormal = Me.BackColor
+            ' When focus is first shown, the current colours are saved as the normal colours,
+            ' so losing focus can restore them.
+            If (Not (Me.mFocusShown)) Then
+                Me.mForeNormal = Me.ForeColor
+                Me.mBackNormal = Me.BackColor
+                Me.mFocusShown = True
+            End If
             ' clr is the default Color, so a focus or normal colour left unset is never
             ' applied.
             If (Me.mForeFocus <> clr) Then
@@ -185,6 +190,7 @@ Public Class ControlButtonMenu : Inherits Button
                 Me.BackColor = Me.mBackFocus
             End If
         Else
+            Me.mFocusShown = False
             If (Me.mForeNormal <> clr) Then
                 Me.ForeColor = Me.mForeNormal
             End If
@@ -215,7 +221,7 @@ Public Class ControlButtonMenu : Inherits Button
                 MyBase.BackgroundImage = Me.mNormalImage
             End If
             ' A missing normal image falls back to the focus image.
-            If (((Me.mNormalImage Is Nothing) And (Not (Me.mSelectImage Is Nothing)))) Then
+            If ((Not (done)) And ((Me.mNormalImage Is Nothing) And (Not (Me.mSelectImage Is Nothing)))) Then
                 MyBase.BackgroundImage = Me.mSelectImage
             End If
         End If
