@@ -112,6 +112,7 @@ Public Class ControlEditDataGrid
         If DlgColor.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
             If Me.Rows(e.RowIndex).IsNewRow Then
                 Me.Rows.Add()
+                objCell = Me.Rows(e.RowIndex).Cells(e.ColumnIndex)
             End If
             objCell.Color = DlgColor.Color
             setEditing()
@@ -133,7 +134,7 @@ Public Class ControlEditDataGrid
     '''<summary>行が削除されたときに呼び出される</summary>
     Protected Overrides Sub OnRowsRemoved(ByVal e As DataGridViewRowsRemovedEventArgs)
         MyBase.OnRowsRemoved(e)
-        setRowHeaderValue(e.RowIndex + e.RowCount - 1)
+        setRowHeaderValue(e.RowIndex)
         setEditing()
     End Sub
     '''<summary>コンテキストメニューの表示のまえに呼ばれる。右クリックされたセルを選択状態にして、選択状態にあるものを選択する。</summary>
@@ -201,7 +202,7 @@ Public Class ControlEditDataGrid
             '貼り付け、切り取り、クリアは貼り付け
             For Each objCell As DataGridViewCell In MyBase.SelectedCells
                 ' Header cells carry negative indices and are skipped.
-                If objCell.ColumnIndex >= 0 And objCell.RowIndex >= 0 Then
+                If objCell.ColumnIndex >= 0 And objCell.RowIndex >= 0 And Not objCell.ReadOnly Then
                     If TypeOf objCell Is ControlEditDataGridColorButtonCell Then
                         DirectCast(objCell, ControlEditDataGridColorButtonCell).Color = Color.Empty
                     ElseIf TypeOf objCell Is DataGridViewCheckBoxCell Then
@@ -391,6 +392,9 @@ Public Class ControlEditDataGrid
             MyBase.Rows.Add()
         End If
         Dim objCell As DataGridViewCell = MyBase.Rows(intRowIndex).Cells(intColIndex)
+        If objCell.ReadOnly Then
+            Return
+        End If
         If TypeOf objCell Is ControlEditDataGridColorButtonCell Then
             ' Uses the cell's own Value, which parses hex text. "FF0000" gives red, and the
             ' placeholder or any invalid text gives no colour.
