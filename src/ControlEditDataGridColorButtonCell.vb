@@ -15,7 +15,7 @@ Public Class ControlEditDataGridColorButtonCell
     '''<summary>コンストラクタ</summary>
     Public Sub New()
         MyBase.New()
-        MyBase.Value = COLOR_EMPTY_TEXT
+        MyBase.SetValue(-1, COLOR_EMPTY_TEXT)
     End Sub
     '''<summary>セル値。色を格納する。</summary>
     Public Shadows Property Value() As Object
@@ -54,6 +54,11 @@ Public Class ControlEditDataGridColorButtonCell
             strColor = COLOR_EMPTY_TEXT
         End If
         Return strColor
+    End Function
+    '''<summary>セル値を設定する。</summary>
+    Protected Overrides Function SetValue(ByVal rowIndex As Integer, ByVal value As Object) As Boolean
+        setColorValue(value)
+        Return MyBase.SetValue(rowIndex, value)
     End Function
     '''<summary>パラメーターで与えられた色の値を反映する。不正な値はEmpty</summary>
     Private Sub setColorValue(ByVal value As Object)
