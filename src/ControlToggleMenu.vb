@@ -99,6 +99,11 @@ Public Class ControlToggleMenu
         setView()
     End Sub
 
+    Protected Overrides Sub OnEnabledChanged(ByVal e As System.EventArgs)
+        MyBase.OnEnabledChanged(e)
+        setView()
+    End Sub
+
     Protected Overrides Sub OnPreviewKeyDown(ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs)
         MyBase.OnPreviewKeyDown(e)
         Select Case e.KeyCode
