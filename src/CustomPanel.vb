@@ -42,6 +42,8 @@ Public Class CustomPanel
             ' Turns off the base border so it is not drawn alongside the custom one.
             If mBorderStyle = BorderStyle.FixedSingle Then
                 MyBase.BorderStyle = BorderStyle.None
+            Else
+                MyBase.BorderStyle = value
             End If
         End Set
         Get
@@ -66,5 +68,6 @@ Public Class CustomPanel
         e.Graphics.DrawRectangle(_pen, R, Y, mBorderWidth, _height)
         e.Graphics.DrawRectangle(_pen, X, B, _width, mBorderWidth)
         e.Graphics.DrawRectangle(_pen, X, Y, mBorderWidth, _height)
+        _pen.Dispose()
     End Sub
 End Class
