@@ -113,9 +113,9 @@ Public Class ElectionData
             ' ones.
             result = Me.ExecuteDay.Subtract(datCompare.ExecuteDay).Days
             If result = 0 Then
-                ' On the same day the lower ID sorts first. The result is the ID difference,
-                ' not just -1, 0 or 1.
-                result = Me.ID - datCompare.ID
+                ' On the same day the lower ID sorts first. The result is the sign of the ID
+                ' comparison.
+                result = Me.ID.CompareTo(datCompare.ID)
             End If
             Return result
         End If
