@@ -205,7 +205,7 @@ Public Class ElectorCount
                 ' DoEvents lets the panel paint before the blocking queries start.
                 Application.DoEvents()
                 '元に戻す
-                frmOwner.Cursor = Cursors.WaitCursor
+                If blnEnabled = True Then frmOwner.Cursor = Cursors.WaitCursor
             End If
         End If
         '初期化
@@ -269,7 +269,7 @@ Public Class ElectorCount
                     frmOwner.BringToFront()
                     Application.DoEvents()
                     '元に戻す
-                    frmOwner.Cursor = Cursors.WaitCursor
+                    If blnEnabled = True Then frmOwner.Cursor = Cursors.WaitCursor
                 End If
                 '
                 For iX3 As Integer = 0 To lstPollCodes.Count - 1
@@ -278,7 +278,7 @@ Public Class ElectorCount
                     'データセットを現在の対象に
                     strPresetPollCode = lstPollCodes(iX3)
                     'データを抽出
-                    Dim arrGetData As System.Data.DataRow() = lstTouJituSQL(strPresetPollCode).ToArray()
+                    Dim arrGetData As System.Data.DataRow() = If(lstTouJituSQL.ContainsKey(strPresetPollCode), lstTouJituSQL(strPresetPollCode).ToArray(), New System.Data.DataRow() {})
                     ' 性別 1 is male and 2 is female; rows with any other value are counted in
                     ' neither. A sum over no rows gives 0.
                     Dim enumGetDataM = From r As System.Data.DataRow In arrGetData _
