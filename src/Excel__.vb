@@ -436,7 +436,10 @@ Public Class Excel出力
     '-------------------------------------------------------------------------
     Private Sub btnPresetQueryDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPresetQueryDir.Click, txtPresetQueryDir.DoubleClick
         If (String.IsNullOrEmpty(queryDir) = False) AndAlso (Directory.Exists(queryDir) = False) Then
-            Directory.CreateDirectory(queryDir)
+            Try
+                Directory.CreateDirectory(queryDir)
+            Catch ex As Exception
+            End Try
         End If
         FolderBrowserDialog1.Description = "既存クエリファイルの保存場所を選択できます。"
         FolderBrowserDialog1.SelectedPath = queryDir
@@ -470,7 +473,10 @@ Public Class Excel出力
     '-------------------------------------------------------------------------
     Private Sub btnOutputDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOutputDir.Click, txtOutputDir.DoubleClick
         If (String.IsNullOrEmpty(outputDir) = False) AndAlso (Directory.Exists(outputDir) = False) Then
-            Directory.CreateDirectory(outputDir)
+            Try
+                Directory.CreateDirectory(outputDir)
+            Catch ex As Exception
+            End Try
         End If
         FolderBrowserDialog1.Description = "出力したExcelファイルの保存場所を選択します。"
         FolderBrowserDialog1.SelectedPath = outputDir
@@ -487,7 +493,7 @@ Public Class Excel出力
     '-------------------------------------------------------------------------
     Private Function ValidateQuery(Optional ByVal query As String = Nothing) As Boolean
         Dim q As String = If(String.IsNullOrEmpty(query), txtQuery.Text, query)
-        If q.StartsWith("select ", StringComparison.CurrentCultureIgnoreCase) = False Then
+        If System.Text.RegularExpressions.Regex.IsMatch(q, "^select\s", System.Text.RegularExpressions.RegexOptions.IgnoreCase) = False Then
             Return False
         End If
 
