@@ -179,7 +179,7 @@ Partial Class Fキー設定
         'KF4
         '
         Me.KF4.FalseValue = "0"
-        Me.KF4.HeaderText = "生年月日クリア"
+        Me.KF4.HeaderText = "投票区クリア"
         Me.KF4.Name = "KF4"
         Me.KF4.Resizable = System.Windows.Forms.DataGridViewTriState.[False]
         Me.KF4.TrueValue = "1"
