@@ -332,7 +332,7 @@ Public Class Fキー設定
                 DisplayToMaster(people)
                 Dim updatePeople As DataTable = people.GetChanges()
 
-                If updatePeople.Rows.Count = 0 Then Continue For
+                If updatePeople Is Nothing OrElse updatePeople.Rows.Count = 0 Then Continue For
                 ' Write commands are built per connection and only when there are changes to send.
                 adapter.InsertCommand = CreateMasterInsertCommand(con)
                 adapter.InsertCommand.Transaction = trans
@@ -348,10 +348,11 @@ Public Class Fキー設定
                 ' A concurrency conflict still commits. DbDataAdapter.Update stops at the first
                 ' conflicting row, so rows written before it are kept.
                 trans.Commit()
-            Catch ex As DbException
-                ' changed is left True so the caller reports the failure.
                 fatalError = True
-                trans.Rollback()
+            Catch ex As DbException
+                ' changed is set True so the caller reports the failure.
+                fatalError = True
+                If trans IsNot Nothing Then trans.Rollback()
             Finally
                 If trans IsNot Nothing Then trans.Dispose()
                 adapter.Dispose()
@@ -360,6 +361,7 @@ Public Class Fキー設定
         Next
 
         If fatalError Then
+            changed = True
             Exit Sub
         End If
         changed = False
@@ -551,8 +553,8 @@ Public Class Fキー設定
         Enabled = False
         Cursor = Cursors.WaitCursor
         UpdateFunctionEnable()
-        ' changed stays True only when UpdateFunctionEnable hit a DbException and left early, so
-        ' it doubles as the failure flag here.
+        ' changed is True after the call only when UpdateFunctionEnable hit a database error or
+        ' conflict, so it doubles as the failure flag here.
         If changed Then
             MessageBox.Show("更新中にエラーが発生しました。")
         Else
