@@ -64,7 +64,7 @@ Public Class 審査補助表
             B = txt_BoNo.Text.Split(",")
             For i = 0 To B.Length - 1
                 If ((B(i) <> ",") And _
-                    ((B(i) < "0") Or ("9" < B(i)))) Or _
+                    ((Microsoft.VisualBasic.Left(B(i), 1) < "0") Or ("9" < Microsoft.VisualBasic.Left(B(i), 1)))) Or _
                     Not System.Text.RegularExpressions.Regex.IsMatch(B(i), "\A[0-9]*\z") Then
                     MessageBox.Show("【署名簿の番号】欄は数字とカンマのみを入力して下さい。" & vbCrLf & _
                                      "不正な文字「" & B(i) & "」があります。", _
@@ -252,7 +252,7 @@ Public Class 審査補助表
             End If
             ' Data starts seven rows into the first copy. With Y1 = 30 and i = 0, Y = 30 + 7 + 0 =
             ' 37, which is row 38 from A1 and becomes row 8 once the template rows are removed.
-            Y = (Y1 * (i \ 10 + 1)) + sConst_Most_X + i
+            Y = (Y1 * (i \ 10 + 1)) + sConst_Most_X + (i Mod 10)
 
             XlsxCreator1.Cell("A1", 0, Y).Str = Convert.ToString(iTable1.Rows(i).Item("A1簿冊番号"))
             ' Counts go through Convert.ToInt16, so a count above 32767 throws OverflowException.
@@ -386,13 +386,12 @@ Public Class 審査補助表
         CNT簿 = 0
 
         ' A new page starts when the roll number changes or when the page already holds ten
-        ' counted signers. Rows with a null 照合 add to neither count, so they do not bring the
-        ' break nearer.
+        ' signers. Rows with a null 照合 add to neither count but still take a slot.
         For i As Integer = 0 To iTable1.Rows.Count - 1
 
             '改頁処理
             If CNT簿 <> CInt(iTable1.Rows(i).Item("簿冊番号")) Or _
-                Bo_Cnt(0) + Bo_Cnt(1) = 10 Then
+                Y - Y1 * CNT頁 - Y_Num = 20 Then
 
                 ' CNT簿 is 0 only before the first page, so totals are written only once a page
                 ' exists. They go to the page just filled, at Y1 * CNT頁, before CNT頁 is advanced.
@@ -583,12 +582,12 @@ Public Class 審査補助表
         CNT簿 = 0
 
         ' A new page starts when the roll number changes or when the page already holds ten
-        ' counted signers. Rows with a null 代筆照合 add to neither count.
+        ' signers. Rows with a null 代筆照合 add to neither count.
         For i As Integer = 0 To iTable1.Rows.Count - 1
 
             '改頁処理
             If CNT簿 <> CInt(iTable1.Rows(i).Item("簿冊番号")) Or _
-                Bo_Cnt(0) + Bo_Cnt(1) = 10 Then
+                Y - Y1 * CNT頁 - Y_Num = 20 Then
 
                 If CNT簿 > 0 Then
                     XlsxCreator1.Cell("T27", 0, Y1 * CNT頁).Value = Bo_Cnt(0)
