@@ -428,14 +428,13 @@ Partial Public Class FormBasis
         ' 439999 \ 10000 = 43, so the birthday is reached only once month and day have been
         ' reached. A birth date after the basis date gives Integer.MinValue.
         Dim doneAge As Integer = _
-         (Format.ParseInteger(Format.ToGG(datBasis, "yyyyMMdd")) - intBirthday) _
-          \ 10000
+         (Format.ParseInteger(Format.ToGG(datBasis, "yyyyMMdd")) - intBirthday)
 
         If doneAge < 0 Then
             Return Integer.MinValue
         End If
 
-        Return doneAge
+        Return doneAge \ 10000
 
     End Function
 
@@ -445,14 +444,13 @@ Partial Public Class FormBasis
           Format.ToGG(datBirthday, "yyyyMMdd"))
 
         Dim doneAge As Integer = _
-         (Format.ParseInteger(Format.ToGG(datBasis, "yyyyMMdd")) - intBirthday) _
-          \ 10000
+         (Format.ParseInteger(Format.ToGG(datBasis, "yyyyMMdd")) - intBirthday)
 
         If doneAge < 0 Then
             Return Integer.MinValue
         End If
 
-        Return doneAge
+        Return doneAge \ 10000
 
     End Function
 
@@ -504,7 +502,7 @@ Partial Public Class FormBasis
                 intIndexE = strResult.Length - 1
 
                 For idxE As Integer = intIndexS + 1 To strResult.Length - 1
-                    If Not (strResult.Chars(idxE) = "y"c) Then
+                    If Not (strResult.Chars(idxE) = "y"c OrElse strResult.Chars(idxE) = "g"c) Then
                         intIndexE = idxE - 1
                         Exit For
                     End If
