@@ -240,6 +240,7 @@ Partial Public Class FormBasisAccept
             Do
 
                 ' 一覧をクリアする
+                isSuccess = True
                 pDeputyName1List.Items.Clear()
                 pDeputyName2List.Items.Clear()
 
