@@ -157,9 +157,11 @@ Partial Public Class FormBasisAccept
         inputPollResultEdit = New 情報修正_投票情報修正(KeyPersonNumber, KeyListKindCode, KeyExecuteDay)
         ' Only a Yes result reloads the voter so the screen shows the edited vote data.
         If inputPollResultEdit.ShowDialog(Me) = Windows.Forms.DialogResult.Yes Then
+            If Not inputPollResultEdit.IsDisposed Then inputPollResultEdit.Dispose()
             SearchAgain(False, False, False)
             Exit Sub
         End If
+        If Not inputPollResultEdit.IsDisposed Then inputPollResultEdit.Dispose()
         SetDefaultSearchFocus()
     End Sub
     Protected Overridable Sub OnFunction08Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -179,6 +181,7 @@ Partial Public Class FormBasisAccept
     Protected Overridable Sub OnFunction09Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim frm As New _22_時間別投票状況
         frm.ShowDialog(Me)
+        If Not frm.IsDisposed Then frm.Dispose()
         frm = Nothing
         SetDefaultSearchFocus()
         Return
