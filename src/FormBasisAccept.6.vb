@@ -293,6 +293,7 @@ Partial Public Class FormBasisAccept
                     length = CInt(rtnSize.Width)
                     If length > maxLength Then maxLength = length
                 Next
+                gr.Dispose()
                 Me.LstChangeState.HorizontalExtent = maxLength
                 Me.LstChangeState.HorizontalScrollbar = True
             Else
