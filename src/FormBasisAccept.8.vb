@@ -201,7 +201,7 @@ Partial Public Class FormBasisAccept
                     strKeyInfo &= Keys.Shift.ToString
                 End If
                 Select Case .KeyCode
-                    Case Keys.Control, Keys.ControlKey, Keys.Alt, Keys.Shift, Keys.ShiftKey
+                    Case Keys.Control, Keys.ControlKey, Keys.Alt, Keys.Menu, Keys.Shift, Keys.ShiftKey
                         '修飾キー単体での動作は無視する
                     Case Else
                         If strKeyInfo.Length > 0 Then strKeyInfo &= "+"
