@@ -268,7 +268,7 @@ Partial Public Class FormBasisAccept
             Dim isSkip As Boolean = False
             ' Any way other than "3" writes SQL NULL into the three deputy columns, so
             ' switching away from a deputy vote clears them.
-            If VoteWay.Equals("3") Then   '代理時
+            If "3".Equals(VoteWay) Then   '代理時
                 If Not (DeputyCode Is Nothing) Then
                     ' With the deputy list in use, the per-election values are written by
                     ' AcceptUpdateDataListDeputy instead of the single DeputyCode.
@@ -284,7 +284,7 @@ Partial Public Class FormBasisAccept
                         End If
                     End If
                 End If
-            Else
+            ElseIf VoteWay IsNot Nothing Then
                 arSet.Add(New String() {"代理事由", "NULL"})
                 arSet.Add(New String() {"代理補助者氏名１", "NULL"})
                 arSet.Add(New String() {"代理補助者氏名２", "NULL"})
@@ -454,8 +454,8 @@ Partial Public Class FormBasisAccept
         Dim strDir As String = strMdb.Replace(".mdb", ".txt")
 
         ' Each pass either takes the lock and returns True, or gives up after the wait and
-        ' returns False; any exception, including another terminal creating the file first,
-        ' starts the pass again.
+        ' returns False; an exception while the file exists, such as another terminal creating
+        ' it first, starts the pass again, and any other exception returns False.
         Do
             Try
                 '排他チェック
@@ -504,6 +504,10 @@ Partial Public Class FormBasisAccept
                 End If
             Catch ex As Exception
                 '作成に失敗した場合は再試行する
+                If Not IO.File.Exists(strDir) Then
+                    ShowErrorBox(AppGlobal.User, "排他チェックに失敗しました。", ex, strDir)
+                    Return False
+                End If
             End Try
         Loop
     End Function
