@@ -453,7 +453,9 @@ Partial Public Class FormBasisAcceptBase
                     ' continues to the next checks.
                     If InputDateInt < staVoter.RegistrationDate Then
                         '対象選挙が一つも見つからない場合
-                        AppGlobal.Msg.Show(Me, MessageID.PERSONINF登録日指定, GetDateIntJP(staVoter.RegistrationDate))
+                        If isShowMessage Then
+                            AppGlobal.Msg.Show(Me, MessageID.PERSONINF登録日指定, GetDateIntJP(staVoter.RegistrationDate))
+                        End If
                         Return False
                     End If
                 End If
