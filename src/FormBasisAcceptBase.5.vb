@@ -320,15 +320,15 @@ Partial Public Class FormBasisAcceptBase
                     End If
 
                     ' A built item must exactly match its format length. If not, the error is
-                    ' shown and the text built so far is discarded. The election ID and the
-                    ' before/after characters below are still appended to the empty result.
+                    ' shown and an empty barcode is returned without the election ID or the
+                    ' before/after characters below.
                     If strElement IsNot Nothing AndAlso strElement.Length <> Mstバーコード書式(ix1).Length Then
                         ShowErrorBox(AppGlobal.User, "バーコードに変換できない値が設定されています。↓" &
                                      "次の値は指定された範囲に桁数を整えることができません。↓" &
                                     CType(Mstバーコード項目(ix1), [Enum]).ToString & "(" & strElement & ")")
                         strElement = Nothing
                         strRet = String.Empty
-                        Exit For
+                        Return strRet
                     End If
 
                     ' Items that are disabled, or whose 名簿区分 has no match in Mstバーコード名簿区分, stay
