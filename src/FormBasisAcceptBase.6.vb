@@ -72,7 +72,7 @@ Partial Public Class FormBasisAcceptBase
                             Case LabelItem.半角空白 : value = " "
                             Case LabelItem.発行日付 : value = AppGlobal.Format.ToJP(NowDateTime, "gy.M.d", EraNameTextKind.UPPER)
                             Case LabelItem.投票方法 : If drInfos.Length > 0 Then value = GetString(drInfos(0).Item("投票方法T")).Trim
-                            Case LabelItem.人数カウンタ : value = GetString(drInfos(0).Item("カウンタ")).Trim
+                            Case LabelItem.人数カウンタ : If drInfos.Length > 0 Then value = GetString(drInfos(0).Item("カウンタ")).Trim
                             Case LabelItem.請求方法 : If drInfos.Length > 0 Then value = GetString(drInfos(0).Item("不在請求方法T")).Trim
                             Case LabelItem.投票所名称 : value = MstConstituency.GetPollsPlaceName(GetString(datVoter.Item("投票区コード")))
                         End Select
