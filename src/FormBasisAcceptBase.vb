@@ -386,8 +386,8 @@ Partial Public Class FormBasisAcceptBase
         End If
 
         '20111108
-        If Not Me.Mst非実施選挙ID Is Nothing Then
-            For i = 0 To Me.Mst非実施選挙ID.Length - 1
+        If Not Me.Mst非実施選挙開票区 Is Nothing Then
+            For i = 0 To Me.Mst非実施選挙開票区.Length - 1
                 Me.Mst非実施選挙開票区(i) = Nothing
             Next
         End If
@@ -781,7 +781,8 @@ Partial Public Class FormBasisAcceptBase
 
         '20111108
         If isEnabled Then
-            isEnabled = Not staVoter.HasRestrictAccept
+            retRestrictAccept = staVoter.HasRestrictAccept
+            isEnabled = Not retRestrictAccept
         End If
 
         ' Side effect: the election state remembers the final result, so callers that read
