@@ -1472,8 +1472,8 @@ Public Class FormBasisContents
 
         Dim fntBase As Font = Nothing
 
-        If (ctlCell.HasStyle = False) Then
-            'スタイルがデータグリッドビューセルに設定されていない
+        If (ctlCell.HasStyle = True) Then
+            'スタイルがデータグリッドビューセルに設定されている
             fntBase = ctlCell.Style.Font
         End If
         ' When the cell gives no font, the default style's font is the base. With no base font at
