@@ -297,8 +297,10 @@ Public Class InfoVoterState
 
     Public Function IsKindEnabled(ByVal intWorkKind As ElectionWorkKind) As Boolean
 
+        Dim intIndexWorkKind As Integer = Me.getIndex(intWorkKind)
+        If intIndexWorkKind < 0 OrElse intIndexWorkKind >= mLength Then Return False
         For i As Integer = INDEX_NORMAL To INDEX_ADD
-            If Me.getPeriodEnabled(i, Me.getIndex(intWorkKind)) Then Return True
+            If Me.getPeriodEnabled(i, intIndexWorkKind) Then Return True
         Next
         Return False
     End Function
@@ -710,6 +712,7 @@ Public Class InfoVoterState
                         '#### Case 4	[start....x....end]
                         '有効性を満たす場合
                         retEnabled = True
+                        retDisEnabledKind = PeriodKind.NONE
 
                         '2重登録 IsDouble
                         retIsDouble = intDate >= mDoubleStart(i)
