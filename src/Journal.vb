@@ -238,7 +238,9 @@ Public Class Journal
 
         ' This pairs with the AddHandler in Form_Load. Without it the background form keeps the
         ' closed journal reachable and calls setColor on it.
-        RemoveHandler AppGlobal.BackRef.BackColorChanged, AddressOf Background_BackColorChanged
+        If AppGlobal.BackRef IsNot Nothing Then
+            RemoveHandler AppGlobal.BackRef.BackColorChanged, AddressOf Background_BackColorChanged
+        End If
 
     End Sub
 
@@ -405,6 +407,7 @@ Public Class Journal
         e.Graphics.DrawRectangle(rectBorder, w, y, FORM_BORDER_WIDTH, Me.ClientRectangle.Height)
         e.Graphics.DrawRectangle(rectBorder, x, h, Me.ClientRectangle.Width, FORM_BORDER_WIDTH)
         e.Graphics.DrawRectangle(rectBorder, x, y, FORM_BORDER_WIDTH, Me.ClientRectangle.Height)
+        rectBorder.Dispose()
 
     End Sub
 
