@@ -115,10 +115,16 @@ Public Class ListViewItemComparer
                 Dim intX As Integer
                 Dim intY As Integer
 
-                ' If either side is not an integer, shorter text sorts first, then plain text
-                ' order; "9" precedes "10a".
-                If Integer.TryParse(cX, intX) AndAlso Integer.TryParse(cY, intY) Then
+                ' Integers sort before non-integer text; non-integer text sorts shorter first,
+                ' then plain text order; "9" precedes "10a".
+                Dim isIntX As Boolean = Integer.TryParse(cX, intX)
+                Dim isIntY As Boolean = Integer.TryParse(cY, intY)
+                If isIntX AndAlso isIntY Then
                     compareResult = intX.CompareTo(intY)
+                ElseIf isIntX Then
+                    compareResult = -1
+                ElseIf isIntY Then
+                    compareResult = 1
                 Else
                     compareResult = compareLength(cX, cY)
 
