@@ -57,13 +57,23 @@ Public Class Menu
         Next
 
         '----------------------------------------------------
+        ' 上級ユーザー        対象
+        '----------------------------------------------------
+        For countx As Integer = 0 To arrPowerIndex.Count - 1
+            Dim btn() As Control = Me.Controls.Find("BtnMenu" & arrPowerIndex(countx), True)       ' 対象ボタン
+            If arrPowerRestrict(countx).Equals(0) And btn.Count > 0 Then
+                btn(0).Enabled = False
+            End If
+        Next
+
+        '----------------------------------------------------
         ' マスターユーザー  対象
         '----------------------------------------------------
 
         Dim arrMasterIndex() As Integer = AppGlobal.User.RestrictMasterIndex
         For countx As Integer = 0 To arrMasterIndex.Count - 1
             Dim btn() As Control = Me.Controls.Find("BtnMenu" & arrMasterIndex(countx), True)              ' 対象ボタン
-            ' This method only disables buttons, so a button turned off by either loop stays off.
+            ' This method only disables buttons, so a button turned off by any loop stays off.
             If (Not arrMasterRestrict(countx)) And btn.Count > 0 Then
                 'マスターではない場合は、ボタンをグレーアウト表示させる
                 btn(0).Enabled = False
