@@ -155,6 +155,15 @@ Partial Public Class Menu_Basis
         'エラーボックスを閉じる
         Me.DisposeErrorBox()
 
+        Me.BackgroundImage = Nothing
+        If Not Me.mBackgroundImages Is Nothing Then
+            For Each objImage As Image In Me.mBackgroundImages
+                If Not objImage Is Nothing Then
+                    objImage.Dispose()
+                End If
+            Next
+        End If
+
         MyBase.OnFormClosed(e)
 
         ' mFlagEnd is True until OnLoad finishes and after [終了], and then nothing below runs.
@@ -476,6 +485,8 @@ Partial Public Class Menu_Basis
                     Dim objFrmDetail As New 施設一覧(frmImportEntity.HomeButton, frmImportEntity.HomeCodeTextbox)
 
                     objFrmDetail.ShowDialog(frmImportEntity)
+                    objFrmDetail.Dispose()
+                    frmImportEntity.Dispose()
 
                     '----------------------
                     ' ホスト連携
