@@ -1012,7 +1012,7 @@ Partial Public Class MessageDialog
         If Me.TextDetails Is Nothing Then
             Me.TextDetails = New TextBox()
             Me.TextDetails.Name = "TextDetails"
-            Me.TextDetails.Font = mFontSource
+            Me.TextDetails.Font = CType(mFontSource.Clone, Font)
             Me.TextDetails.Multiline = True
             Me.TextDetails.ReadOnly = True
             Me.TextDetails.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
