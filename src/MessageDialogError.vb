@@ -350,7 +350,7 @@ Public Class MessageDialogError
                 ReDim logText.SqlCmdParameterValue(mMessageDbCommand.Parameters.Count - 1)
                 For CmdParamCount = 0 To mMessageDbCommand.Parameters.Count - 1
                     logText.SqlCmdParameterName(CmdParamCount) = mMessageDbCommand.Parameters.Item(CmdParamCount).ParameterName
-                    logText.SqlCmdParameterValue(CmdParamCount) = mMessageDbCommand.Parameters.Item(CmdParamCount).Value.ToString
+                    logText.SqlCmdParameterValue(CmdParamCount) = System.Convert.ToString(mMessageDbCommand.Parameters.Item(CmdParamCount).Value)
                 Next
             End If
         End If
