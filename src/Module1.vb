@@ -890,9 +890,10 @@ Module Module1
                 gMsgBox = "システムエラーです。" + strMsg
             Case Else
                 If Mid$(strErrNo, 1, 1) = "S" Then
-                    gMsgBox = ErrorToString(CInt(Val(Mid$(strErrNo, 2, Len(strErrNo) - 2)))) '"エラーメッセージを標示する処理"で標示してください
+                    gMsgBox = ErrorToString(CInt(Val(Mid$(strErrNo, 2, Len(strErrNo) - 1)))) '"エラーメッセージを標示する処理"で標示してください
+                Else
+                    gMsgBox = "???????????????????" & strErrNo
                 End If
-                gMsgBox = "???????????????????" & strErrNo
         End Select
 
     End Function
@@ -918,8 +919,8 @@ Module Module1
         K_yy = K_Date.Year
         Dim yy As Integer
         yy = K_yy - D_yy
-        D_tt = D_Date.DayOfYear
-        K_tt = K_Date.DayOfYear
+        D_tt = D_Date.Month * 100 + D_Date.Day
+        K_tt = K_Date.Month * 100 + K_Date.Day
         If D_tt > K_tt Then yy = yy - 1
         Return Convert.ToInt16(yy)
     End Function
@@ -973,15 +974,15 @@ Module Module1
         '本数
         SUM1 = SUM1 Mod 10
         '本数をチェックディジットへ
-        ZZZ = CStr(10 - SUM1)
+        ZZZ = CStr((10 - SUM1) Mod 10)
         '
-        Code = Code & ZZZ
         '実行：ｵﾝﾘｰ追加(True)
         If FLG = True Then
+            Code = Code & ZZZ
             BCode = True
         Else
             'チェックデジット判定時
-            If Right(Code, 1) = ZZZ Then
+            If Mid(Code, 13, 1) = ZZZ Then
                 'OK
                 BCode = True
             End If
@@ -1256,6 +1257,7 @@ Module Module1
                     n = max - total
                     lst_cd.gy = CType(FillLength(n, Integer.MaxValue, 4), Byte)
                 End If
+                total += lst_cd.gy
             End If
 
             '性別
@@ -1271,7 +1273,7 @@ Module Module1
                     lst_cd.sx = B_cd.sx
                 Else
                     lst_cd.sx = 1
-                    If max = total Then lst_cd.gy -= 1
+                    If max = total AndAlso lst_cd.gy > 0 Then lst_cd.gy -= 1
                 End If
             End If
         End With
@@ -1893,17 +1895,17 @@ Module Module1
         '---------------------------------------------------
         '選挙ID対応
         If AppGlobal.DB.Kind <> DatabaseKind.SqlServer Then
-            strCnd = strCnd & " AND (選挙ID = " & SEN_NO & " OR 選挙ID IS NULL)"
+            strCnd = strCnd & If(strCnd <> "", " AND ", "") & "(選挙ID = " & SEN_NO & " OR 選挙ID IS NULL)"
         End If
 
         If pAdd Then
             If Trim(TOHYO_KU) <> "" Then
-                strCnd = strCnd & " AND SUBSTRING(住所コード, 1, " & AppGlobal.System.PlaceAddCodeTown & ") = '" & EscapeSql(TOHYO_KU) & "'"
+                strCnd = strCnd & If(strCnd <> "", " AND ", "") & "SUBSTRING(住所コード, 1, " & AppGlobal.System.PlaceAddCodeTown & ") = '" & EscapeSql(TOHYO_KU) & "'"
             End If
 
         Else
             If Trim(TOHYO_KU) <> "" Then
-                strCnd = strCnd & " AND 投票区コード = '" & EscapeSql(TOHYO_KU) & "'"
+                strCnd = strCnd & If(strCnd <> "", " AND ", "") & "投票区コード = '" & EscapeSql(TOHYO_KU) & "'"
             End If
         End If
 
@@ -2952,7 +2954,7 @@ Module Module1
                     WA(i_Gada) = WA(i_Gada).Replace("’", "")
                     WA(i_Gada) = WA(i_Gada).Replace(Chr(&H8167), "")
                     WA(i_Gada) = WA(i_Gada).Replace(Chr(&H8168), "")
-                    ReDim KN(WA(i_Gada).Length - 1)
+                    ReDim KN(WA(i_Gada).Length)
                     WC = 0
                     '各文字を解析しKN()へ
                     For ZZ = 0 To WA(i_Gada).Length - 1
