@@ -689,7 +689,7 @@ Public Class SettingBasis
                     ' while UpdateUser still equals the value read before editing. A save by
                     ' another user in between makes it touch no row, which ExecuteSql reports as a
                     ' conflicting edit.
-                    strKeyWhere &= " AND UpdateUser=" & GetSqlStringValue(GetString(strUpdates(0)("UpdateUser")))
+                    strKeyWhere &= " AND UpdateUser" & If(IsDBNull(strUpdates(0)("UpdateUser")), " IS NULL", "=" & GetSqlStringValue(GetString(strUpdates(0)("UpdateUser"))))
                     ret = ExecuteSql(dbCommand, intRetryCount, GetSqlTextForUpdateG(eachFields, eachValues, strKeyWhere), Nothing, Nothing)
                 Else
                     ' Rows absent from datBefore are new and are inserted only, with no update
@@ -710,7 +710,7 @@ Public Class SettingBasis
                         ' The delete is guarded by UpdateUser the same way, so a row saved by
                         ' another user since reading is not removed and the save fails as a
                         ' conflict.
-                        strKeyWhere &= " AND UpdateUser=" & GetSqlStringValue(GetString(datBefore.Rows(i)("UpdateUser")))
+                        strKeyWhere &= " AND UpdateUser" & If(IsDBNull(datBefore.Rows(i)("UpdateUser")), " IS NULL", "=" & GetSqlStringValue(GetString(datBefore.Rows(i)("UpdateUser"))))
                         ret = ExecuteSql(dbCommand, intRetryCount, Nothing, Nothing, GetSqlTextForDelete("汎用マスタ", strKeyWhere))
                     End If
                     If Not ret Then
