@@ -665,7 +665,7 @@ Partial Public Class SystemSetting
                 intPlace = intResult Mod 1000
                 ' Only the three cases below change the kind and the place. Any other result
                 ' of this expression leaves both fields as they were before the read.
-                Select Case intResult \ 1000 * 1000
+                Select Case (intResult \ 1000) * 1000
                     Case 1000
                         Me.mAcceptExecuteDay(1) = AcceptExecuteDayKind.GG
                         Me.mAcceptPlaceExecuteDay(1) = intPlace
