@@ -769,13 +769,13 @@ Partial Public Class SystemSetting
                 values(0) = "'" & key1.ID & "'"
                 values(1) = key1.CodeI.ToString
                 values(2) = If(pRow.IsNull(key1.ValueColumn), "NULL", pRow(key1.ValueColumn).ToString)
-                ' The result is overwritten on every iteration. The function returns True when no
-                ' key is written; otherwise it returns the result of the last ExecuteSql call.
+                ' The function returns True when no key is written; otherwise it returns False if
+                ' any ExecuteSql call failed.
                 ' ExecuteSql receives both an UPDATE and an INSERT built from the same columns and
                 ' values.
                 result = ExecuteSql(dbCommand, intRetryCount,
                                     GetSqlTextForUpdateG(clmns, values, String.Format(whereFormat, key1.ID, key1.CodeI)),
-                                    GetSqlTextForInsertG(clmns, values), Nothing)
+                                    GetSqlTextForInsertG(clmns, values), Nothing) AndAlso result
             End If
         Next
         clmns = Nothing
