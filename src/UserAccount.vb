@@ -477,6 +477,12 @@ Public Class UserAccount
         Return intValue
     End Function
 
+    Private Function getMasterRestrictBit(ByVal objValue As Object) As Integer
+        ' RESTRICT_ALL, the value every rights column gets by default, grants every sub-right.
+        If CInt(objValue) = RESTRICT_ALL Then Return Byte.MaxValue
+        Return CInt(objValue)
+    End Function
+
     Private Function getDBString(ByRef objValue As Object) As String
         If IsDBNull(objValue) Then
             Return String.Empty
@@ -606,39 +612,39 @@ Public Class UserAccount
             If (bolFlg = True) And (datRow IsNot Nothing) Then
                 Select Case mRestrictMasterIndex(i)
                     Case 600
-                        mRestrictMaster(i) = (CByte(CBool(datRow("R情報修正"))) And RESTRICT_SEARCH) = RESTRICT_SEARCH
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("R情報修正")) And RESTRICT_SEARCH) = RESTRICT_SEARCH
                     Case 601
-                        mRestrictMaster(i) = (CByte(CBool(datRow("R情報修正"))) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("R情報修正")) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
                     Case 602
-                        mRestrictMaster(i) = (CByte(CBool(datRow("R情報修正"))) And RESTRICT_CANCEL) = RESTRICT_CANCEL
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("R情報修正")) And RESTRICT_CANCEL) = RESTRICT_CANCEL
                     Case 603
-                        mRestrictMaster(i) = (CByte(CBool(datRow("R情報修正"))) And 16) = 16
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("R情報修正")) And 16) = 16
                     Case 610
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rマスタ登録"))) And RESTRICT_SEARCH) = RESTRICT_SEARCH
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rマスタ登録")) And RESTRICT_SEARCH) = RESTRICT_SEARCH
                     Case 611
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rマスタ登録"))) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rマスタ登録")) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
                     Case 612
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rマスタ登録"))) And RESTRICT_CANCEL) = RESTRICT_CANCEL
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rマスタ登録")) And RESTRICT_CANCEL) = RESTRICT_CANCEL
                     Case 613
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rマスタ登録"))) And 16) = 16
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rマスタ登録")) And 16) = 16
                     Case 620
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rホスト連携"))) And RESTRICT_SEARCH) = RESTRICT_SEARCH
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rホスト連携")) And RESTRICT_SEARCH) = RESTRICT_SEARCH
                     Case 621
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rホスト連携"))) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rホスト連携")) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
                     Case 622
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rホスト連携"))) And RESTRICT_CANCEL) = RESTRICT_CANCEL
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rホスト連携")) And RESTRICT_CANCEL) = RESTRICT_CANCEL
                     Case 623
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rホスト連携"))) And 16) = 16
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rホスト連携")) And 16) = 16
                     Case 624
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rホスト連携"))) And 32) = 32
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rホスト連携")) And 32) = 32
                     Case 630
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rサーバー管理"))) And RESTRICT_SEARCH) = RESTRICT_SEARCH
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rサーバー管理")) And RESTRICT_SEARCH) = RESTRICT_SEARCH
                     Case 631
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rサーバー管理"))) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rサーバー管理")) And RESTRICT_ACCEPT) = RESTRICT_ACCEPT
                     Case 632
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rサーバー管理"))) And RESTRICT_CANCEL) = RESTRICT_CANCEL
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rサーバー管理")) And RESTRICT_CANCEL) = RESTRICT_CANCEL
                     Case 633
-                        mRestrictMaster(i) = (CByte(CBool(datRow("Rサーバー管理"))) And 16) = 16
+                        mRestrictMaster(i) = (Me.getMasterRestrictBit(datRow("Rサーバー管理")) And 16) = 16
                     Case 700
                         mRestrictMaster(i) = CBool(datRow("Rバーコード設計"))
                     Case 701
