@@ -622,6 +622,7 @@ Partial Public Class _22_時間別投票状況
         cnt_lst.Rows.Clear()
         cnt_lst.Rows.Add(1)
 
+        If Not chk_Xls.Checked Then SetDispColumn(False)
         errorNo = 1
         If Not UseExcel(excelBase) Then
             Return False
@@ -888,9 +889,9 @@ Partial Public Class _22_時間別投票状況
                     ' when the name is unique, so "TCNT" still finds it.
                     tcnt = row.Field(Of Int32)("TCNT")
                     Dim ikode As Integer
-                    ' Field(Of Byte) needs 性別 to hold a Byte. A DBNull there raises an exception
-                    ' instead of being skipped. Values other than 1 and 2 are ignored.
-                    Select Case row.Field(Of Byte)("性別")
+                    ' A DBNull in 性別 reads as 0 and is skipped. Values other than 1 and 2 are
+                    ' ignored.
+                    Select Case row.Field(Of Byte?)("性別").GetValueOrDefault()
                         Case 1
                             ikode = row.Field(Of Int32)("時刻コード")
                             .lp_m(ikode) += tcnt
@@ -1369,7 +1370,7 @@ Partial Public Class _22_時間別投票状況
             senkyo_id = SenkyoInf(sen_na.SelectedIndex).ID.ToString
             ' "ALL" in the lower combo means no ward filter.
             rg = Not Strings.Left(_CmbKu_1.Text, 3) = "ALL"
-            dt = GetExistsDate(w_cd, NowDate, senkyo_id, rg)
+            dt = GetExistsDate(w_cd, NowDate, sen_na.SelectedValue.ToString, rg)
 
             If dt.Rows.Count > 0 Then
                 ALLPutCnt = ALLPutCnt + 1
@@ -1497,7 +1498,7 @@ Partial Public Class _22_時間別投票状況
 
     Private Sub cnt_lst_CellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles cnt_lst.CellMouseDoubleClick
         '    ↑　セルのダブルクリック
-        If e.RowIndex < 1 Then Return
+        If e.RowIndex < 0 Then Return
         If e.ColumnIndex = 0 Then Return
 
         _d_wk_day_2.Text = cnt_lst(e.ColumnIndex, e.RowIndex).Value
@@ -2023,6 +2024,7 @@ L0:
     ''' Batch form of LST_prin_ToExcel, using the template excelBasePart.
     ''' </summary>
     Private Function LST_prin_all_ToExcel(ByRef IDX As Short, ByRef P_i As Short) As Boolean
+        On Error GoTo L0
         Dim dic = New Dictionary(Of PageBasicData, 時間別投票())
         cnt_all_put_ToExcel(1, P_i, dic)
         If ALLPutCnt = 0 Then
@@ -2057,6 +2059,18 @@ L0:
         job_msg.Text = ""
         job_msg.Refresh()
 
+        On Error GoTo 0
+        Exit Function
+L0:
+        ALLPutFlg = False
+        ALLPutCnt = 0
+        If errorNo = 4 Then
+            ShowErrorBox(AppGlobal.User, "印刷処理中にエラーが発生しました。", Err.GetException.GetBaseException)
+        ElseIf errorNo = 3 Then
+            ShowErrorBox(AppGlobal.User, "印刷データ書込み中にエラーが発生しました。", Err.GetException.GetBaseException)
+        Else
+            ShowErrorBox(AppGlobal.User, "印刷データ取得中にエラーが発生しました。", Err.GetException.GetBaseException)
+        End If
         On Error GoTo 0
     End Function
 
@@ -2482,10 +2496,10 @@ L0:
             sqlElseLogic = ", True, {0})"
 
         End If
-        ' The first branch reads row 1, so the table needs at least two rows. With no rows the
-        ' method has already returned an empty string.
+        ' The first branch reads row 1, or row 0 when the table has only one row. With no rows
+        ' the method has already returned an empty string.
         Dim returnResult As String = String.Format(sqlIfFullString, checkColumn,
-                                       getTimeSql(1),
+                                       getTimeSql(If(timeTable.Rows.Count > 1, 1, 0)),
                                        getTimeSqlKode(0))
         Dim sFmt As String = sqlWhenElseString
         For i = 1 To timeTable.Rows.Count - 2
