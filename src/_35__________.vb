@@ -175,6 +175,9 @@ Partial Public Class _35_代理投票事務処理簿
             ' 3 for writing the row.
             If errorNo = 1 Then
                 ShowErrorBox(AppGlobal.User, "印刷用MDB操作中にエラーが発生しました。", ex)
+                If mDatabase IsNot Nothing AndAlso mDatabase.mConnection IsNot Nothing Then
+                    mDatabase.mConnection.Close()
+                End If
             End If
             If errorNo = 2 Then
                 If MySql <> "" Then
