@@ -59,7 +59,7 @@ Partial Public Class _39_二重登録通知書
             End If
         Next
         ' Holds the upper bound, so one election gives 0.
-        mSenCNT = SenkyoInf.GetUpperBound(0)
+        mSenCNT = t_cn - 1
 
         frm_sw = 0
         i_day_soufu.Text = AppGlobal.Format.ToJP(Today, "gggy年M月d日")
@@ -74,14 +74,14 @@ Partial Public Class _39_二重登録通知書
             MySql = "select c_data from 投票区マスタ " &
                     "where c_key='" & Replace(_i_tok_0.Text, "'", "''") & "';"
             adcdtb = AppGlobal.DB.GetDataTable(MySql)
-            If i_errwin <> 0 Then
+            If adcdtb.Rows.Count <> 0 Then
                 _d_tok_0.Text = DispString(adcdtb.Rows(0).Item("c_data"), 1, 0)
             End If
 
             MySql = "select c_data from 投票区マスタ " &
                     "where c_key='" & Replace(_i_tok_1.Text, "'", "''") & "';"
             adcdtb = AppGlobal.DB.GetDataTable(MySql)
-            If i_errwin <> 0 Then
+            If adcdtb.Rows.Count <> 0 Then
                 _d_tok_1.Text = DispString(adcdtb.Rows(0).Item("c_data"), 1, 0)
             End If
 
