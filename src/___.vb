@@ -89,6 +89,7 @@ Partial Public Class 署名簿帳票
         End If
 
         TBcount = Table.Rows.Count
+        GetPrintData4 = TBcount
         ReDim Arr(Table.Rows.Count - 1, 2)
 
         For I = 0 To Table.Rows.Count - 1
@@ -204,7 +205,7 @@ Partial Public Class 署名簿帳票
 
         If SaveMode Then
             SaveDlg.Title = "ファイル出力先の選択"
-            SaveDlg.Filter = "Excelファイル(*.xls)|*.xls|すべてのファイル(*.*)|*.*"
+            SaveDlg.Filter = "Excelファイル(*.xlsx)|*.xlsx|すべてのファイル(*.*)|*.*"
             SaveDlg.FilterIndex = 1
             SaveDlg.FileName = "簿冊別署名数内訳.xlsx"
             SaveDlg.ShowDialog()
@@ -220,7 +221,7 @@ ExitTrap:
         On Error GoTo 0
         Exit Function
 ErrTrap:
-        TBox.Dispose()
+        If TBox IsNot Nothing Then TBox.Dispose()
         MsgBox(Err.Description, MsgBoxStyle.Critical, My.Application.Info.Description)
         GoTo ExitTrap
 
@@ -423,7 +424,7 @@ ErrTrap:
 
         If SaveMode Then
             SaveDlg.Title = "ファイル出力先の選択"
-            SaveDlg.Filter = "Excelファイル(*.xls)|*.xls|すべてのファイル(*.*)|*.*"
+            SaveDlg.Filter = "Excelファイル(*.xlsx)|*.xlsx|すべてのファイル(*.*)|*.*"
             SaveDlg.FilterIndex = 1
             SaveDlg.FileName = "保留一覧.xlsx"
             SaveDlg.ShowDialog()
