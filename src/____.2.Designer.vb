@@ -107,7 +107,7 @@ Partial Class 施設一覧
         Me.FacilitiesNameRetrievalText.Size = New System.Drawing.Size(591, 30)
         Me.FacilitiesNameRetrievalText.StopEnterBeep = False
         Me.FacilitiesNameRetrievalText.TabIndex = 1
-        Me.FacilitiesNameRetrievalText.Text = "1234"
+        Me.FacilitiesNameRetrievalText.Text = ""
         Me.FacilitiesNameRetrievalText.UseFitFont = False
         Me.FacilitiesNameRetrievalText.UseKeyFocusEnter = False
         Me.FacilitiesNameRetrievalText.UseKeyFocusTab = True
@@ -879,7 +879,7 @@ Partial Class 施設一覧
         Me.ZipCodeSearchText.Size = New System.Drawing.Size(76, 30)
         Me.ZipCodeSearchText.StopEnterBeep = False
         Me.ZipCodeSearchText.TabIndex = 3
-        Me.ZipCodeSearchText.Text = "1234567"
+        Me.ZipCodeSearchText.Text = ""
         Me.ZipCodeSearchText.UseFitFont = False
         Me.ZipCodeSearchText.UseKeyFocusEnter = False
         Me.ZipCodeSearchText.UseKeyFocusTab = True
