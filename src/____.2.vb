@@ -34,11 +34,11 @@ Partial Public Class 施設一覧
         If Not btnColorRef Is Nothing Then
             ' Whenever btnColorRef is given, txtColorRef must also be non-Nothing and sit on a
             ' form, because the name of its top-level control is read here. Equals compares
-            ' ordinally, so Option Compare Text does not apply to this name test. Power users
-            ' called from any screen other than マスタ登録_施設 lose delete, import and export. Everyone
-            ' else gets delete, and import and export keep their designer setting. Because And
-            ' does not short-circuit, IsPowerUser is read even when the name matches.
-            If (Not txtColorRef.TopLevelControl.Name.Equals("マスタ登録_施設")) And AppGlobal.User.IsPowerUser Then
+            ' ordinally, so Option Compare Text does not apply to this name test. Users without
+            ' power-user rights called from any screen other than マスタ登録_施設 lose delete, import and
+            ' export. Everyone else gets delete, and import and export keep their designer setting.
+            ' Because And does not short-circuit, IsPowerUser is read even when the name matches.
+            If (Not txtColorRef.TopLevelControl.Name.Equals("マスタ登録_施設")) And Not AppGlobal.User.IsPowerUser Then
                 BtnDelete.Visible = False
                 BtnImportCSV.Visible = False
                 BtnExportCSV.Visible = False
