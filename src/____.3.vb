@@ -710,6 +710,7 @@ Partial Public Class 施設一覧
             With New マスタ登録_施設_マスタ更新(CType(Me.Owner, FormBasis), ofd.FileName)
                 'マスタ登録
                 .ShowDialog()
+                .Dispose()
                 'マスタ再検索
                 rtnValue = Me.DistrictList.SelectedIndex
                 Call Me.Form_Shown(sender, e)
@@ -828,7 +829,7 @@ Partial Public Class 施設一覧
                 For Each dr As System.Data.DataRow In dt.Rows
                     lineTarget = String.Empty
                     For i = 0 To dt.Columns.Count - 1
-                        If Len(lineTarget) > 0 Then lineTarget = lineTarget.ToString() & ","
+                        If i > 0 Then lineTarget = lineTarget.ToString() & ","
                         lineTarget = lineTarget.ToString() & dr.Item(i)
                     Next i
                     sw.WriteLine(lineTarget)
