@@ -81,7 +81,7 @@ Partial Public Class 施設一覧
         End If
         Dim check_ As DataTable = Nothing
         check_ = getHomeMasterData()
-        If (check_ Is Nothing) Or (check_.Rows.Count < 1) Then
+        If (check_ Is Nothing) OrElse (check_.Rows.Count < 1) Then
             ShowInformationBox(Me, "該当する施設は、未登録または既に削除されています。")
             HomeCodeTextbox.Select()
             Return False
@@ -89,7 +89,7 @@ Partial Public Class 施設一覧
         ' A facility still referenced as an absentee facility in the vote information cannot be
         ' deleted.
         check_ = checkVoteInformationData()
-        If Not (check_ Is Nothing) And (check_.Rows.Count > 0) Then
+        If Not (check_ Is Nothing) AndAlso (check_.Rows.Count > 0) Then
             ShowInformationBox(Me, "該当する施設は、投票情報に不在施設として登録されています。")
             HomeCodeTextbox.Select()
             Return False
@@ -248,7 +248,7 @@ Partial Public Class 施設一覧
         tmpTable_ = getHomeMasterData()
         ' A missing or empty lookup result means the facility is new: wKbn 0 inserts and wKbn 1
         ' updates.
-        If (tmpTable_ Is Nothing) Or (tmpTable_.Rows.Count < 1) Then
+        If (tmpTable_ Is Nothing) OrElse (tmpTable_.Rows.Count < 1) Then
             wKbn = 0
             message_ = "該当の地区・施設番号で施設を新規登録します。↓登録して宜しいですか？"
         Else
@@ -530,6 +530,7 @@ Partial Public Class 施設一覧
                 End If
             Catch ex As Exception
                 ShowErrorBox(User, "郵便番号の検索中にエラーが発生しました。", ex, sql_)
+                retResult_ = False
                 If (TypeOf (ex) Is MessageDialogErrorException) Then
                     aliveIndex_ = CType(ex, MessageDialogErrorException).DatabaseIndex
                 End If
