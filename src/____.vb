@@ -37,7 +37,7 @@ Public Class 接続解除
         If mFlg Then ' 処理が成功したとき
             mResult = Windows.Forms.DialogResult.OK
         Else
-            mResult = Windows.Forms.DialogResult.OK
+            mResult = Windows.Forms.DialogResult.Cancel
         End If
 
         Me.Close()
