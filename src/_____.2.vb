@@ -451,6 +451,7 @@ Public Class C項目名管理
         blnRc = BeginTransC()
 
         ' 登録処理実行
+        If blnRc = True Then
         For intIdx As Integer = 0 To obj項目名.GetUpperBound(0)
 
             ' Only existing rows are changed. As with 項目名登録, element 0's c_id applies to every
@@ -462,6 +463,7 @@ Public Class C項目名管理
             End If
 
         Next
+        End If
 
         If blnRc = True Then
             blnRc = CommitTransC()
