@@ -686,7 +686,8 @@ Public Class ラベル設定
         Try
             wTable = AppGlobal.DB.GetDataTable(wSql)
 
-            If wTable.Rows.Count < 1 Then
+            If wTable.Rows.Count < 1 _
+            OrElse Not wTable.Rows(0)("UpdateTime").Equals(Me.mLblSave_wTable.Rows(0)("UpdateTime")) Then
                 wMessage = "該当する情報が変更されている可能性があります。↓この画面を閉じた後、↓編集をやりなおして状態を確認してください。"
                 Call Me.ShowErrorBox(AppGlobal.User, wMessage, Nothing, wSql)
                 Me.Enabled = wEnalbe
@@ -696,9 +697,9 @@ Public Class ラベル設定
             Call Me.ShowErrorBox(AppGlobal.User, "ラベルレイアウトマスタの情報取得中にエラーが発生しました。", excp, wSql)
             If wTable Is Nothing = False Then
                 wTable.Dispose()
-                Me.Enabled = wEnalbe
-                Return False
             End If
+            Me.Enabled = wEnalbe
+            Return False
         End Try
 
         Me.Enabled = wEnalbe
@@ -726,7 +727,7 @@ Public Class ラベル設定
 
         wTable = Me.checkSettingMasterData()
 
-        If Not wTable Is Nothing And wTable.Rows.Count > 0 Then
+        If Not wTable Is Nothing AndAlso wTable.Rows.Count > 0 Then
             Call Me.ShowInformationBox(Me, "該当するフォーマットは、設定情報に削除できないフォーマットとして登録されています。")
             Call Me.FormatSelectCombobox.Select()
             Return False
@@ -934,7 +935,7 @@ Public Class ラベル設定
         ' catches a line whose primary is still 0.
         For index As Integer = 0 To 5
             If Me.mLineSet(index, 0) = 0 Then
-                Call Me.ShowInformationBox(Me, StrConv(index, VbStrConv.Uppercase) & "行目を入力してください。")
+                Call Me.ShowInformationBox(Me, StrConv(index + 1, VbStrConv.Uppercase) & "行目を入力してください。")
                 Call Me.ItemDetailListbox.Select()
                 Return False
             End If
@@ -946,7 +947,7 @@ Public Class ラベル設定
             '別コードで、登録されていないか
             wTable2 = Me.getLabelLayoutMasterData(2)
 
-            If Not wTable2 Is Nothing And wTable2.Rows.Count > 0 Then
+            If Not wTable2 Is Nothing AndAlso wTable2.Rows.Count > 0 Then
                 Call Me.ShowInformationBox(Me, "既に同じフォーマットが登録されています。")
                 Call Me.FormatNameTextbox.Select()
                 Return False
@@ -959,7 +960,7 @@ Public Class ラベル設定
             '新規の場合は、登録されていないか
             wTable2 = Me.getLabelLayoutMasterData(2)
 
-            If Not wTable2 Is Nothing And wTable2.Rows.Count > 0 Then
+            If Not wTable2 Is Nothing AndAlso wTable2.Rows.Count > 0 Then
                 Call Me.ShowInformationBox(Me, "既に同じフォーマットが登録されています。")
                 Call Me.FormatNameTextbox.Select()
                 Return False
@@ -992,7 +993,7 @@ Public Class ラベル設定
             '別コードで、登録されていないか
             wTable2 = Me.getLabelLayoutMasterData(2)
 
-            If Not wTable2 Is Nothing And wTable2.Rows.Count > 0 Then
+            If Not wTable2 Is Nothing AndAlso wTable2.Rows.Count > 0 Then
                 Call Me.ShowInformationBox(Me, "既に同じフォーマットが登録されています。")
                 Call Me.FormatNameTextbox.Select()
                 Return False
@@ -1003,7 +1004,7 @@ Public Class ラベル設定
             '新規の場合は、登録されていないか
             wTable2 = Me.getLabelLayoutMasterData(2)
 
-            If Not wTable2 Is Nothing And wTable2.Rows.Count > 0 Then
+            If Not wTable2 Is Nothing AndAlso wTable2.Rows.Count > 0 Then
                 Call Me.ShowInformationBox(Me, "既に同じフォーマットが登録されています。")
                 Call Me.FormatNameTextbox.Select()
                 Return False
