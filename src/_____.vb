@@ -427,7 +427,7 @@ Partial Public Class ホスト連携_データ取込Basis
     Private Sub ログコピー(ByVal strCopy元パス As String, ByVal strCopy先フォルダ As String)
 
         ' An empty path means that log was never produced, so nothing is copied.
-        If strCopy元パス <> "" Then
+        If strCopy元パス <> "" AndAlso strCopy先フォルダ <> "" Then
             Dim syncFile保存先 As String
             Dim strFileName As String
 
