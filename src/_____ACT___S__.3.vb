@@ -212,6 +212,7 @@ Partial Public Class 上流連携_ACT期日前S連携
             ' Progress continues from the seven fixed steps. Exit For stops at the first table
             ' that fails.
             intCount = 7
+            If Not objエラー情報.Isエラー Then
             For Each kvpTormedex In dicTormedex
                 objエラー情報 = M_sencom取り込み(obj処理件数, ActDB, kvpTormedex.Key, "20", kvpTormedex.Value, True)
                 intCount += 1
@@ -220,6 +221,7 @@ Partial Public Class 上流連携_ACT期日前S連携
                     Exit For
                 End If
             Next
+            End If
 
             With sbLog
                 .Length = 0
