@@ -173,15 +173,19 @@ Partial Public Class 上流連携_ACT期日前S連携
 
                 blnKey_登録Select = False
                 blnKey_DBAction = False
-                blnKey_DELEAction = False
-                With clss選挙人台帳管理     'サーバー側の取り込み処理ルーチン
-                    blnKey_DBAction = .選挙人台帳登録(stc選挙人台帳, False, False)
-                End With
+                If blnKey_DELEAction Then
+                    With clss選挙人台帳管理     'サーバー側の取り込み処理ルーチン
+                        blnKey_DBAction = .選挙人台帳登録(stc選挙人台帳, False, False)
+                    End With
+                End If
 
-                ' Rows with logic errors are still registered. Each row read adds exactly one to
+                ' Rows with logic errors are still registered, except a row without a personal code,
+                ' which is not registered and counts as a logic error. Each row read adds exactly one to
                 ' 正常登録, 論理エラー or 登録エラー, so after a full run 読込 equals the sum of the three. A row
                 ' that has logic errors but fails to register counts only as a registration error.
-                If blnKey_DBAction Then
+                If Not blnKey_DELEAction Then
+                    stc処理件数.論理エラー += 1
+                ElseIf blnKey_DBAction Then
                     If (sb論理エラー.Length <> 0) Then
                         stc処理件数.論理エラー += 1
                     Else
