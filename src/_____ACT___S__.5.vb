@@ -843,6 +843,9 @@ Partial Public Class 上流連携_ACT期日前S連携
 
         Catch ex As Exception
 
+            Me.Cursor = Cursors.Default
+            ShowErrorBox(AppGlobal.User, "指定されたＤＢへの接続でエラーが発生しました。", ex)
+
         End Try
 
         ' Runs after both success and failure, because exceptions above are caught.
