@@ -216,6 +216,8 @@ Public Class 署名簿_補正登録
 
         '照合
         Me.getMasterCheck()
+
+        mIsEdit = False
     End Sub
 
     '補正更新ボタンをクリックしたときに発生します。
@@ -262,6 +264,14 @@ Public Class 署名簿_補正登録
             End If
         End If
 
+        If Me.TxtSignDay.Text.Trim.Length > 0 Then
+            If Not IsDate(Me.TxtSignDay.Text) Then
+                Me.ShowInformationBox(Me, "署名簿記入日を正しく入力してください。")
+                Me.TxtSignDay.Focus()
+                Exit Sub
+            End If
+        End If
+
         ' The kana name must be half-width, matching the half-width katakana IME fixed on that
         ' box.
         If Not iClass.Check半角(Me.TxtKanaName.Text) Then
@@ -289,6 +299,7 @@ Public Class 署名簿_補正登録
 
         '成功終了メッセージ
         If ret = True Then Call Me.ShowInformationBox(Me, "登録が完了しました。")
+        If ret = False Then Exit Sub
 
         '望む返り値１
         Me.ResultTok = Me.mTokNum
@@ -328,6 +339,8 @@ Public Class 署名簿_補正登録
 
         '照合
         Me.getMasterCheck()
+
+        mIsEdit = False
     End Sub
 
     Private Sub Form_FormClosing(ByVal sender As Object, _
@@ -477,7 +490,7 @@ Public Class 署名簿_補正登録
 
         ret = False
         dt = Me.getTableData(sqlStr, "執行日取得中にエラーが発生しました。")
-        If dt.Rows.Count > 0 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             Me.mExecuteDay = Me.GetDate(dt.Rows(0)("執行日"))
             ret = True
         End If
@@ -499,7 +512,7 @@ Public Class 署名簿_補正登録
 
         ret = False
         dt = Me.getTableData(sqlStr, "個人番号取得中にエラーが発生しました。")
-        If dt.Rows.Count > 0 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             Me.mPersonalNum = Me.GetInteger(dt.Rows(0)("個人番号生成"))
             ret = True
         End If
@@ -539,7 +552,7 @@ Public Class 署名簿_補正登録
         Dim dt As DataTable = Nothing
         ret = False
         dt = Me.getTableData(sqlStr, "台帳情報取得中にエラーが発生しました。")
-        If dt.Rows.Count > 0 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             ret = True
         End If
 
@@ -694,6 +707,7 @@ Public Class 署名簿_補正登録
                         Exit For
                     End If
                 Next
+                If RetVal = False Then Exit For
             Next
 
         Catch ex As MessageDialogErrorException
@@ -757,6 +771,7 @@ Public Class 署名簿_補正登録
         Dim sqlCheck As String = "SELECT CodeI,CodeS FROM 照合マスタ ORDER BY CodeI"
         Dim dtcheck As DataTable = Nothing
         dtcheck = Me.getTableData(sqlCheck, "照合情報取得中にエラーが発生しました。")
+        If dtcheck Is Nothing Then Exit Sub
         Dim i As Integer
         For i = 0 To dtcheck.Rows.Count - 1
             Me.CmbCheck.Items.Add(New CodeItemString("" & Me.GetString(dtcheck.Rows(i)("CodeS")) & "", "" & Me.GetString(dtcheck.Rows(i)("CodeI")) & ""))
