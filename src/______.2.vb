@@ -195,7 +195,7 @@ Public Class 帳票メニュー
 
         Dim ListIndex As Integer
         Dim ListText As String
-        Dim WorkButton As ControlBasisButton = New ControlBasisButton
+        Dim WorkButton As ControlBasisButton = Nothing
         Dim ListCode As Integer
 
         Dim DT As DataTable = Nothing
@@ -213,6 +213,8 @@ Public Class 帳票メニュー
                 ListIndex = DispNumber(DT.Rows(i).Item("DataI"))
                 ListText = DispString(DT.Rows(i).Item("DataS"), 1, 0)
                 ListCode = DispNumber(DT.Rows(i).Item("CodeI"))
+                WorkButton = FindReportButton(ListCode)
+                If WorkButton Is Nothing Then Continue For
                 '配置
                 WorkButton.Top = (ListIndex - 1) * 50 + 35     '高さ設定
                 ' The groups add 0, 20, 40 and 60 to the tab index, which keeps them separate
@@ -240,6 +242,8 @@ Public Class 帳票メニュー
                 ListIndex = DispNumber(DT.Rows(i).Item("DataI"))
                 ListText = DispString(DT.Rows(i).Item("DataS"), 1, 0)
                 ListCode = DispNumber(DT.Rows(i).Item("CodeI"))
+                WorkButton = FindReportButton(ListCode)
+                If WorkButton Is Nothing Then Continue For
                 '配置
                 WorkButton.Top = (ListIndex - 1) * 50 + 35     '高さ設定
                 WorkButton.TabIndex = ListIndex + 20        'タブインデックス
@@ -262,6 +266,8 @@ Public Class 帳票メニュー
                 ListIndex = DispNumber(DT.Rows(i).Item("DataI"))
                 ListText = DispString(DT.Rows(i).Item("DataS"), 1, 0)
                 ListCode = DispNumber(DT.Rows(i).Item("CodeI"))
+                WorkButton = FindReportButton(ListCode)
+                If WorkButton Is Nothing Then Continue For
                 '配置
                 WorkButton.Top = (ListIndex - 1) * 50 + 35     '高さ設定
                 WorkButton.TabIndex = ListIndex + 40    'タブインデックス
@@ -285,6 +291,8 @@ Public Class 帳票メニュー
                 ListIndex = DispNumber(DT.Rows(i).Item("DataI"))
                 ListText = DispString(DT.Rows(i).Item("DataS"), 1, 0)
                 ListCode = DispNumber(DT.Rows(i).Item("CodeI"))
+                WorkButton = FindReportButton(ListCode)
+                If WorkButton Is Nothing Then Continue For
                 '配置
                 WorkButton.Top = (ListIndex - 1) * 50 + 35     '高さ設定
                 WorkButton.TabIndex = ListIndex + 60    'タブインデックス
@@ -301,6 +309,12 @@ Public Class 帳票メニュー
         DT.Dispose()
 
     End Sub
+
+    Private Function FindReportButton(ByVal code As Integer) As ControlBasisButton
+        Dim Found As Control() = Me.Controls.Find("cmdPrt" & code.ToString("00"), True)
+        If Found.Length > 0 Then Return TryCast(Found(0), ControlBasisButton)
+        Return Nothing
+    End Function
 
     Private Sub cmdPrt40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrt40.Click
 
