@@ -53,13 +53,16 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim mdbCommandBuilder As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim mdbCommand As System.Data.OleDb.OleDbCommand = Nothing
+
         Try
 
             ' The builder produces the INSERT used by Update from the adapter's SelectCommand. The
             ' local SELECT must therefore cover every column set below.
-            Dim mdbCommandBuilder As New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
+            mdbCommandBuilder = New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
             Dim strSQL As String = "SELECT * FROM 投票立会人情報;"
-            Dim mdbCommand As New System.Data.OleDb.OleDbCommand(strSQL, Me.mdbDatabase.mConnection)
+            mdbCommand = New System.Data.OleDb.OleDbCommand(strSQL, Me.mdbDatabase.mConnection)
 
             Me.mdbAdapter.SelectCommand = mdbCommand
             ' The existing local rows are loaded only to give the table its schema. They stay
@@ -147,6 +150,11 @@ Partial Public Class 上流連携_当日用分割処理
 
         Catch ex As Exception
             Me.ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mdbCommand IsNot Nothing Then mdbCommand.Dispose()
+            If mdbCommandBuilder IsNot Nothing Then mdbCommandBuilder.Dispose()
+            If Me.mdbDataSet IsNot Nothing AndAlso Me.mdbDataSet.Tables("投票立会人情報") IsNot Nothing Then
+                Me.mdbDataSet.Tables("投票立会人情報").Clear()
+            End If
             Return False
         End Try
 
@@ -190,11 +198,14 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim mdbCommandBuilder As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim mdbCommand As System.Data.OleDb.OleDbCommand = Nothing
+
         Try
 
-            Dim mdbCommandBuilder As New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
+            mdbCommandBuilder = New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
             Dim strSQL As String = "SELECT * FROM 投票録集計情報;"
-            Dim mdbCommand As New System.Data.OleDb.OleDbCommand(strSQL, Me.mdbDatabase.mConnection)
+            mdbCommand = New System.Data.OleDb.OleDbCommand(strSQL, Me.mdbDatabase.mConnection)
 
             Me.mdbAdapter.SelectCommand = mdbCommand
             Me.mdbAdapter.Fill(Me.mdbDataSet, "投票録集計情報")
@@ -242,6 +253,11 @@ Partial Public Class 上流連携_当日用分割処理
 
         Catch ex As Exception
             Me.ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mdbCommand IsNot Nothing Then mdbCommand.Dispose()
+            If mdbCommandBuilder IsNot Nothing Then mdbCommandBuilder.Dispose()
+            If Me.mdbDataSet IsNot Nothing AndAlso Me.mdbDataSet.Tables("投票録集計情報") IsNot Nothing Then
+                Me.mdbDataSet.Tables("投票録集計情報").Clear()
+            End If
             Return False
         End Try
 
