@@ -291,7 +291,7 @@ Partial Public Class 情報修正_個人情報修正
                 ' 現在は施設コードで代用
                 SQLtext = "SELECT COUNT(*) FROM 選挙人台帳 WHERE 個人番号<>" & wKeyPersonal.ToString & " AND 名簿区分=" & _
                         GetSqlStringValue(wKeyListCode.ToString) & " AND 執行日=" & GetSqlDayValue(wKeyExecute) & _
-                        " AND 投票区コード=" & GetSqlStringValue(CStr(PersonInfoDGV.Item(2, 9).Value)) & _
+                        " AND 投票区コード" & VoteCodeValue & _
                         " AND 簿冊番号 " & Personal & " AND 頁番号 " & Personal2 & " AND 行番号" & FacilityCodeValue & _
                         " AND 性別=" & ToSqlNumber(CStr(PersonInfoDGV.Item(2, 10).Value)) & " ; "
                 SQLComand(0).CommandText = SQLtext
