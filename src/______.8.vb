@@ -397,7 +397,11 @@ Partial Public Class 情報修正_投票情報修正
             Return False
         End If
         If strデータ.Length > 0 Then
-            lngデータ = CLng(strデータ)
+            Try
+                lngデータ = CLng(strデータ)
+            Catch ex As OverflowException
+                lngデータ = Long.MaxValue
+            End Try
         End If
 
         ' An empty cell leaves lngデータ at Long.MinValue, which always passes this check and is then
@@ -436,7 +440,11 @@ Partial Public Class 情報修正_投票情報修正
             ' lngデータ is not reset between the IDs. When this cell is empty, the check below
             ' compares the previous ID's value, which has already passed the same limit, and NULL
             ' is stored.
-            lngデータ = CLng(strデータ)
+            Try
+                lngデータ = CLng(strデータ)
+            Catch ex As OverflowException
+                lngデータ = Long.MaxValue
+            End Try
         End If
 
         If lngデータ > lngValue Then
@@ -469,7 +477,11 @@ Partial Public Class 情報修正_投票情報修正
             Return False
         End If
         If strデータ.Length > 0 Then
-            lngデータ = CLng(strデータ)
+            Try
+                lngデータ = CLng(strデータ)
+            Catch ex As OverflowException
+                lngデータ = Long.MaxValue
+            End Try
         End If
 
         If lngデータ > lngValue Then
@@ -525,7 +537,11 @@ Partial Public Class 情報修正_投票情報修正
         End If
 
         If strデータ.Length > 0 Then
-            lngデータ = CLng(strデータ)
+            Try
+                lngデータ = CLng(strデータ)
+            Catch ex As OverflowException
+                lngデータ = Long.MaxValue
+            End Try
         End If
 
         If lngデータ > lngValue Then
