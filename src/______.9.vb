@@ -469,6 +469,16 @@ Public Class 端末情報登録
         setTerminal = DirectCast(mSettings(CmbTerminal.SelectedIndex), TerminalSetting)
 
         If (getInputValues(setTerminal) = False) Then
+            ' The cached setting is reloaded from the database so that the values copied before
+            ' the failed check do not remain in it.
+            Try
+                Call setTerminal.GetSetting(AppGlobal.DB, DirectCast(CmbTerminal.SelectedItem, CodeItemString).Code)
+
+            Catch ex As Exception
+                Call ShowErrorBox(AppGlobal.User, "端末設定の取得中にエラーが発生しました。", ex)
+
+            End Try
+
             Exit Sub
 
         End If
