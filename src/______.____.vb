@@ -268,7 +268,7 @@ Public Class 端末情報登録_接続設定
         ElseIf wSqlServer.Length > 0 And wSqlCatalog.Length < 1 Then
             '設定先が未入力の場合、
             ShowErrorBox(AppGlobal.User, LblSqlCatalog.Text & "を指定してください。")
-            Me.TxtSqlServer.Focus()
+            Me.TxtSqlCatalog.Focus()
             Exit Sub
 
         End If
@@ -765,6 +765,8 @@ Public Class 端末情報登録_接続設定
     Private Sub TextInput_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _
                 TxtMdbPassword.TextChanged, _
                 TxtMdbPath.TextChanged, _
+                TxtMdbPasswordSub.TextChanged, _
+                TxtMdbPathSub.TextChanged, _
                 TxtSqlPassword.TextChanged, _
                 TxtSqlUserID.TextChanged, _
                 TxtSqlCatalog.TextChanged, _
