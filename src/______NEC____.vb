@@ -99,7 +99,7 @@ Public Class ホスト連携_NEC資格設定
         ElseIf Not Integer.TryParse(Me.txtレコード長.Text, int) Then
 
             strMsg = "レコード長を入力してください。"
-        ElseIf Not Integer.TryParse(Me.txtフラグ位置.Text, int) Then
+        ElseIf Not Integer.TryParse(Me.txtフラグ位置.Text, int) OrElse int < 9 Then
 
             strMsg = "フラグ位置を入力してください。"
         End If
@@ -182,6 +182,8 @@ Public Class ホスト連携_NEC資格設定
                     ' int読込行数 counts only successful reads, so adding 1 gives the row that failed.
                     strメッセージ &= vbCrLf & "  読み込み行番号：" & (int読込行数 + 1).ToString
                     strメッセージ &= vbCrLf & "  " & .エラー内容
+                    ShowInformationBox(Me, strメッセージ)
+                    Exit Do
                 Else
                     ' Field 0 is the person number and field 2 is the flag. Only the exact text
                     ' "1" counts as a match.
