@@ -188,9 +188,13 @@ Public Class 投票用紙交付数
 
         For i = 0 To EditPanel.Controls.Count - 1
             Try
-                DirectCast(EditPanel.Controls(i), ControlBasisTextbox).Text = String.Empty
-                DirectCast(EditPanel.Controls(i), RadioButton).Checked = False
-                DirectCast(EditPanel.Controls(i), CheckBox).Checked = False
+                If TypeOf EditPanel.Controls(i) Is RadioButton Then
+                    DirectCast(EditPanel.Controls(i), RadioButton).Checked = False
+                ElseIf TypeOf EditPanel.Controls(i) Is CheckBox Then
+                    DirectCast(EditPanel.Controls(i), CheckBox).Checked = False
+                Else
+                    DirectCast(EditPanel.Controls(i), ControlBasisTextbox).Text = String.Empty
+                End If
             Catch ex As Exception
                 Try
                     DirectCast(EditPanel.Controls(i), ControlBasisCombobox).SelectedIndex = -1
@@ -326,7 +330,7 @@ jmpGood:
         UseWaitCursor = False
         Cursor = Cursors.Default
         Enabled = True
-        mSW_ReDraw = True
+        mSW_ReDraw = sw
 
     End Sub
 
@@ -770,6 +774,9 @@ jmpGood:
         End If
 
         data = getCountData(pPlace, pDate)
+        If data Is Nothing Then
+            Exit Sub
+        End If
 
         For Each stateValue In states
             manCount = getCountByStateSex(data, stateValue.Key, "1")
