@@ -65,7 +65,7 @@ Partial Public Class _39_二重登録通知書
         Dim intRepoMaxRow As Integer
         Dim pTableCount As Integer
 
-        Dim iCnt As Short
+        Dim iCnt As Integer
         Dim intIdouDay As Integer
         Dim JCode As String
         Dim MyDataTable As DataTable = Nothing
