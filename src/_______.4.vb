@@ -528,7 +528,7 @@ Public Class アカウント設定
         Try
 			dt = AppGlobal.DB.GetDataTable(sql)
 
-			If dt.Rows.Count < 1 Then
+			If dt.Rows.Count < 1 OrElse GetDate(dt.Rows(0)("UpdateTime")) <> mUserInfo.Sav_UpdateTime Then
                 Dim msg As String = String.Concat(New String() {"対応する情報が変更されている可能性があります。↓この画面を閉じた後、↓検索をやりなおして状態を確認してください。"})
                 ShowErrorBox(AppGlobal.User, msg, Nothing, sql)
 
@@ -540,9 +540,9 @@ Public Class アカウント設定
 
             If Not dt Is Nothing Then
                 dt.Dispose()
-                Me.Enabled = EnabledSave
-                Return False
             End If
+            Me.Enabled = EnabledSave
+            Return False
         End Try
         Me.Enabled = EnabledSave
         Return True
@@ -857,6 +857,16 @@ ENDLINE:
                     End If
                 Next
 
+                If GroupCombobox.SelectedIndex = -1 Then
+                    clearControls()
+                    mIsEdit = False
+                    ShowInformationBox(Me, "該当するＩＤはありません。")
+                    Me.UseWaitCursor = False
+                    Me.Cursor = Cursors.Default
+                    Me.Enabled = True
+                    Exit Sub
+                End If
+
                 '更新のときに比較したいデータを保存しておく
                 mUserInfo.Sav_ID = GetString(dt.Rows(0)("ID"))
                 mUserInfo.Sav_Password = GetString(dt.Rows(0)("パスワード"))
@@ -1037,6 +1047,7 @@ ENDLINE:
         Dim frm As New アカウント設定_ログインユーザー表示old
         frm.StartPosition = FormStartPosition.CenterParent
         frm.ShowDialog(Me)
+        frm.Dispose()
 
         mIsEdit = False
         Return True
