@@ -322,10 +322,10 @@ Public Partial Class バーコード設定
                     Exit Sub
                 End If
                 '表示されているデータベースの中に定義されているものより小さな値を入力した時　”入力された値が設定中の値より小さいが本当に登録しますか？”確認メッセージを表示後処理
-                For j = 0 To Me.LstItem.Items.Count - 1
-                    If DirectCast(Me.LstItem.Items(j), BarcodeItem).Code = Me.mSaveItems(i).Code Then
-                        If DirectCast(Me.LstItem.Items(j), BarcodeItem).Format.Length > intPlace Then
-                            strText = "入力された値が" & DirectCast(Me.LstItem.Items(j), BarcodeItem).Name & "の桁数(" & DirectCast(Me.LstItem.Items(j), BarcodeItem).Format.Length.ToString & "桁)よりも小さい値になっています。↓実際に登録されている値によっては、バーコード書式に支障がでる可能性があります。↓↓この値のまま保存を行っても宜しいですか？"
+                For j = 0 To Me.mDefaultItems.Length - 1
+                    If Me.mDefaultItems(j).Code = Me.mSaveItems(i).Code Then
+                        If Me.mDefaultItems(j).Format.Length > intPlace Then
+                            strText = "入力された値が" & Me.mDefaultItems(j).Name & "の桁数(" & Me.mDefaultItems(j).Format.Length.ToString & "桁)よりも小さい値になっています。↓実際に登録されている値によっては、バーコード書式に支障がでる可能性があります。↓↓この値のまま保存を行っても宜しいですか？"
                             If Me.ShowQuestionBox(Me, strText, False) Then
                                 Exit For
 
