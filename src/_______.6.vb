@@ -514,11 +514,17 @@ Public Class プリンター設定
                     End If
                     ' Each slot is written in its own transaction, so slots saved before a failing
                     ' one stay saved.
-                    updatePrinter()
+                    If Not updatePrinter() Then Exit Sub
+                    FG_txt(i) = True
+                    If i = 10 Then
+                        MySql = "UPDATE tormedex SET c_ad1 = @ovl WHERE c_id = '" & Com_ID & "' AND c_key = '" & i & "';"
+                        If Not updatePrinter(Trim(LblOvlPath.Text)) Then Exit Sub
+                    End If
                 Else
                     If FG_txt(i) Then
                         MySql = "DELETE FROM tormedex WHERE c_id = '" & Com_ID & "' AND c_key = '" & i & "';"
-                        updatePrinter()
+                        If Not updatePrinter() Then Exit Sub
+                        FG_txt(i) = False
                     End If
                 End If
             Next i
@@ -623,7 +629,7 @@ Public Class プリンター設定
     ''' must affect exactly one row, otherwise an error is shown and the transaction rolls back.
     ''' Commit happens only if every command succeeded.
     ''' </summary>
-    Private Function updatePrinter() As Boolean
+    Private Function updatePrinter(Optional ByVal pValue As String = Nothing) As Boolean
         Dim tran() As System.Data.Common.DbTransaction = Nothing
         Dim com() As System.Data.Common.DbCommand = Nothing
 
@@ -643,7 +649,7 @@ Public Class プリンター設定
                 com(cnt).Transaction = tran(cnt)
             Next
             For cnt As Integer = 0 To tran.Length - 1
-                Dim recCount As Integer = AppGlobal.DB.ExecuteCommandSql(com(cnt), tmp)
+                Dim recCount As Integer = AppGlobal.DB.ExecuteCommandSql(com(cnt), If(pValue Is Nothing, tmp, tmp.Replace("@ovl", Database.AddParameter(com(cnt), pValue))))
                 Result = (recCount = 1)
                 If Not (Result) Then
                     Dim noDialogError As MessageDialogErrorException = Nothing
