@@ -376,12 +376,14 @@ Public Class 自治体情報設定
             If DgvUSER01.CurrentCell.RowIndex = mPhoneNo1 Or DgvUSER01.CurrentCell.RowIndex = mPhoneNo2 Or DgvUSER01.CurrentCell.RowIndex = mFAXNo Then
                 If e.Control IsNot Nothing Then
                     Dim tb As TextBox = CType(e.Control, TextBox)
+                    RemoveHandler tb.KeyPress, AddressOf TextBox_KeyPress
                     AddHandler tb.KeyPress, AddressOf TextBox_KeyPress
                     mbinput = True
                 End If
             Else
                 If e.Control IsNot Nothing Then
                     Dim tb As TextBox = CType(e.Control, TextBox)
+                    RemoveHandler tb.KeyPress, AddressOf TextBox_KeyPress
                     AddHandler tb.KeyPress, AddressOf TextBox_KeyPress
                     mbinput = False
                 End If
@@ -405,6 +407,7 @@ Public Class 自治体情報設定
                 DgvUSER02.CurrentCell.RowIndex = mManageFee Then
                 If e.Control IsNot Nothing Then
                     Dim tb As TextBox = CType(e.Control, TextBox)
+                    RemoveHandler tb.KeyPress, AddressOf TextBox_KeyPress
                     AddHandler tb.KeyPress, AddressOf TextBox_KeyPress
                     mbinput = True
                 End If
@@ -414,6 +417,7 @@ Public Class 自治体情報設定
                 If (DgvUSER02.CurrentCell.RowIndex <> mDepositItem) Then
                     If e.Control IsNot Nothing Then
                         Dim tb As TextBox = CType(e.Control, TextBox)
+                        RemoveHandler tb.KeyPress, AddressOf TextBox_KeyPress
                         AddHandler tb.KeyPress, AddressOf TextBox_KeyPress
                         mbinput = False
                     End If
@@ -507,9 +511,9 @@ Public Class 自治体情報設定
     Private Sub DgvUSER02_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DgvUSER02.CellEndEdit
         Dim wValue As String = String.Empty
 
-        ' The row is matched by its displayed name, not its index, so changing the 処理手数料 label
+        ' The row is matched by its displayed name, not its index, so changing the 振込指定日 label
         ' text would stop this conversion.
-        If DgvUSER02.CurrentRow.Cells(COLIDX_NAME).Value.Equals(TARGETINFO_USER02(mManageFee).Text) AndAlso DgvUSER02(e.ColumnIndex, e.RowIndex).Value IsNot Nothing Then
+        If DgvUSER02.CurrentRow.Cells(COLIDX_NAME).Value.Equals(TARGETINFO_USER02(mPaymentDay).Text) AndAlso DgvUSER02(e.ColumnIndex, e.RowIndex).Value IsNot Nothing Then
             wValue = DgvUSER02(e.ColumnIndex, e.RowIndex).Value.ToString()
             ' Narrows full-width characters, such as full-width digits, before the value is
             ' reformatted. An empty result is left unchanged.
@@ -1001,7 +1005,7 @@ Public Class 自治体情報設定
         DgvUSER02.ScrollBars = ScrollBars.Both
         ' Row 9 is 振込種別コード. It is hidden but still built, so its loaded value is written back on
         ' save.
-        DgvUSER02.Rows(9).Visible = False
+        If DgvUSER02.Rows.Count > 9 Then DgvUSER02.Rows(9).Visible = False
         ' Overrides the designer width of 200 for the name column.
         DgvUSER01.Columns(0).Width = 320
         DgvUSER02.Columns(0).Width = 320
