@@ -71,6 +71,7 @@ Public Class パスワード確認
             ' Shift_JIS-named entries.
             readOptions.Encoding = System.Text.Encoding.GetEncoding(932)
             readOptions.StatusMessageWriter = System.Console.Out
+            Try
             Using mZip As ZipFile = ZipFile.Read(zipPath, readOptions)
 
                 mZip.Password = pwd
@@ -109,6 +110,10 @@ Public Class パスワード確認
                     .EndExtractProgress()
                 End With
             End Using
+            Catch readEx As Exception
+                Ex = readEx
+                extractOK = False
+            End Try
         End If
 
         Me.UseWaitCursor = False
@@ -326,7 +331,7 @@ Friend Class ZipProgress
             If pTotalBytesToTransfer > Integer.MaxValue Then
                 ' The ratio stays 1 for totals up to Integer.MaxValue, so the bar then counts
                 ' bytes directly.
-                mZip_Ratio = pTotalBytesToTransfer \ Integer.MaxValue
+                mZip_Ratio = (pTotalBytesToTransfer + Integer.MaxValue - 1) \ Integer.MaxValue
             End If
 
             '100回で完了するように、表示間隔を計算
