@@ -71,11 +71,11 @@ Public Class 帳票_署名簿_Basis
     ''' <remarks></remarks>
 
     Protected Overrides Sub OnFormClosed(e As System.Windows.Forms.FormClosedEventArgs)
-        ' Unlike 帳票_Basis, this form does not dispose itself after closing.
         If Me.BackgroundImage IsNot Nothing Then
             Me.BackgroundImage.Dispose()
             Me.BackgroundImage = Nothing
         End If
+        MyBase.OnFormClosed(e)
     End Sub
 
     ''' <summary>
