@@ -54,6 +54,8 @@ Public Class 帳票メニュー_Basis
 	''' </summary>
 	''' <param name="e">イベントパラメータ</param>
 	Protected Overrides Sub OnFormClosed(ByVal e As System.Windows.Forms.FormClosedEventArgs)
+		MyBase.OnFormClosed(e)
+
 		'リソースの廃棄
 		If Not (Me.BackgroundImage Is Nothing) Then
 			' Image.FromFile keeps the file locked until the image is disposed.
