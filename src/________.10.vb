@@ -44,7 +44,7 @@ Public Class システム動作区分
                 AppGlobal.System.SaveSystemData(AppGlobal.DB)
                 ' loadElectionData reports its own failure, so the completion message still
                 ' follows a failed reload.
-                loadElectionData(CmbChange.Text)
+                loadElectionData(If(String.IsNullOrEmpty(CmbChange.Text), Me.LblNow.Text, CmbChange.Text))
                 Me.ShowErrorBox(AppGlobal.User, "システム動作区分の変更完了しました。")
             Catch mex As MessageDialogErrorException
                 Me.ShowErrorBox(AppGlobal.User, "システム動作区分の変更中にエラーが発生しました。")
