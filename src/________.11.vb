@@ -739,10 +739,10 @@ Partial Public Class 受付画面制御設定
                             Try
                                 ' The combo code packs two values: the thousands part is the
                                 ' execute-day kind and the remainder is the digit count. For 2007,
-                                ' 2007 \ 1000 * 1000 gives 2000 and 2007 Mod 1000 gives 7; for 0
+                                ' (2007 \ 1000) * 1000 gives 2000 and 2007 Mod 1000 gives 7; for 0
                                 ' both parts are 0. showSetting rebuilds the code by adding the
                                 ' two back together.
-                                katAcceptExecuteDay = CType(intValue \ 1000 * 1000, AcceptExecuteDayKind)
+                                katAcceptExecuteDay = CType((intValue \ 1000) * 1000, AcceptExecuteDayKind)
                             Catch ex As Exception
                                 katAcceptExecuteDay = CType(AcceptExecuteDayKind.NONE, AcceptExecuteDayKind)
                             End Try
@@ -1133,7 +1133,7 @@ Partial Public Class 受付画面制御設定
         End Try
 
         '一覧にセルを配置する
-        For i5 As Integer = 0 To mTargets.Count - 1 Step 1
+        For i5 As Integer = 0 To If(blnResult, mTargets.Count - 1, -1) Step 1
             With CType(mTargets.Item(i5), TargetInformation)
                 ' Rows are added in mTargets order, so the row index and the list index stay
                 ' equal. DgvAccept_CellEndEdit relies on this.
