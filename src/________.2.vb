@@ -131,7 +131,7 @@ Public Class マスタ登録_施設
             Next
 
             dt = getHomeMasterData()
-            If Not dt Is Nothing And dt.Rows.Count > 0 Then
+            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 Call showHomeMasterData(dt)
             End If
 
@@ -336,7 +336,7 @@ Public Class マスタ登録_施設
     Private Sub HomeCodeText_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) _
     Handles HomeCodeTextbox.KeyPress
 
-        If e.KeyChar < "0"c Or e.KeyChar > "9"c Then
+        If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And Not e.KeyChar = vbBack Then
             e.Handled = True
         End If
 
@@ -375,7 +375,7 @@ Public Class マスタ登録_施設
     Private Sub ZIPCodeOneTextboxNumberOnly_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) _
     Handles ZIPCodeOneTextboxNumberOnly.KeyPress
 
-        If e.KeyChar < "0"c Or e.KeyChar > "9"c Then
+        If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And Not e.KeyChar = vbBack Then
             e.Handled = True
         End If
     End Sub
@@ -402,7 +402,7 @@ Public Class マスタ登録_施設
     Private Sub ZIPCodeTwoTextboxNumberOnly_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) _
     Handles ZIPCodeTwoTextboxNumberOnly.KeyPress
 
-        If e.KeyChar < "0"c Or e.KeyChar > "9"c Then
+        If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And Not e.KeyChar = vbBack Then
             e.Handled = True
         End If
     End Sub
@@ -437,7 +437,7 @@ Public Class マスタ登録_施設
     Private Sub TelephoneNumberTextboxNumberOnly_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) _
     Handles TelephoneNumberTextboxNumberOnly.KeyPress
 
-        ' Unlike the other number fields, the phone box also admits hyphen and Backspace.
+        ' Unlike the other number fields, the phone box also admits hyphen.
         If (e.KeyChar < "0"c Or e.KeyChar > "9"c) And
            Not e.KeyChar = "-"c And
            Not e.KeyChar = vbBack Then
@@ -600,9 +600,9 @@ Public Class マスタ登録_施設
             If Not (dt Is Nothing) Then
                 dt.Dispose()
                 dt = Nothing
-                Me.HomeCodeTextbox.Text = Nothing
-                Return
             End If
+            Me.HomeCodeTextbox.Text = Nothing
+            Return
         End Try
         dt.Dispose()
         dt = Nothing
@@ -701,6 +701,7 @@ Public Class マスタ登録_施設
             ElseIf (work.Length <> 3) Or (System.Text.RegularExpressions.Regex.IsMatch(work, "[^0-9]+")) Then
                 Me.ShowInformationBox(Me, "施設番号を正しく入力してください。")
                 Me.HomeCodeTextbox.Select()
+                Return False
             End If
         End If
 
@@ -768,7 +769,7 @@ Public Class マスタ登録_施設
         '該当データ存在確認
         If (cKbn = 2) Then
             dtTmp = Me.getHomeMasterData()
-            If dtTmp Is Nothing Or dtTmp.Rows.Count < 1 Then
+            If dtTmp Is Nothing OrElse dtTmp.Rows.Count < 1 Then
                 Me.ShowInformationBox(Me, "該当する施設は、未登録または既に削除されています。")
                 Me.HomeCodeTextbox.Select()
                 Return False
@@ -784,7 +785,7 @@ Public Class マスタ登録_施設
         If (cKbn = 2) Then
             ' A facility referred to by 投票情報.不在施設番号 (district code plus number) cannot be deleted.
             dtTmp = Me.checkVoteInformationData()
-            If Not dtTmp Is Nothing And dtTmp.Rows.Count > 0 Then
+            If Not dtTmp Is Nothing AndAlso dtTmp.Rows.Count > 0 Then
                 Me.ShowInformationBox(Me, "該当する施設は、投票情報に不在施設として登録されています。")
                 Me.HomeCodeTextbox.Select()
                 Return False
@@ -797,7 +798,7 @@ Public Class マスタ登録_施設
             ' Zero rows means the selected code is no longer in 施設分類マスタ. The list is reloaded and
             ' the user must choose again.
             dtTmp = Me.checkHomeClassMasterData()
-            If dtTmp IsNot Nothing And dtTmp.Rows.Count < 1 Then
+            If dtTmp IsNot Nothing AndAlso dtTmp.Rows.Count < 1 Then
                 Me.ShowInformationBox(Me, "既に地区情報が変更されています。")
 
                 resultFlgReturn1 = getHomeClassMasterData()
@@ -809,7 +810,7 @@ Public Class マスタ登録_施設
         '施設区分チェック
         If (cKbn = 1) Then
             dtTmp = Me.checkHomeDivideMasterData()
-            If dtTmp IsNot Nothing And dtTmp.Rows.Count < 1 Then
+            If dtTmp IsNot Nothing AndAlso dtTmp.Rows.Count < 1 Then
                 Me.ShowInformationBox(Me, "既に施設区分情報が変更されています。")
 
                 resultFlgReturn2 = getHomeDivideMasterData()
@@ -1167,7 +1168,7 @@ Public Class マスタ登録_施設
         ' The record and vote-information checks run again after the confirmation dialog, because
         ' checkInputData(2) ran before the user answered.
         dt = Me.getHomeMasterData()
-        If dt Is Nothing Or dt.Rows.Count < 1 Then
+        If dt Is Nothing OrElse dt.Rows.Count < 1 Then
             Me.ShowInformationBox(Me, "該当する施設は、未登録または既に削除されています。")
             Me.HomeCodeTextbox.Select()
             Return False
@@ -1175,7 +1176,7 @@ Public Class マスタ登録_施設
 
         '投票情報チェック
         dt = Me.checkVoteInformationData()
-        If Not dt Is Nothing And dt.Rows.Count > 0 Then
+        If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             Me.ShowInformationBox(Me, "該当する施設は、投票情報に不在施設として登録されています。")
             Me.HomeCodeTextbox.Select()
             Return False
@@ -1366,7 +1367,7 @@ Public Class マスタ登録_施設
         'マスタデータの存在チェック
         dt = Me.getHomeMasterData()
         ' No stored row means an insert (wKbn 0); an existing row is overwritten (wKbn 1).
-        If dt Is Nothing Or dt.Rows.Count < 1 Then
+        If dt Is Nothing OrElse dt.Rows.Count < 1 Then
             wKbn = 0
             wMessage = "該当の地区・施設番号で施設を新規登録します。↓登録して宜しいですか？"
         Else
@@ -1391,7 +1392,7 @@ Public Class マスタ登録_施設
 
         ' The district and division are checked again after the dialogs, just before writing.
         dt = checkHomeClassMasterData()
-        If dt IsNot Nothing And dt.Rows.Count < 1 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count < 1 Then
             Me.ShowInformationBox(Me, "既に地区情報が変更されています。")
             resultZoneCheck = getHomeClassMasterData()
             Me.DistrictCombobox.Select()
@@ -1399,7 +1400,7 @@ Public Class マスタ登録_施設
         End If
 
         dt = checkHomeDivideMasterData()
-        If dt IsNot Nothing And dt.Rows.Count < 1 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count < 1 Then
             Me.ShowInformationBox(Me, "既に施設区分情報が変更されています。")
             resultDevideCheck = getHomeDivideMasterData()
             Me.HomeDivideCombobox.Select()
@@ -1747,7 +1748,7 @@ Public Class マスタ登録_施設
             dt = getHomeMasterData()
             ' When the chosen key has no stored row, only the number and name from the dialog are
             ' shown.
-            If Not (dt Is Nothing) And dt.Rows.Count > 0 Then
+            If Not (dt Is Nothing) AndAlso dt.Rows.Count > 0 Then
                 Call showHomeMasterData(dt)
             End If
 
@@ -1830,6 +1831,7 @@ Public Class マスタ登録_施設
                 dt.Dispose()
                 dt = Nothing
             End If
+            Return
         End Try
 
         ' 郵便番号検索
