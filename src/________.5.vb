@@ -48,7 +48,7 @@ Partial Public Class マスタ登録_選挙
             Dim itemId As String
             ' Cells(0) must hold the election ID as text. Integer.Parse throws on an empty or
             ' non-numeric value.
-            itemId = ElectionDataDGV.CurrentRow.Cells(0).Value.ToString
+            itemId = ElectionDataDGV.Rows(i).Cells(0).Value.ToString
             Dim id As Integer = Integer.Parse(itemId)
             mDataDGV = AppGlobal.Election.GetElectionData(id)
             ' An unknown ID stops the whole batch here. Rows already handled stay processed, and
@@ -166,14 +166,16 @@ Partial Public Class マスタ登録_選挙
 
 
         Dim stringId As String = TxtElectionID.Text
-        ' Integer.Parse throws before the confirmation dialog if the ID box is empty or
-        ' non-numeric.
-        ElectionID = Integer.Parse(stringId)
-        If TxtElectionID.Text = stringId Then
+        ' An empty or non-numeric ID box stops here, before the confirmation dialog.
+        If Integer.TryParse(stringId, ElectionID) Then
             ElectionData = AppGlobal.Election.GetElectionData(ElectionID)
         Else
+            Me.UseWaitCursor = False
+            Me.Cursor = Cursors.Default
+            Me.Enabled = True
             ShowInformationBox(Me, "削除する選挙を選択してください。")
             ElectionDataDGV.Select()
+            Exit Sub
         End If
         ExecuteDayStr = TxtExecuteDay.Text
         ElectionNameStr = TxtElectionName.Text
@@ -195,7 +197,7 @@ Partial Public Class マスタ登録_選挙
         ' update.
         If hasUpdateError = True AndAlso CheckBox1.Checked = False Then hasUpdateError = checkCanDelete(ElectionData)
         Dim selectedId As Integer = CInt(TxtElectionID.Text)
-        If hasUpdateError = True Then updateData(mEditData, Nothing)
+        If hasUpdateError = True Then hasUpdateError = updateData(mEditData, Nothing) <> ADD_ITEM_ID
         ' Unchecked means a plain delete followed by polling-date cleanup. Checked means ずらし削除,
         ' which reloads the full election list instead.
         If CheckBox1.Checked = False Then
@@ -267,14 +269,13 @@ Partial Public Class マスタ登録_選挙
             Catch idbex As Exception
                 ShowErrorBox(AppGlobal.User, "情報の取得中にエラーが発生しました。", idbex, sql)
                 hasUpdateError = False
-            Finally
-                If dt Is Nothing Then
-                    dt.Dispose()
-                    dt = Nothing
-                End If
             End Try
-            showAllElectionData(dt)
-            updateNewElectionData()
+            If dt IsNot Nothing Then
+                showAllElectionData(dt)
+                dt.Dispose()
+                dt = Nothing
+            End If
+            If hasUpdateError = True Then updateNewElectionData()
 
         End If
         Me.UseWaitCursor = False
