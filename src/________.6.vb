@@ -14,10 +14,11 @@ Partial Public Class マスタ登録_選挙
 
         '入力内容確認
         Dim result As Boolean = Me.checkNowSaveData()
+        If result = False Then Return False
 
         ' The table is disposed in Finally, so nothing read in this block is kept past it.
         mElectionSave_wTable = Nothing
-        Dim wSQLStr As String = "DELETE FROM [選挙情報] WHERE [ID] > 0"
+        Dim wSQLStr As String = "SELECT * FROM [選挙情報] WHERE [ID] > 0"
 
         Try
             '前回内容保持
@@ -32,6 +33,8 @@ Partial Public Class マスタ登録_選挙
                 mElectionSave_wTable = Nothing
             End If
         End Try
+
+        wSQLStr = "DELETE FROM [選挙情報] WHERE [ID] > 0"
 
 
         Dim sqlTransaction() As System.Data.Common.DbTransaction = Nothing
@@ -59,8 +62,8 @@ Partial Public Class マスタ登録_選挙
             For i As Integer = 0 To sqlTransaction.Length - 1
                 Dim updateCount As Integer = DB.ExecuteCommandSql(sqlCommand(i), wSQLStr)
                 ' result keeps only the last command's outcome; earlier counts are overwritten,
-                ' and Commit below runs only if that last command affected exactly one row.
-                result = (updateCount = 1)
+                ' and Commit below runs only if that last command succeeded.
+                result = (updateCount >= 0)
             Next
 
 
@@ -109,6 +112,8 @@ Partial Public Class マスタ登録_選挙
             Next
             sqlTransaction = Nothing
         End If
+
+        If result = False Then Return False
 
         Dim NewElectionData As DataTable = Nothing
         Dim wRow As DataRow = Nothing
