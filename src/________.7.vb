@@ -492,7 +492,7 @@ Partial Public Class マスタ登録_選挙
             Return Nothing
         End If
 
-        Dim strSql As String = "DELETE [CodeI]AS[執行日ID],[DataD]AS[執行日],[DataS]AS[内容]" & _
+        Dim strSql As String = "DELETE" & _
                                " FROM [執行日IDマスタ];"
 
         Dim dtThis As DataTable = Nothing
@@ -775,7 +775,9 @@ Partial Public Class マスタ登録_選挙
             strWkDay = GetSqlDayValue(dtfDay)
         End If
         Dim dtElection As DataTable = Nothing
-        isOk = GetElectionDataAllControl("選挙情報", " WHERE [執行日] = " & strWkDay & ";", dtElection)
+        If 0 < strWkDay.Length Then
+            isOk = GetElectionDataAllControl("選挙情報", " WHERE [執行日] = " & strWkDay & ";", dtElection)
+        End If
         Call setElectionList()
 
     End Sub
