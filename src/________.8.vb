@@ -159,11 +159,7 @@ Partial Public Class マスタ登録_選挙
                     Dim wDayString As String = Format.ToJP(wWorkDay.AddDays(-1))
                     Label_TxtBeforeDayE.Text = wDayString
                     Label_TxtBeforeDayE.Visible = False
-                    If TxtBeforeDayS.Text.Length > 0 And TxtBeforeDayE.Text.Length > 0 Then
-                        Label_TxtBeforeDayE.Visible = True
-                        Label_Kara.Visible = True
-                        Label_TxtBeforeDayE.Text = TxtBeforeDayE.Text
-                    End If
+                    TxtBeforeDayE.Text = wDayString
                 End If
                 ' Once a polling day is shown, the early-voting end box cannot be edited.
                 TxtBeforeDayE.Enabled = False
@@ -204,6 +200,11 @@ Partial Public Class マスタ登録_選挙
             ''期日前開始日()
             If datElection.VoteStart <> DateTime.MinValue Then
                 TxtBeforeDayS.Text = Format.ToJP(datElection.VoteStart)
+            End If
+            If TxtBeforeDayS.Text.Length > 0 And TxtBeforeDayE.Text.Length > 0 Then
+                Label_TxtBeforeDayE.Visible = True
+                Label_Kara.Visible = True
+                Label_TxtBeforeDayE.Text = TxtBeforeDayE.Text
             End If
             ''登録基準日
             If datElection.EntryDatum <> DateTime.MinValue Then
@@ -444,7 +445,6 @@ Partial Public Class マスタ登録_選挙
         Catch ex As Exception
             ShowErrorBox(User, "情報の取得中にエラーが発生しました。", ex, wSelectSql)
             wFlagContinue = False
-        Finally
             If wTable IsNot Nothing Then
                 wTable.Dispose()
                 wTable = Nothing
@@ -453,7 +453,7 @@ Partial Public Class マスタ登録_選挙
         ' When 選挙区分flag is set, the form closes instead of listing. The return value still
         ' reflects only the read.
         If 選挙区分flag = False Then
-            showElectionData(wTable2)
+            If wFlagContinue Then showElectionData(wTable2)
         Else
             ShowInformationBox(Me, "『選挙区分マスタ』を確認した上、選挙登録を行ってください。")
             Me.Close()
