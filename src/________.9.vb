@@ -154,7 +154,7 @@ Partial Public Class マスタ登録_選挙
             Return
         End If
 
-        Dim wSQLWhere As String = String.Empty
+        Dim wSQLWhere As String = "NULL"
         TxtEntryDay.Text = String.Empty
 
         If ListElection.Text <> ADD_ITEM_TEXT Then
@@ -260,6 +260,7 @@ Partial Public Class マスタ登録_選挙
                 Dim wSQLInsert As String = "INSERT INTO [執行日IDマスタ] ([ID],[CodeI],[DataS],[DataD],[UpdateTime],[UpdateUser]) VALUES ('EXD00', " & wCodeI & ", " & wDataS & ", " & wDataD & ", " & wDateTime & ", " & wUserID & ")"
 
                 Dim wDT As DataTable = Nothing
+                Try
                 wDT = AppGlobal.DB.GetDataTable(wSQLSelect)
                 ' An existing ID only has its memo updated for the date. Otherwise the date is
                 ' checked, and only a date with no row gets a new insert.
@@ -275,7 +276,7 @@ Partial Public Class マスタ登録_選挙
                     wDDT = AppGlobal.DB.GetDataTable(wSQLSelectD)
                     If wDDT.Rows.Count > 0 Then
                         'UPDATE 文（2）
-                        Dim wSQLUpdate2 As String = "UPDATE [執行日IDマスタ] SET [DataS] = " & wDataS & ", [UpdateTime]= " & wDateTime & " , [UpdateUser] = " & wUserID & " WHERE [DataD] = " & wDataD & " , [CodeI] =  " & wCodeI & ";"
+                        Dim wSQLUpdate2 As String = "UPDATE [執行日IDマスタ] SET [DataS] = " & wDataS & ", [UpdateTime]= " & wDateTime & " , [UpdateUser] = " & wUserID & " , [CodeI] =  " & wCodeI & " WHERE [DataD] = " & wDataD & ";"
                         Dim wEUT As DataTable = Nothing
                         wEUT = AppGlobal.DB.GetDataTable(wSQLUpdate2)
                         ShowInformationBox(Me, "" & wDataD & "の選挙・内容を『 " & wDataS & " 』に変更しました。")
@@ -287,6 +288,9 @@ Partial Public Class マスタ登録_選挙
 
                     End If
                 End If
+                Catch ex As Exception
+                    ShowErrorBox(AppGlobal.User, "執行日ＩＤの登録中にエラーが発生しました。", ex, String.Empty)
+                End Try
             Else
                 ShowInformationBox(Me, "【執行日ID】を入力してください。")
                 執行日IDtxt.Select()
