@@ -112,29 +112,29 @@ Partial Public Class マスタ登録_多目的
 
                     If isTormedex Then
                         Dim strLine As String = _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_id")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_key")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_skey")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_data")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_wk")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_swk")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_ad")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_seki")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_scd")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_ad1")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("c_ad2")).Trim
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_id")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_key")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_skey")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_data")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_wk")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_swk")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_ad")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_seki")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_scd")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_ad1")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("c_ad2")).Trim)
                         ioWriter.WriteLine(strLine)
                     Else
                         Dim strLine As String = _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("ID")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("設定端末")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("CodeI")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("CodeS")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("DataI")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("DataS")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("DataD")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("UpdateTime")).Trim & "," & _
-                        Me.GetString(objDataTable.Rows(intItemIndex)("UpdateUser")).Trim
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("ID")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("設定端末")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("CodeI")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("CodeS")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("DataI")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("DataS")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("DataD")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("UpdateTime")).Trim) & "," & _
+                        toCsvField(Me.GetString(objDataTable.Rows(intItemIndex)("UpdateUser")).Trim)
                         ioWriter.WriteLine(strLine)
                     End If
                     Application.DoEvents()
@@ -188,6 +188,11 @@ Partial Public Class マスタ登録_多目的
         Dim intRemainder As Integer = (Math.Abs(intIndex) Mod 6) + 4
 
         Return ("処理中 ".PadRight(intRemainder, "．"c))
+    End Function
+
+    Private Function toCsvField(ByVal strValue As String) As String
+        If strValue.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return strValue
+        Return """" & strValue.Replace("""", """""") & """"
     End Function
 
     ''' <summary>
