@@ -84,22 +84,26 @@ Partial Public Class マスタ登録_管轄区
                 End If
         End Select
 
-        ' The new mode is saved before the old data is cleared. A save error is only shown, and
-        ' execution continues.
+        If blnIsClearNoElectionData Then
+            ' If clearing fails, no form is opened and the stored mode field is left unchanged.
+            If Not Me.clearNoElectionData() Then Exit Sub
+        End If
+
+        ' The old data is cleared before the new mode is saved. A save error is shown, and no
+        ' form opens.
         If Me.mWayOffNoElection <> intKind Then
             Try
                 AppGlobal.System.WayOfNoElection = intKind
                 AppGlobal.System.SaveWayOfSetNoElection(AppGlobal.DB)
             Catch oe As MessageDialogErrorException
+                AppGlobal.System.WayOfNoElection = Me.mWayOffNoElection
                 Me.ShowErrorBox(AppGlobal.User, "不可能選挙の設定方法の保存中にエラーが発生しました。", oe, oe.SqlString)
+                Exit Sub
             Catch ex As Exception
+                AppGlobal.System.WayOfNoElection = Me.mWayOffNoElection
                 Me.ShowErrorBox(AppGlobal.User, "不可能選挙の設定方法の保存中にエラーが発生しました。", ex)
+                Exit Sub
             End Try
-        End If
-
-        If blnIsClearNoElectionData Then
-            ' If clearing fails, no form is opened and the stored mode field is left unchanged.
-            If Not Me.clearNoElectionData() Then Exit Sub
         End If
 
         ' Closes any open no-election form of the previous mode before the form for the new mode
