@@ -90,7 +90,7 @@ Public Class Cファイルダイアログ
             strエラー情報 = ex.Message
 
         Finally
-
+            File_Dlg.Dispose()
         End Try
 
         Return blnRet
@@ -155,6 +155,8 @@ Public Class Cファイルダイアログ
             End If
 
         End With
+
+        File_Dlg.Dispose()
 
         Return blnRet
 
