@@ -12,7 +12,7 @@ Public Class 情報修正_一括登録Basis
     ''' "33" in register and undo modes, "31" in 誤載解除 mode. It is written into inserted records and
     ''' used by every filter that tests kind-1 records, so it must be set before any SQL is built.
     ''' </summary>
-    Protected mstr処理対象異動事由コード As String = Nothing
+    Protected mstr処理対象異動事由コード As String = "33"
     ''' <summary>
     ''' Month offset used by Ｎヵ月後 both forwards (movement date to struck-off date) and backwards
     ''' (default target date).
