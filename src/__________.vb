@@ -170,6 +170,8 @@ Module アクセスレポート印刷
 
         Dim sConnect As String
         Dim sSQL As String
+        Dim wConne As clsOperateMDB = Nothing
+        Dim comm2v As OleDbCommand = Nothing
         If BlnMdbIni = True Then
             '設定テーブルに値を書き込む
             If Wmdbname <> "" Then
@@ -177,12 +179,12 @@ Module アクセスレポート印刷
             Else
                 sConnect = GetTempName()
             End If
-            Dim wConne As New clsOperateMDB
+            wConne = New clsOperateMDB
 
             '△１：MDBオープン
             wConne.OpenConnection(sConnect)
 
-            Dim comm2v As New OleDbCommand
+            comm2v = New OleDbCommand
             comm2v.Connection = wConne.mConnection
             ' The table is emptied first so it holds exactly one settings row.
             sSQL = "DELETE FROM [設定] ;"
@@ -319,6 +321,8 @@ L0:
         blnRet = False
         ' Closes PRINT.ini in case the error happened while it was open.
         FileClose(1)
+        If wConne IsNot Nothing Then wConne.CloseConnection()
+        If comm2v IsNot Nothing Then comm2v.Dispose()
         Return blnRet
 
     End Function
@@ -629,7 +633,7 @@ L0:
             adp.Fill(dst, "atena_sheet")
             dtbl = dst.Tables("atena_sheet")
 
-            For xCnt = 0 To (UBound(pPrintData) - 1)
+            For xCnt = 0 To UBound(pPrintData)
                 ' Each entry is added pNum times in a row. A pNum of zero or less adds no rows for
                 ' it.
                 For yCnt = 1 To pNum
@@ -990,8 +994,7 @@ L0:
             System.Windows.Forms.Application.DoEvents()
         End If
 
-        ' The default report rpt_label70 is tried once. A configured report is retried until
-        ' AcPrint returns True.
+        ' The default report rpt_label70 or the configured report is tried once.
         While MyExcept Is Nothing
 
             If AppGlobal.System.KSenseiLabelRptName.Trim() = "" Then
@@ -1004,6 +1007,7 @@ L0:
                 Else
                     Exit While
                 End If
+                Exit While
             End If
         End While
 
@@ -1243,9 +1247,20 @@ L0:
 
 L0:
 
-        ' On error only the Excel application is quit and released before the message is shown.
+        ' On error the workbook references and the Excel application are released, and the saved
+        ' default printer is set back, before the message is shown.
+        MRComObject(wSheet)
+        MRComObject(wSheets)
+        MRComObject(wBook)
+        MRComObject(wBooks)
         axw.Quit()
         MRComObject(axw)
+        If Len(defPrinterName) > 0 Then
+            sw = SetDefaultPrinter(defPrinterName)
+            If sw = False Then
+                sw = SetDefaultPrinter2(defPrinterName)
+            End If
+        End If
 
         If PrevMode Then
             MsgBox("プレビュー時にエラーが発生しました", MsgBoxStyle.OkOnly, "印刷")
