@@ -92,7 +92,7 @@ Partial Public Class マスタ登録_多目的_G_CHT00異動事由抄本
         ' Cell values in CodeS must equal one of these Code values, or the grid cannot show them
         ' in the combo box.
         dgv.ValueMember = "Code"
-        dgv.ValueType = GetType(Integer)
+        dgv.ValueType = GetType(String)
     End Sub
 
 End Class
