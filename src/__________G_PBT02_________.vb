@@ -152,7 +152,7 @@ Public Class マスタ登録_多目的_G_PBT02期日前帳票統計関連
             .DataSource = mSourceButtons
             .DisplayMember = "ItemText"
             .ValueMember = "Code"
-            .ValueType = GetType(Integer)
+            .ValueType = GetType(String)
         End With
     End Sub
 
