@@ -443,6 +443,7 @@ Partial Public Class ホスト連携_ホスト転送
         frm._文字数 = count文字数(arrT転送項目)
         frm._転送ファイル = txt出力ファイル.Text.Trim
         frm.ShowDialog(Me)
+        frm.Dispose()
     End Sub
 
     ''' <summary>
