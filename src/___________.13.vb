@@ -281,9 +281,13 @@ Partial Public Class 情報修正_個人情報修正
         ' DBオープンの有無
         If AppGlobal.DB Is Nothing Then
             ShowErrorBox(AppGlobal.User, "データベース接続用クラスが準備されていません。")
+            Me.Enabled = True
+            Me.Cursor = Cursors.Default
             Return False
         ElseIf AppGlobal.DB.IsCreated() = False Then
             ShowErrorBox(AppGlobal.User, "データベース接続が行われていません。")
+            Me.Enabled = True
+            Me.Cursor = Cursors.Default
             Return False
         End If
 
@@ -631,6 +635,7 @@ Partial Public Class 情報修正_個人情報修正
         UpdateView()
         Me.Enabled = True
         Me.Cursor = Cursors.Default
+        Return bolResult
 
     End Function
 
