@@ -46,6 +46,7 @@ Partial Public Class 情報修正_個人情報修正
             mDataTableIdoujouhou.Columns.Add("処理フラグ", GetType(String))
         Catch ex As Exception
             ShowErrorBox(AppGlobal.User, "選挙人異動情報の取得に失敗しました。", ex, wSQL)
+            Return False
         End Try
 
         wSQL = "SELECT COUNT(*) FROM 投票情報 WHERE 個人番号=@1 AND 名簿区分=@2 AND 執行日=@3 AND 取消日時 IS NULL"
@@ -219,11 +220,14 @@ Partial Public Class 情報修正_個人情報修正
                     ' 選挙人異動情報を削除
                     wQuery = "DELETE FROM @TABLE "
                     wQuery = wQuery + "WHERE "
-                    wQuery = wQuery + "個人番号=@PK_KOJIN  ;"
+                    wQuery = wQuery + "個人番号=@PK_KOJIN AND 名簿区分=@PK_LIST AND 執行日=@PK_EXEC ;"
                     wQuery = wQuery.Replace("@TABLE", "選挙人異動情報")
+                    Dim wDelQuery As String = wQuery
 
                     If mbInsertMode = True Then
                         wQuery = wQuery.Replace("@PK_KOJIN", wNewPersonNo.ToString)
+                        wQuery = wQuery.Replace("@PK_LIST", GetSqlStringValue(wListDivide))
+                        wQuery = wQuery.Replace("@PK_EXEC", GetSqlDayValue(wExecuteDate))
 
                         ' 選挙人異動情報は無いので、削除するレコードも無い
                         If AppGlobal.DB.ExecuteCommandSql(wCommands(t), wQuery) = 0 Then
@@ -233,12 +237,16 @@ Partial Public Class 情報修正_個人情報修正
                             StackUpdateLog(wQuery)
                         End If
                     ElseIf wNewPersonNo <> mKeyPersonNo Or wListDivide <> mKeyListDivide Or wExecuteDate <> mKeyExecuteDate Then
-                        wQuery = wQuery.Replace("@PK_KOJIN", mKeyPersonNo.ToString)
+                        wQuery = wDelQuery.Replace("@PK_KOJIN", mKeyPersonNo.ToString)
+                        wQuery = wQuery.Replace("@PK_LIST", GetSqlStringValue(mKeyListDivide))
+                        wQuery = wQuery.Replace("@PK_EXEC", GetSqlDayValue(mKeyExecuteDate))
 
                         If AppGlobal.DB.ExecuteCommandSql(wCommands(t), wQuery) = 0 Then
                         End If
 
-                        wQuery = wQuery.Replace("@PK_KOJIN", wNewPersonNo.ToString)
+                        wQuery = wDelQuery.Replace("@PK_KOJIN", wNewPersonNo.ToString)
+                        wQuery = wQuery.Replace("@PK_LIST", GetSqlStringValue(wListDivide))
+                        wQuery = wQuery.Replace("@PK_EXEC", GetSqlDayValue(wExecuteDate))
                         If AppGlobal.DB.ExecuteCommandSql(wCommands(t), wQuery) = 0 Then
                         End If
 
