@@ -135,9 +135,9 @@ Partial Public Class 情報修正_個人情報修正
         For cnt As Integer = 0 To cmExeDay.Rows.Count - 1
             ExecuteDayCombo.Items.Add(AppGlobal.Format.ToJP(cmExeDay.Rows(cnt).Item("執行日")))
         Next
-        ' Needs at least one election date. With no rows, setting index 0 throws
-        ' ArgumentOutOfRangeException.
-        ExecuteDayCombo.SelectedIndex = 0
+        ' The first election date is selected when there is at least one; with no rows nothing
+        ' is selected.
+        If ExecuteDayCombo.Items.Count > 0 Then ExecuteDayCombo.SelectedIndex = 0
         '投票区名の取得
         bRet = GetMasterDataCodeItemString(True, "投票区情報", "投票区コード", "投票区名", "投票区コード", _
                                           prevCombo, mVoteMaster)
@@ -385,10 +385,9 @@ Partial Public Class 情報修正_個人情報修正
         wText = wText.Trim
         ' [0-9] matches only ASCII digits, so full-width digits count as non-numeric.
         If Regex.IsMatch(wText, "[^0-9]+") = False And wText <> String.Empty Then
-            ' An all-zero string gives "0", not String.Empty. CLng throws OverflowException beyond
-            ' the Long range, about 19 digits. Example: "0012" gives "12", "000" gives "0", "12a"
-            ' and "" give String.Empty.
-            If CLng(wText) = 0 Then
+            ' An all-zero string gives "0", not String.Empty. Example: "0012" gives "12", "000"
+            ' gives "0", "12a" and "" give String.Empty.
+            If wText.TrimStart("0"c) = String.Empty Then
                 Return "0"
             Else
                 Return wText.TrimStart("0"c)
