@@ -466,6 +466,7 @@ Partial Public Class 情報修正_投票情報修正
 
                 Dim frmCal As New AcceptCalendar(Me.DgvElectionList.CurrentCell, Me)
                 frmCal.ShowDialog(Me)
+                frmCal.Dispose()
 
 
                 ' RefreshEdit redraws the editing control with the value the calendar wrote into
@@ -545,6 +546,7 @@ Partial Public Class 情報修正_投票情報修正
                 If Not e.Control Is Nothing Then
                     Dim w As TextBox = e.Control
                     ' +6/18
+                    RemoveHandler w.KeyPress, AddressOf TextBox_KeyPress
                     AddHandler w.KeyPress, AddressOf TextBox_KeyPress
                     ' mbinput is one shared flag read at key time, so the value set for the cell
                     ' being edited applies to every TextBox the handler is attached to.
@@ -561,6 +563,7 @@ Partial Public Class 情報修正_投票情報修正
                 If Not e.Control Is Nothing Then
                     Dim d As TextBox = e.Control
                     ' +6/18
+                    RemoveHandler d.KeyPress, AddressOf TextBox_KeyPress
                     AddHandler d.KeyPress, AddressOf TextBox_KeyPress
                     mbinput = False
                 End If
