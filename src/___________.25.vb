@@ -174,11 +174,17 @@ Partial Public Class 情報修正_投票情報修正
         'データベースクラス有？
         If AppGlobal.DB Is Nothing Then
             ShowErrorBox(AppGlobal.User, "データベース接続用クラスが準備されていません。")
+            Me.UseWaitCursor = False
+            Me.Cursor = Cursors.Default
+            Me.Enabled = True
             Return False
         End If
         'データベースは作成済みかチェック
         If AppGlobal.DB.IsCreated = False Then
             ShowErrorBox(AppGlobal.User, "データベース接続が行われていません。")
+            Me.UseWaitCursor = False
+            Me.Cursor = Cursors.Default
+            Me.Enabled = True
             Return False
         End If
 
@@ -352,7 +358,7 @@ Partial Public Class 情報修正_投票情報修正
             VoteFlg = True
 
             bolResult = showSearchData(Me.VoteInfo)
-            bolResult = showElectionData(Me.VoteInfo, False)
+            bolResult = showElectionData(Me.VoteInfo, False) AndAlso bolResult
             numList執行日.Clear()
             numList選挙ID.Clear()
             numList処理ID.Clear()
