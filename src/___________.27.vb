@@ -110,7 +110,7 @@ Partial Public Class 情報修正_投票情報修正
 
         '登録のSQL挿入文を作る
         '投票情報がなければ
-        If VoteFlg = False And RecLock = False Then
+        If RecLock = False Then
             Try
                 sql = "INSERT INTO [投票情報]([個人番号],[名簿区分],[執行日],[選挙ID],[処理ID],[取消日時],"
                 sql += "[受付区分],[投票状態],[投票事由],[名簿対照処理日時],[名簿対照処理端末],"
@@ -320,9 +320,9 @@ Partial Public Class 情報修正_投票情報修正
         Me.Cursor = Cursors.Default
         Me.Enabled = True
 
-        ' This is set even after a failure, so later calls take their keys from datVote instead of
-        ' the NoVote fields.
-        VoteFlg = True
+        ' This is set only after a successful save, so later calls take their keys from datVote
+        ' instead of the NoVote fields.
+        If ret = True Then VoteFlg = True
 
         Return ret
     End Function
