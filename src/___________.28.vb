@@ -71,6 +71,10 @@ Partial Public Class 情報修正_投票情報修正
         ' The UPDATE text is built unless this is the first attempt and no matching record was
         ' found.
         If (VoteFlg = False) And (bResult = False) Then
+            If bRet = True Then
+                ShowInformationBox(Me, "取消を行う投票情報が見つかりません。")
+            End If
+            bRet = False
         Else
             Try
                 strSql = "UPDATE [投票情報] SET"
