@@ -333,9 +333,11 @@ Partial Public Class ホスト連携_データ取込Basis
             .lblメッセージ.Text = strMsg
             .ShowDialog(Me)
         End With
+        Dim dlg結果 As Windows.Forms.DialogResult = frm確認ダイアログ.DialogResult
+        frm確認ダイアログ.Dispose()
 
         ' The delete runs only when the dialog closes with OK.
-        If frm確認ダイアログ.DialogResult = Windows.Forms.DialogResult.OK Then
+        If dlg結果 = Windows.Forms.DialogResult.OK Then
             'レイアウト(取込設定)削除
 
             With mobjホスト連携管理
