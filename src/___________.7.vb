@@ -941,11 +941,12 @@ Partial Public Class ホスト連携_ホスト転送
                 If rdr.Read() = True Then
                     strTargetCount = CDB.NullToSpace(rdr("件数")).ToString
                 End If
-                rdr.Close()
             Catch mdbs As MessageDialogErrorException
                 mexDbSelect = mdbs
             Catch ex As Exception
                 mexDbSelect = New ExceptionDbSelect(ex.Message, ex)
+            Finally
+                rdr.Close()
             End Try
             If Not mexDbSelect Is Nothing Then
                 マウスポインタ設定(False)
