@@ -270,7 +270,7 @@ Partial Public Class ホスト連携_ホスト転送
                                 If Strings.Right(obj転送項目.フィールド名, 1) = "日" Then
                                     str取得データ = AppGlobal.Format.ToGG(obj対象項目, "yyyyMMdd")
                                 ElseIf Strings.Right(obj転送項目.フィールド名, 2) = "日時" Then
-                                    str取得データ = AppGlobal.Format.ToGG(obj対象項目, "yyyyMMddhhmmss")
+                                    str取得データ = AppGlobal.Format.ToGG(obj対象項目, "yyyyMMddHHmmss")
                                 Else
                                     str取得データ = NullToSpace(objDR.Item(strフィールド名)).ToString()
                                 End If
