@@ -65,8 +65,7 @@ Partial Public Class ホスト連携_ホスト転送
 
     ''' <summary>
     ''' Returns the ID of the first entry whose date equals dat執行日, or "" if none does. Expects
-    ''' 執行日ＩＤマスタ取得 to have stored at least one row, since the array is allocated only when rows
-    ''' exist.
+    ''' 執行日ＩＤマスタ取得 to have run, since the array is allocated there.
     ''' </summary>
     Private Function 執行日ＩＤ取得(ByVal dat執行日 As Date) As String
         執行日ＩＤ取得 = ""
@@ -94,9 +93,10 @@ Partial Public Class ホスト連携_ホスト転送
         Try
             dt = AppGlobal.DB.GetDataTable(strSQL)
 
-            ' Counting from -1 and growing with Preserve replaces earlier content on a reload,
-            ' because the first ReDim shrinks the array to one element.
+            ' Counting from -1 and growing with Preserve from an empty array replaces earlier
+            ' content on a reload, and an empty table leaves an empty array.
             intCnt = -1
+            ReDim mobj執行日ＩＤ(intCnt)
             For i = 0 To dt.Rows.Count - 1
                 intCnt = intCnt + 1
                 ReDim Preserve mobj執行日ＩＤ(intCnt)
