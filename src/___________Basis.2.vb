@@ -21,6 +21,7 @@ Partial Public Class ホスト連携_データ取込Basis
 
             objプロセス = System.Diagnostics.Process.Start(str実行ファイル)
             objプロセス.WaitForExit()
+            objプロセス.Dispose()
         Catch ex As Exception
             objEx = ex
         End Try
@@ -535,6 +536,8 @@ Partial Public Class ホスト連携_データ取込Basis
                     st設定.int結合 = 0
                     st設定.int複数項目条件 = 0
                     st設定.複数項目条件情報 = Nothing
+                    st設定.str設定不正 = Nothing
+                    st設定.str登録デフォルト値 = Nothing
 
 
                     ' Markers are searched in the order %R, %J, %M, %j, and only the first one
@@ -662,6 +665,7 @@ Partial Public Class ホスト連携_データ取込Basis
         int設定数 = 0
         int位置 = -1
         ReDim str位置(int位置)
+        ReDim obj項目設定2(int位置)
 
         For intIdx = 0 To strSep.Length - 1
 
