@@ -207,6 +207,10 @@ Partial Public Class ホスト連携_データ取込Basis
             Exit Sub
         End If
 
+        If cmd実行.Text = "中止" Then
+            Exit Sub
+        End If
+
         '入力チェック
         blnResult = 取込設定入力チェック(strMsg, False, False)
         If blnResult = True Then
@@ -255,6 +259,10 @@ Partial Public Class ホスト連携_データ取込Basis
             mbln取込中止 = True
             cmd実行.Text = "実行"
             マウスポインタ設定(False)
+            Exit Sub
+        End If
+
+        If cmd試食.Text = "中止" Then
             Exit Sub
         End If
 
@@ -399,6 +407,7 @@ Partial Public Class ホスト連携_データ取込Basis
 
         'ログ初期化
         mobj項目別エラー = stそのまま取込
+        ReDim mobj取込データ情報(-1)
 
         mobjログ.ホストデータファイル = strPath
         mobjログ.文字エンコーディング = 文字コード指定取得()
@@ -582,6 +591,7 @@ Partial Public Class ホスト連携_データ取込Basis
                 If int読み込み件数 >= int読み込み開始行番号 Then
 
                     blnMimashi = False
+                    bln登録成功 = True
                     If blnNoErr = False Then
                         bln強制登録可 = False
                         blnデータOK = False
