@@ -748,7 +748,7 @@ Public Class マスタ登録_不可能選挙Basis
                         Me.DgvEdit.Item(i, j).Style.BackColor = Color.White
                     Else
                         Me.DgvEdit.Item(i, j).Value = False
-                        Me.DgvEdit.Item(i, j).ReadOnly = False
+                        Me.DgvEdit.Item(i, j).ReadOnly = True
                         Me.DgvEdit.Item(i, j).Style.BackColor = Color.LightGray
 
                         'なぜか実施否にチェックが入っている場合は編集中にする
