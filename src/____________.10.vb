@@ -67,8 +67,8 @@ Partial Public Class 上流連携_当日用分割処理
         End Try
 
         'OLEDB Transfer
-        Dim JetConnector As System.Data.OleDb.OleDbCommandBuilder
-        Dim JetCommand As System.Data.OleDb.OleDbCommand
+        Dim JetConnector As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim JetCommand As System.Data.OleDb.OleDbCommand = Nothing
 
         Dim Count As Integer   'データ反映数
 
@@ -238,7 +238,17 @@ Partial Public Class 上流連携_当日用分割処理
             ' Any failure while filling, building or updating the local table ends up here and is
             ' reported as a creation error.
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mdbDataSet.Tables.Contains("選挙情報") Then mdbDataSet.Tables("選挙情報").Clear()
             Return False
+
+        Finally
+
+            If JetCommand IsNot Nothing Then
+                JetCommand.Dispose()
+            End If
+            If JetConnector IsNot Nothing Then
+                JetConnector.Dispose()
+            End If
 
         End Try
 
