@@ -46,12 +46,13 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim mBuilder As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim selComm As OleDbCommand = Nothing
         Try
             ' The builder generates the INSERT command for Update from the SelectCommand set
             ' below, so the adapter must have that command before Update runs.
-            Dim mBuilder As New System.Data.OleDb.OleDbCommandBuilder(mdbAdapter)
+            mBuilder = New System.Data.OleDb.OleDbCommandBuilder(mdbAdapter)
             ' データテーブルからデータ取得用のコマンドを作成
-            Dim selComm As OleDbCommand
             ' 【OleDbDataAdapter】のプロパティ【SelectCommand】にコマンドを設定してやる。
             Dim wSelStr As String
             wSelStr = "SELECT * FROM " & "投票録投票者情報" & ";"
@@ -139,6 +140,11 @@ Partial Public Class 上流連携_当日用分割処理
 
         Catch ex As Exception
             ShowErrorBox(User, "作成処理中にエラーが発生しました。", ex)
+            If selComm IsNot Nothing Then selComm.Dispose()
+            If mBuilder IsNot Nothing Then mBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("投票録投票者情報") Then
+                mdbDataSet.Tables("投票録投票者情報").Clear()
+            End If
             Return False
         End Try
 
