@@ -17,8 +17,8 @@ Partial Public Class 上流連携_当日用分割処理
 
         Dim wDt As DataTable = Nothing          '処理データテーブル
         Dim wSQL As String = ""                 'SQL文
-        Dim wCmdBdr As OleDbCommandBuilder
-        Dim wSelectCmd As OleDbCommand
+        Dim wCmdBdr As OleDbCommandBuilder = Nothing
+        Dim wSelectCmd As OleDbCommand = Nothing
         Dim wCnt As Integer                     '処理件数
         Dim wStr As String = vbNullString
 
@@ -329,6 +329,8 @@ Partial Public Class 上流連携_当日用分割処理
             ' Any failure from Fill through Update ends here. The read-stage message is separate,
             ' so the user can tell which stage failed.
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If wSelectCmd IsNot Nothing Then wSelectCmd.Dispose()
+            If wCmdBdr IsNot Nothing Then wCmdBdr.Dispose()
             Return False
         End Try
 
