@@ -17,8 +17,8 @@ Partial Public Class 上流連携_当日用分割処理
         If AppGlobal.DB.IsCreated() = False Then Return False
         Dim mySql As String
         Dim myRecCnt As Integer
-        Dim mySQLCmd As OleDb.OleDbCommand
-        Dim myCmdBuilder As OleDb.OleDbCommandBuilder
+        Dim mySQLCmd As OleDb.OleDbCommand = Nothing
+        Dim myCmdBuilder As OleDb.OleDbCommandBuilder = Nothing
 
         ' ユーザー情報MDBからデータを取得する
         Dim myUserTable As DataTable = Nothing
@@ -116,12 +116,15 @@ Partial Public Class 上流連携_当日用分割処理
             myRecCnt = mdbAdapter.Update(mdbDataSet, "ユーザー情報")
             mySQLCmd.Dispose()
             myCmdBuilder.Dispose()
-            ' The DataSet is shared across exports. Clearing here means the next Fill of this
-            ' table starts empty. If an error occurs earlier, this step is skipped.
+            ' The DataSet is shared across exports. Clearing here, or in the Catch after an error,
+            ' means the next Fill of this table starts empty.
             mdbDataSet.Tables("ユーザー情報").Clear()
 
         Catch ex As Exception
             MyBase.ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mySQLCmd Is Nothing = False Then mySQLCmd.Dispose()
+            If myCmdBuilder Is Nothing = False Then myCmdBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("ユーザー情報") Then mdbDataSet.Tables("ユーザー情報").Clear()
             Return False
         End Try
 
@@ -134,7 +137,7 @@ Partial Public Class 上流連携_当日用分割処理
     Private Function exportGroupInfo(ByVal wExeDate As Date, ByVal wExeID As String) As Boolean
         If AppGlobal.DB Is Nothing Then Return False
         If AppGlobal.DB.IsCreated() = False Then Return False
-        Dim mySQLCmd As OleDb.OleDbCommand
+        Dim mySQLCmd As OleDb.OleDbCommand = Nothing
         Dim myInsRecNum As Integer
         Dim mySql As String
 
@@ -156,6 +159,10 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
             MyBase.ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
             Return False
+        Finally
+            If mySQLCmd IsNot Nothing Then
+                mySQLCmd.Dispose()
+            End If
         End Try
 
         Return True
@@ -169,8 +176,8 @@ Partial Public Class 上流連携_当日用分割処理
         If AppGlobal.DB.IsCreated() = False Then Return False
         Dim mySql As String
         Dim myRecCnt As Integer
-        Dim mySQLCmd As OleDb.OleDbCommand
-        Dim myCmdBuilder As OleDb.OleDbCommandBuilder
+        Dim mySQLCmd As OleDb.OleDbCommand = Nothing
+        Dim myCmdBuilder As OleDb.OleDbCommandBuilder = Nothing
 
         ' 汎用マスタMDBからデータを取得する
         Dim myTable As DataTable = Nothing
@@ -259,12 +266,13 @@ Partial Public Class 上流連携_当日用分割処理
             myRecCnt = mdbAdapter.Update(mdbDataSet, "汎用マスタ")
             mySQLCmd.Dispose()
             myCmdBuilder.Dispose()
-            ' The Clear is skipped when an exception occurs, so rows added to the shared DataSet
-            ' before the failure remain there.
             mdbDataSet.Tables("汎用マスタ").Clear()
 
         Catch ex As Exception
             MyBase.ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mySQLCmd Is Nothing = False Then mySQLCmd.Dispose()
+            If myCmdBuilder Is Nothing = False Then myCmdBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("汎用マスタ") Then mdbDataSet.Tables("汎用マスタ").Clear()
             Return False
         End Try
 
