@@ -48,13 +48,15 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim mdbCB As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim cmd As System.Data.OleDb.OleDbCommand = Nothing
         Try
             ' The builder makes the INSERT command from SelectCommand when Update runs, so
             ' SelectCommand must be set before Update is called.
-            Dim mdbCB As New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
+            mdbCB = New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
 
             mySQLDa = "SELECT * FROM ホスト連携情報;"
-            Dim cmd As New System.Data.OleDb.OleDbCommand(mySQLDa, Me.mdbDatabase.mConnection)
+            cmd = New System.Data.OleDb.OleDbCommand(mySQLDa, Me.mdbDatabase.mConnection)
             Me.mdbAdapter.SelectCommand = cmd
 
             ' Fill loads the rows already in the local table as Unchanged, so the Update below
@@ -130,6 +132,9 @@ Partial Public Class 上流連携_当日用分割処理
             mdbDataSet.Tables("ホスト連携情報").Clear()
 
         Catch ex As Exception
+            If (cmd Is Nothing) = False Then cmd.Dispose()
+            If (mdbCB Is Nothing) = False Then mdbCB.Dispose()
+            If mdbDataSet.Tables.Contains("ホスト連携情報") Then mdbDataSet.Tables("ホスト連携情報").Clear()
             Call ShowErrorBox( _
                  AppGlobal.User, _
                  "作成処理中にエラーが発生しました。", _
@@ -181,11 +186,13 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim mdbCB As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim cmd As System.Data.OleDb.OleDbCommand = Nothing
         Try
-            Dim mdbCB As New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
+            mdbCB = New System.Data.OleDb.OleDbCommandBuilder(Me.mdbAdapter)
 
             mySQLDa = "SELECT * FROM ホスト転送設定情報;"
-            Dim cmd As New System.Data.OleDb.OleDbCommand(mySQLDa, Me.mdbDatabase.mConnection)
+            cmd = New System.Data.OleDb.OleDbCommand(mySQLDa, Me.mdbDatabase.mConnection)
             Me.mdbAdapter.SelectCommand = cmd
 
             Me.mdbAdapter.Fill(mdbDataSet, "ホスト転送設定情報")
@@ -243,6 +250,9 @@ Partial Public Class 上流連携_当日用分割処理
             mdbDataSet.Tables("ホスト転送設定情報").Clear()
 
         Catch ex As Exception
+            If (cmd Is Nothing) = False Then cmd.Dispose()
+            If (mdbCB Is Nothing) = False Then mdbCB.Dispose()
+            If mdbDataSet.Tables.Contains("ホスト転送設定情報") Then mdbDataSet.Tables("ホスト転送設定情報").Clear()
             Call ShowErrorBox( _
                  AppGlobal.User, _
                  "作成処理中にエラーが発生しました。", _
