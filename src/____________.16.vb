@@ -37,14 +37,16 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim cb As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim cmd As System.Data.OleDb.OleDbCommand = Nothing
         Try
             ' The builder derives the INSERT command from whatever SelectCommand the adapter holds
             ' when Update runs, so it has to stay alive until Update has run.
-            Dim cb As New System.Data.OleDb.OleDbCommandBuilder(mdbAdapter)
+            cb = New System.Data.OleDb.OleDbCommandBuilder(mdbAdapter)
 
             wSQLstr = "SELECT * FROM ホスト転送項目情報;"
 
-            Dim cmd As New System.Data.OleDb.OleDbCommand(wSQLstr, mdbDatabase.mConnection)
+            cmd = New System.Data.OleDb.OleDbCommand(wSQLstr, mdbDatabase.mConnection)
             mdbAdapter.SelectCommand = cmd
 
             ' Fill loads the rows already in the local table and gives the table its schema for
@@ -94,6 +96,9 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
             Call ShowErrorBox(AppGlobal.User, _
                                "作成処理中にエラーが発生しました。", ex)
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cb IsNot Nothing Then cb.Dispose()
+            If mdbDataSet.Tables.Contains("ホスト転送項目情報") Then mdbDataSet.Tables("ホスト転送項目情報").Clear()
             Return False
         End Try
 
@@ -135,12 +140,14 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim cb As System.Data.OleDb.OleDbCommandBuilder = Nothing
+        Dim cmd As System.Data.OleDb.OleDbCommand = Nothing
         Try
-            Dim cb As New System.Data.OleDb.OleDbCommandBuilder(mdbAdapter)
+            cb = New System.Data.OleDb.OleDbCommandBuilder(mdbAdapter)
 
             wSQLstr = "SELECT * FROM 外字変換マスタ;"
 
-            Dim cmd As New System.Data.OleDb.OleDbCommand(wSQLstr, mdbDatabase.mConnection)
+            cmd = New System.Data.OleDb.OleDbCommand(wSQLstr, mdbDatabase.mConnection)
             mdbAdapter.SelectCommand = cmd
 
             mdbAdapter.Fill(mdbDataSet, "外字変換マスタ")
@@ -175,6 +182,9 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
             Call ShowErrorBox(AppGlobal.User, _
                                "作成処理中にエラーが発生しました。", ex)
+            If cmd IsNot Nothing Then cmd.Dispose()
+            If cb IsNot Nothing Then cb.Dispose()
+            If mdbDataSet.Tables.Contains("外字変換マスタ") Then mdbDataSet.Tables("外字変換マスタ").Clear()
             Return False
         End Try
 
