@@ -49,9 +49,9 @@ Partial Public Class 上流連携_当日用分割処理
             Return False
         End Try
 
+        Dim mdbCommandBuilder As OleDbCommandBuilder = Nothing
+        Dim mdbCommand As OleDbCommand = Nothing
         Try
-            Dim mdbCommandBuilder As OleDbCommandBuilder
-            Dim mdbCommand As OleDbCommand
 
             ' The builder derives the insert command from the select command assigned below, so it
             ' must stay attached to this adapter until Update has run.
@@ -149,6 +149,9 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
             ' Any failure in filling, copying or updating reports the error and returns False.
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mdbCommand Is Nothing = False Then mdbCommand.Dispose()
+            If mdbCommandBuilder Is Nothing = False Then mdbCommandBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("メッセージマスタ") Then mdbDataSet.Tables("メッセージマスタ").Clear()
             Return False
         End Try
 
