@@ -122,6 +122,9 @@ Partial Public Class 上流連携_当日用分割処理
             mdbDataSet.Tables("TORMEDEX").Clear()
         Catch ex As Exception
             Call ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mysqlcmd Is Nothing = False Then mysqlcmd.Dispose()
+            If mysqlbld Is Nothing = False Then mysqlbld.Dispose()
+            If mdbDataSet.Tables.Contains("TORMEDEX") Then mdbDataSet.Tables("TORMEDEX").Clear()
             Return False
         End Try
         Return True
@@ -316,6 +319,9 @@ Partial Public Class 上流連携_当日用分割処理
             blnDefaultIsDBNull = Nothing
         Catch ex As Exception
             Call ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If mysqlcmd Is Nothing = False Then mysqlcmd.Dispose()
+            If mysqlbld Is Nothing = False Then mysqlbld.Dispose()
+            If mdbDataSet.Tables.Contains(strTablename) Then mdbDataSet.Tables(strTablename).Clear()
             If dt Is Nothing = False Then
                 dt.Dispose()
                 dt = Nothing
@@ -467,6 +473,7 @@ Partial Public Class 上流連携_当日用分割処理
             ' the count is then 0.
             rstmpMDB.Read()
             ElectorbookCnt = GetInteger(rstmpMDB("件数"))
+            rstmpMDB.Close()
             wCommand.Dispose()
         Catch ex As Exception
             Call ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
