@@ -259,6 +259,7 @@ Partial Public Class 上流連携_当日用分割処理
 
 
         wTmpUserName = System.IO.Path.GetTempFileName()
+        System.IO.File.Delete(wTmpUserName)
         j = 0
         While (True)
             Try
@@ -281,7 +282,7 @@ Partial Public Class 上流連携_当日用分割処理
 
                     If rowCountArray.Count > 0 Then
                         Me.VoteSelectDGV.Rows(CType(rowCountArray(i), Integer)).Cells("col_Progress").Value = "済"
-                        Me.VoteSelectDGV.CurrentCell = VoteSelectDGV(0, i)
+                        Me.VoteSelectDGV.CurrentCell = VoteSelectDGV(0, CType(rowCountArray(i), Integer))
                         Application.DoEvents()  'フォームを再描画
                     End If
                 Next
