@@ -520,10 +520,9 @@ Partial Public Class 上流連携_当日用分割処理
 
         cn = New OleDb.OleDbConnection()
 
+        '	データアダプタからコマンドビルを作成
+        Dim builder As OleDbCommandBuilder = New OleDbCommandBuilder(Me.mdbAdapter)
         Try
-            '	データアダプタからコマンドビルを作成
-            Dim builder As OleDbCommandBuilder = New OleDbCommandBuilder(Me.mdbAdapter)
-
             '	トランザクション開始、接続
             sqlKEN_add = "SELECT TOP 1 * FROM KEN_add;"
 
@@ -547,7 +546,10 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
             '	 失敗しときはエラーメッセージ
             Me.ShowErrorBox(User, "作成処理中にエラーが発生しました。", ex)
+            cn.Close()
             Return False
+        Finally
+            builder.Dispose()
         End Try
 
         Try
@@ -584,10 +586,9 @@ Partial Public Class 上流連携_当日用分割処理
 
         cn = New OleDb.OleDbConnection()
 
+        '	データアダプタからコマンドビルを作成
+        Dim builder As OleDbCommandBuilder = New OleDbCommandBuilder(Me.mdbAdapter)
         Try
-            '	データアダプタからコマンドビルを作成
-            Dim builder As OleDbCommandBuilder = New OleDbCommandBuilder(Me.mdbAdapter)
-
             '	トランザクション開始、接続
             sqlKEN_add2 = "SELECT TOP 1 * FROM KEN_add2;"
 
@@ -609,7 +610,10 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
             '	 失敗しときはエラーメッセージ
             Me.ShowErrorBox(User, "作成処理中にエラーが発生しました。", ex)
+            cn.Close()
             Return False
+        Finally
+            builder.Dispose()
         End Try
 
         Try
