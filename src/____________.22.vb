@@ -110,7 +110,7 @@ Public Class 情報修正_投票情報_選択
             For col = 0 To columnCount - 1
                 ' Reading cells by position relies on the designer adding the columns in the same
                 ' order as VoterCol (0 to 6).
-                selectData.Add(CStr(Me.DgvVoter.Item(col, selectRowIndex).Value))
+                selectData.Add(If(CStr(Me.DgvVoter.Item(col, selectRowIndex).Value), String.Empty))
             Next
 
             strKojinNo = String.Empty
@@ -132,6 +132,8 @@ Public Class 情報修正_投票情報_選択
                         tempDate = Me.GetDate(mData.Rows(rowIndex)("執行日"))
                         If (tempDate <> Date.MinValue) Then
                             strExecuteDate = AppGlobal.Format.ToJP(tempDate, FORMAT_DAY_TABLE, FORMAT_DAY_TABLE_KIND)
+                        Else
+                            strExecuteDate = String.Empty
                         End If
 
                         tempInteger = Me.GetInteger(mData.Rows(rowIndex)("選挙ID"))
