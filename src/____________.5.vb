@@ -877,7 +877,8 @@ Public Class 上流連携_別システム連携
 
                 b_succes = Me.投票情報登録データ設定(drdMdb, objTouhyouData, sb論理エラー)
 
-                ' Logic errors are logged, but the row is still sent for registration.
+                ' Logic errors are logged. A row that is not a target counts as 論理エラー and is not
+                ' sent for registration; any other row is still sent.
                 If sb論理エラー.Length <> 0 Then
                     sb登録エラー.Length = 0
                     sb登録エラー.Append(vbNewLine & mstrログ区切り線2)
@@ -888,32 +889,40 @@ Public Class 上流連携_別システム連携
 
                 End If
 
-                strMessage = "サーバー側の投票情報の登録"
+                If b_succes = False Then
 
-                With canTouhyou
+                    i_lerr += 1
 
-                    b_succes = .投票データ登録実行2(dat執行日, str名簿区分, objTouhyouData.個人番号, objTouhyouData.処理ID, objTouhyouData, cmdServer, True)
+                Else
 
-                    ' A successful row with logic errors counts as 論理エラー, and one without them
-                    ' counts as 正常. A failure counts as 登録エラー in either case. Unless an exception
-                    ' ends the loop, 読込 = 正常 + 論理エラー + 登録エラー.
-                    If b_succes Then
+                    strMessage = "サーバー側の投票情報の登録"
 
-                        If sb論理エラー.Length <> 0 Then
-                            i_lerr += 1
+                    With canTouhyou
+
+                        b_succes = .投票データ登録実行2(dat執行日, str名簿区分, objTouhyouData.個人番号, objTouhyouData.処理ID, objTouhyouData, cmdServer, True)
+
+                        ' A successful row with logic errors counts as 論理エラー, and one without them
+                        ' counts as 正常. A failure counts as 登録エラー in either case. Unless an exception
+                        ' ends the loop, 読込 = 正常 + 論理エラー + 登録エラー.
+                        If b_succes Then
+
+                            If sb論理エラー.Length <> 0 Then
+                                i_lerr += 1
+                            Else
+                                i_norm += 1
+                            End If
+
                         Else
-                            i_norm += 1
+
+                            i_enor += 1
+                            登録エラーログ編集(sb計算log, .エラー内容, .発生例外, .実行SQL)
+                            登録エラーログ出力(sb計算log.ToString)
+
                         End If
 
-                    Else
+                    End With
 
-                        i_enor += 1
-                        登録エラーログ編集(sb計算log, .エラー内容, .発生例外, .実行SQL)
-                        登録エラーログ出力(sb計算log.ToString)
-
-                    End If
-
-                End With
+                End If
 
                 進捗表示(i_read)
                 Me.処理件数表示(lbl読込件数_投票, i_read)
@@ -1259,44 +1268,52 @@ Public Class 上流連携_別システム連携
 
                 End If
 
-                strMessage = "サーバー側の選挙人台帳の登録"
+                If b_succes = False Then
 
-                With objSenkyoTaichou
+                    i_lerr += 1
 
-                    b_succes = .選挙人台帳登録(objSenkyonintaiData, False, False)
+                Else
 
-                    ' The counting rule is the same as for voting records: 読込 = 正常 + 論理エラー + 登録エラー
-                    ' unless an exception ends the loop.
-                    If b_succes Then
-                        If sb論理エラー.Length <> 0 Then
-                            i_lerr += 1
+                    strMessage = "サーバー側の選挙人台帳の登録"
+
+                    With objSenkyoTaichou
+
+                        b_succes = .選挙人台帳登録(objSenkyonintaiData, False, False)
+
+                        ' The counting rule is the same as for voting records: 読込 = 正常 + 論理エラー + 登録エラー
+                        ' unless an exception ends the loop.
+                        If b_succes Then
+                            If sb論理エラー.Length <> 0 Then
+                                i_lerr += 1
+
+                            Else
+                                i_norm += 1
+
+                            End If
 
                         Else
-                            i_norm += 1
+
+                            i_enor += 1
+
+                            Dim エラー内容 As String
+
+                            エラー内容 = .エラー内容
+
+                            ' When the exception message equals the error text, a general message is
+                            ' used instead, so the log does not print the same text on both the エラー内容
+                            ' line and the エラー詳細 line.
+                            If IsNothing(.発生例外) = False AndAlso (.発生例外.Message = エラー内容) Then
+                                エラー内容 = "有権者情報の登録でエラーが発生しました。"
+                            End If
+
+                            登録エラーログ編集(sb計算log, エラー内容, .発生例外, .実行SQL)
+                            登録エラーログ出力(sb計算log.ToString)
 
                         End If
 
-                    Else
+                    End With
 
-                        i_enor += 1
-
-                        Dim エラー内容 As String
-
-                        エラー内容 = .エラー内容
-
-                        ' When the exception message equals the error text, a general message is
-                        ' used instead, so the log does not print the same text on both the エラー内容
-                        ' line and the エラー詳細 line.
-                        If IsNothing(.発生例外) = False AndAlso (.発生例外.Message = エラー内容) Then
-                            エラー内容 = "有権者情報の登録でエラーが発生しました。"
-                        End If
-
-                        登録エラーログ編集(sb計算log, エラー内容, .発生例外, .実行SQL)
-                        登録エラーログ出力(sb計算log.ToString)
-
-                    End If
-
-                End With
+                End If
 
                 '処理中件数更新
                 進捗表示(i_read)
@@ -2163,7 +2180,7 @@ Public Class 上流連携_別システム連携
                     End If
 
                     ' TryGetValue writes straight into 名簿区分. On a miss it is set to Nothing, and
-                    ' that election can then never match a combo selection.
+                    ' the MDB is refused below.
                     If mdic選挙コード_名簿区分.TryGetValue(.選挙コード.ToString, .名簿区分) = False Then
                         b_succes = True
                     End If
@@ -2217,7 +2234,7 @@ Public Class 上流連携_別システム連携
                 objエラー.Isエラー = True
                 objエラー.strメッセージ = "指定されたＭＤＢには選挙名マスタが登録されていません。"
 
-            ElseIf b選挙種別 Then
+            ElseIf b選挙種別 OrElse b_succes Then
 
                 objエラー.Isエラー = True
                 objエラー.strメッセージ = "指定されたＭＤＢには、選挙コード変換マスタに未登録の選挙コードの選挙が登録されています。"
