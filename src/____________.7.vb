@@ -192,6 +192,7 @@ Partial Public Class 上流連携_当日用分割処理
         VoteSelectDGV.RowCount = 0
 
         wDT = getVoteMasterData()
+        If wDT Is Nothing Then Return False
 
         VoteSelectDGV.RowCount = wDT.Rows.Count
 
