@@ -51,17 +51,19 @@ Partial Public Class 上流連携_当日用分割処理
         End Try
 
 
+        Dim objBuilder As OleDbCommandBuilder = Nothing
+        Dim accessCommand As OleDbCommand = Nothing
         Try
 
             ' The builder generates the INSERT command that mdbAdapter.Update uses further down.
             ' It builds it from the adapter's SelectCommand, so that command must be set before
             ' Update runs.
-            Dim objBuilder As New OleDbCommandBuilder(mdbAdapter)
+            objBuilder = New OleDbCommandBuilder(mdbAdapter)
 
             Dim loopCount As Integer
 
             odbcSQL = "SELECT * FROM 選挙人台帳;"
-            Dim accessCommand As New OleDbCommand(odbcSQL, mdbDatabase.mConnection)
+            accessCommand = New OleDbCommand(odbcSQL, mdbDatabase.mConnection)
 
             '初期化
             mdbAdapter.SelectCommand = accessCommand
@@ -351,8 +353,6 @@ Partial Public Class 上流連携_当日用分割処理
             ' and the error path below is taken.
             RowCount = mdbAdapter.Update(mdbDataSet, "選挙人台帳")
 
-            accessCommand.Dispose()
-            objBuilder.Dispose()
             ' Clearing the shared in-memory table keeps these rows from being sent again by a
             ' later Update on the same mdbDataSet. It also keeps a later Fill from merging into
             ' them.
@@ -364,6 +364,13 @@ Partial Public Class 上流連携_当日用分割処理
             ' returns False.
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
             Return False
+        Finally
+            If Not (accessCommand Is Nothing) Then
+                accessCommand.Dispose()
+            End If
+            If Not (objBuilder Is Nothing) Then
+                objBuilder.Dispose()
+            End If
         End Try
 
         Return True
