@@ -14,8 +14,8 @@ Partial Public Class 上流連携_当日用分割処理
         If AppGlobal.DB.IsCreated = False Then Return False
 
         Dim wSelectSQL As String
-        Dim wOleCmd As OleDbCommand
-        Dim wBuilder As OleDbCommandBuilder
+        Dim wOleCmd As OleDbCommand = Nothing
+        Dim wBuilder As OleDbCommandBuilder = Nothing
         Dim wCNT As Integer
         Dim I As Integer
 
@@ -77,15 +77,15 @@ Partial Public Class 上流連携_当日用分割処理
             Next
 
             wCNT = mdbAdapter.Update(mdbDataSet, "選挙人異動情報")
-
-            wOleCmd.Dispose()
-            wBuilder.Dispose()
-            ' mdbDataSet is reused on the next call, so its rows are cleared to keep the next Fill
-            ' from stacking on this one.
-            mdbDataSet.Tables("選挙人異動情報").Clear()
         Catch ex As Exception
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
             Return False
+        Finally
+            If wOleCmd IsNot Nothing Then wOleCmd.Dispose()
+            If wBuilder IsNot Nothing Then wBuilder.Dispose()
+            ' mdbDataSet is reused on the next call, so its rows are cleared to keep the next Fill
+            ' from stacking on this one.
+            If mdbDataSet.Tables.Contains("選挙人異動情報") Then mdbDataSet.Tables("選挙人異動情報").Clear()
         End Try
 
         Return True
@@ -99,8 +99,8 @@ Partial Public Class 上流連携_当日用分割処理
         If AppGlobal.DB.IsCreated = False Then Return False
 
         Dim wSelectSQL As String
-        Dim wOleCmd As OleDbCommand
-        Dim wBuilder As OleDbCommandBuilder
+        Dim wOleCmd As OleDbCommand = Nothing
+        Dim wBuilder As OleDbCommandBuilder = Nothing
         Dim wCNT As Integer
         Dim I As Integer
 
@@ -154,13 +154,13 @@ Partial Public Class 上流連携_当日用分割処理
             Next
 
             wCNT = mdbAdapter.Update(mdbDataSet, "入場券返送情報")
-
-            wOleCmd.Dispose()
-            wBuilder.Dispose()
-            mdbDataSet.Tables("入場券返送情報").Clear()
         Catch ex As Exception
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
             Return False
+        Finally
+            If wOleCmd IsNot Nothing Then wOleCmd.Dispose()
+            If wBuilder IsNot Nothing Then wBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("入場券返送情報") Then mdbDataSet.Tables("入場券返送情報").Clear()
         End Try
 
         Return True
