@@ -599,7 +599,7 @@ Partial Public Class 情報修正_個人情報一括修正
                     wSql += " ,[修正理由]= '4'"
                     wSql += " ,[UpdateTime]=" & AppGlobal.DB.GetServerNowSql() & ""
                     wSql += " ,[UpdateUser]='" & AppGlobal.User.UserID & "'"
-                    wSql = wSql & " WHERE 個人番号 = " & CInt(PersonInfoDGV.Rows(iIndex).Cells("col_Num").Value) & ""
+                    wSql = wSql & " WHERE 個人番号 = " & CLng(PersonInfoDGV.Rows(iIndex).Cells("col_Num").Value) & ""
                     wSql = wSql & " AND 名簿区分 = '" & wKeyListDivide & "'"
                     wSql = wSql & " AND 執行日 = " & AppGlobal.DB.GetSqlTimeValue(AppGlobal.Format.ParseDate(ExecuteDayCombo.SelectedItem)) & ""
                     wSqlArray.Add(wSql)
@@ -613,7 +613,7 @@ Partial Public Class 情報修正_個人情報一括修正
                             wSql += " ,[修正理由]= '5'"
                             wSql += " ,[UpdateTime]=" & AppGlobal.DB.GetServerNowSql() & ""
                             wSql += " ,[UpdateUser]='" & AppGlobal.User.UserID & "'"
-                            wSql = wSql & " WHERE 個人番号 = " & CInt(PersonInfoDGV.Rows(iIndex).Cells("col_Num").Value) & ""
+                            wSql = wSql & " WHERE 個人番号 = " & CLng(PersonInfoDGV.Rows(iIndex).Cells("col_Num").Value) & ""
                             wSql = wSql & " AND 名簿区分 = '" & wKeyListDivide & "'"
                             wSql = wSql & " AND 執行日 = " & AppGlobal.DB.GetSqlTimeValue(AppGlobal.Format.ParseDate(ExecuteDayCombo.SelectedItem)) & ""
                             wSqlArray.Add(wSql)
@@ -622,7 +622,7 @@ Partial Public Class 情報修正_個人情報一括修正
                             '異動事由更新時
                             wSql = "INSERT INTO 選挙人異動情報 ([個人番号],[名簿区分],[執行日],[異動事由種別],[異動事由コード]"
                             wSql += ",[異動届出日],[異動日],[異動処理日],[異動修正区分],[UpdateTime],[UpdateUser])"
-                            wSql = wSql & " VALUES (" & CInt(PersonInfoDGV.Rows(iIndex).Cells("col_Num").Value) & ",'" & wKeyListDivide & "'"
+                            wSql = wSql & " VALUES (" & CLng(PersonInfoDGV.Rows(iIndex).Cells("col_Num").Value) & ",'" & wKeyListDivide & "'"
                             wSql = wSql & "," & AppGlobal.DB.GetSqlTimeValue(AppGlobal.Format.ParseDate(ExecuteDayCombo.SelectedItem)) & ""
                             wSql = wSql & ",1," & DirectCast(TargetItemCombobox.SelectedItem, CodeItemString).Code & "," & CStr(Integer.MinValue) & ""
                             wSql = wSql & "," & Date.Now.ToString("yyyyMMdd") & ""
@@ -687,7 +687,7 @@ Partial Public Class 情報修正_個人情報一括修正
             Me.UseWaitCursor = False
 
         Else
-            If PersonInfoDGV.Rows.Count - 2 > 0 Then
+            If PersonInfoDGV.Rows.Count - 2 > -1 Then
                 If Me.ShowQuestionBox(Me, "編集中の情報を破棄してファイルを読み込みますか？", False) = False Then
                     Exit Sub
                 End If
@@ -880,9 +880,7 @@ Partial Public Class 情報修正_個人情報一括修正
 
 
     Private Sub PersonInfoDGV_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PersonInfoDGV.KeyDown
-        If e.KeyCode = Keys.ControlKey Then
-            f_Ctrl = True
-        End If
+        f_Ctrl = e.Control
     End Sub
 
     Private Sub PersonInfoDGV_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles PersonInfoDGV.KeyUp
