@@ -324,7 +324,11 @@ Partial Public Class ホスト連携_転送ファイル結合
         ' shown.
         If sError.Length = 0 Then
             If Me.入力チェック_結合先(sError) Then
-                If File.Exists(strファイル_結合先) Then
+                If pFiles.Exists(Function(f) Path.GetFullPath(f) = Path.GetFullPath(strファイル_結合先)) Then
+                    sError = "結合後のファイルに結合元のファイルは指定できません。"
+                    Me.txt結合後.Select()
+                    Me.txt結合後.BackColor = エラー背景色
+                ElseIf File.Exists(strファイル_結合先) Then
                     strMsg = "「結合後の転送ファイル」に指定されているファイルが既に存在します。"
                     strMsg &= vbNewLine & "置き換えてよろしいですか？"
                     ' Declining the overwrite question ends the click without an error message.
