@@ -202,7 +202,7 @@ Public Class マスタ登録_管轄区開票区設定
     End Function
 
     Private Sub DgvCounting_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DgvCounting.CellDoubleClick
-        If e.ColumnIndex = ColPdfPath.Index Then
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex = ColPdfPath.Index Then
             Dim currentCell As DataGridViewTextBoxCell = CType(DgvCounting.Rows(e.RowIndex).Cells(e.ColumnIndex), DataGridViewTextBoxCell)
             ' The dialog opens on the folder already in the cell, if any.
             If currentCell.Value IsNot Nothing Then
