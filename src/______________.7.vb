@@ -48,10 +48,10 @@ Public Class 情報修正_選挙人属性管理一覧
 
         'オーナー、セットアップ情報、選挙人一覧取得
         mDataRows = datRows
-        ' The owner is always the default instance of 情報修正_個人情報修正, whatever form the caller
-        ' passes. Its VoterDataRow is cleared at once so it never holds a row from an earlier
-        ' selection.
-        mOwner = My.Forms.情報修正_個人情報修正
+        ' The owner is the form that the caller passes, or the default instance of
+        ' 情報修正_個人情報修正 when the caller passes none. Its VoterDataRow is cleared at once so it
+        ' never holds a row from an earlier selection.
+        mOwner = If(frmOwner, My.Forms.情報修正_個人情報修正)
         If mOwner IsNot Nothing Then
             mOwner.VoterDataRow = Nothing
         End If
