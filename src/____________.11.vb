@@ -22,8 +22,8 @@ Partial Public Class 上流連携_当日用分割処理
         Dim tAdapter As OleDbDataAdapter
         Dim tOleSet As DataSet
         Dim tTable As DataTable = Nothing
-        Dim lCommand As OleDbCommand
-        Dim lCommandBuilder As OleDbCommandBuilder
+        Dim lCommand As OleDbCommand = Nothing
+        Dim lCommandBuilder As OleDbCommandBuilder = Nothing
         Dim lRecCount As Integer
         Dim lRowIdx As Integer
         Dim tOleDBConnection As OleDbConnection
@@ -110,13 +110,14 @@ Partial Public Class 上流連携_当日用分割処理
             lRecCount = mdbAdapter.Update(mdbDataSet, "投票者数情報")
             lCommand.Dispose()
             lCommandBuilder.Dispose()
-            ' If the loop or Update throws, this Clear is skipped and the added rows stay in
-            ' mdbDataSet.
             mdbDataSet.Tables("投票者数情報").Clear()
 
         Catch ex As Exception
 
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If lCommand IsNot Nothing Then lCommand.Dispose()
+            If lCommandBuilder IsNot Nothing Then lCommandBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("投票者数情報") Then mdbDataSet.Tables("投票者数情報").Clear()
             Return False
 
         End Try
@@ -139,8 +140,8 @@ Partial Public Class 上流連携_当日用分割処理
         Dim tAdapter As OleDbDataAdapter
         Dim tOleSet As DataSet = Nothing
         Dim tTable As DataTable = Nothing
-        Dim lCommand As OleDbCommand
-        Dim lCommandBuilder As OleDbCommandBuilder
+        Dim lCommand As OleDbCommand = Nothing
+        Dim lCommandBuilder As OleDbCommandBuilder = Nothing
         Dim lRecCount As Integer
         Dim lRowIdx As Integer
         Dim tOleDBConnection As OleDbConnection
@@ -273,6 +274,9 @@ Partial Public Class 上流連携_当日用分割処理
         Catch ex As Exception
 
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If lCommand IsNot Nothing Then lCommand.Dispose()
+            If lCommandBuilder IsNot Nothing Then lCommandBuilder.Dispose()
+            If mdbDataSet.Tables.Contains("投票録情報") Then mdbDataSet.Tables("投票録情報").Clear()
             Return False
 
         End Try
