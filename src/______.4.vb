@@ -30,8 +30,8 @@ Partial Public Class 上流連携_当日用分割処理
             End If
             Return False
         End Try
-        Dim sqlDa As OleDbCommandBuilder
-        Dim sqlCommand As OleDbCommand
+        Dim sqlDa As OleDbCommandBuilder = Nothing
+        Dim sqlCommand As OleDbCommand = Nothing
         Dim myResultCount As Integer
         Dim wCount As Integer
         Try
@@ -98,6 +98,9 @@ Partial Public Class 上流連携_当日用分割処理
             ' If any row is rejected, Update throws and the error is shown here. Rows already sent
             ' before that point are not undone.
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
+            If sqlDa IsNot Nothing Then sqlDa.Dispose()
+            If mdbDataSet.Tables.Contains("ホスト取込設定情報") Then mdbDataSet.Tables("ホスト取込設定情報").Clear()
             Return False
         End Try
         Return True
@@ -125,8 +128,8 @@ Partial Public Class 上流連携_当日用分割処理
             End If
             Return False
         End Try
-        Dim sqlDa As OleDbCommandBuilder
-        Dim sqlCommand As OleDbCommand
+        Dim sqlDa As OleDbCommandBuilder = Nothing
+        Dim sqlCommand As OleDbCommand = Nothing
         Dim myResultCount As Integer
         Dim wCount As Integer
         Try
@@ -187,6 +190,9 @@ Partial Public Class 上流連携_当日用分割処理
             mdbDataSet.Tables("ホスト取込項目情報").Clear()
         Catch ex As Exception
             ShowErrorBox(AppGlobal.User, "作成処理中にエラーが発生しました。", ex)
+            If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
+            If sqlDa IsNot Nothing Then sqlDa.Dispose()
+            If mdbDataSet.Tables.Contains("ホスト取込項目情報") Then mdbDataSet.Tables("ホスト取込項目情報").Clear()
             Return False
         End Try
         Return True
