@@ -143,7 +143,7 @@ Public Class マスタ登録_多目的_G_CHS00異動事由短縮
         tmpCB.DataSource = mSourceIDs
         tmpCB.DisplayMember = "ItemText"
         tmpCB.ValueMember = "Code"
-        tmpCB.ValueType = GetType(Integer)
+        tmpCB.ValueType = GetType(String)
 
     End Sub
 
