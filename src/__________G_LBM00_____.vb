@@ -100,9 +100,9 @@ Partial Public Class マスタ登録_多目的_G_LBM00ラベル項目
         comboCol1.DataSource = mSourceIDs
         comboCol1.DisplayMember = "ItemText"
         comboCol1.ValueMember = "Code"
-        ' This must match the integer values written to CodeI, or the cells will not find their
+        ' This must match the code texts written to CodeI, or the cells will not find their
         ' combo entries.
-        comboCol1.ValueType = GetType(Integer)
+        comboCol1.ValueType = GetType(String)
 
     End Sub
 
