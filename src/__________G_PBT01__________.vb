@@ -110,7 +110,7 @@ Public Class マスタ登録_多目的_G_PBT01期日前帳票リスト関連
         dgvCombo.DataSource = mSourceButtons
         dgvCombo.DisplayMember = "ItemText"
         dgvCombo.ValueMember = "Code"
-        dgvCombo.ValueType = GetType(Integer)
+        dgvCombo.ValueType = GetType(String)
 
     End Sub
 
