@@ -155,7 +155,7 @@ Public Class マスタ登録_多目的_G_PBT03期日前帳票提出関連
             .DataSource = mSourceButtons
             .DisplayMember = "ItemText"
             .ValueMember = "Code"
-            .ValueType = GetType(Integer)
+            .ValueType = GetType(String)
         End With
 
     End Sub
