@@ -98,7 +98,7 @@ Public Class マスタ登録_多目的_G_PBT04期日前帳票その他
         cbCType.DataSource = mSourceButtons
         cbCType.DisplayMember = "ItemText"
         cbCType.ValueMember = "Code"
-        cbCType.ValueType = GetType(Integer)
+        cbCType.ValueType = GetType(String)
 
     End Sub
 
