@@ -41,7 +41,7 @@ Public Class マスタ登録_多目的_G_PBT05期日前帳票カスタマイズ
             .DataSource = mSourceButtons
             .DisplayMember = "ItemText"
             .ValueMember = "Code"
-            .ValueType = GetType(Integer)
+            .ValueType = GetType(String)
         End With
     End Sub
 
