@@ -142,7 +142,7 @@ Partial Public Class マスタ登録_多目的_G_PBT11当日帳票状況関連
             .DataSource = mSourceButtons
             .DisplayMember = "ItemText"
             .ValueMember = "Code"
-            .ValueType = GetType(Integer)
+            .ValueType = GetType(String)
         End With
     End Sub
 
