@@ -100,6 +100,6 @@ Public Class マスタ登録_多目的_G_PBT12当日帳票投票数関連
         cmbButtons.DataSource = mSourceButtons
         cmbButtons.DisplayMember = "ItemText"
         cmbButtons.ValueMember = "Code"
-        cmbButtons.ValueType = GetType(Integer)
+        cmbButtons.ValueType = GetType(String)
     End Sub
 End Class
