@@ -109,6 +109,29 @@ Public Class AcceptTests
         Member(frm, "BtnSearch_Click")
     End Sub
 
+    ''' <summary>[決定] refused at a later row, then [キャンセル]: the caller's deputy list keeps its values.</summary>
+    <Fact>
+    Public Sub RefusedDeputyListLeavesTheCallersListUnchanged()
+        OnScreen(Sub(frm, ans, tdb)
+            Dim voter As New DataTable()
+            voter.Columns.Add("選挙人属性") : voter.Columns.Add("漢字氏名")
+            voter.Rows.Add("1", "山田　太郎")
+            Dim list As New List(Of AcceptAddListDeputy.stMyVoteInfo) From {
+                New AcceptAddListDeputy.stMyVoteInfo With {.ElectionName = "A"},
+                New AcceptAddListDeputy.stMyVoteInfo With {.ElectionName = "B"}}
+            Using dlg As New AcceptAddListDeputy(voter.Rows(0), frm, list, False)
+                Dim grid As DataGridView = CType(Member(dlg, "DgvDeputy"), DataGridView)
+                grid.Rows(0).Cells(1).Value = "佐藤" : grid.Rows(0).Cells(2).Value = "鈴木" : grid.Rows(0).Cells(4).Value = "01"
+                grid.Rows(1).Cells(4).Value = "01"
+                Member(dlg, "BtnSet_Click")
+                Assert.Contains("代理補助者の氏名を入力してください。", ans.Texts)
+                Member(dlg, "BtnCancel_Click")
+                Assert.False(dlg.MyResult)
+            End Using
+            Assert.True(String.IsNullOrEmpty(list(0).Deputy1Name))
+        End Sub)
+    End Sub
+
     <Fact>
     Public Sub KanaSearchFindsTheVoterAndTheSignatureIsRegistered()
         OnScreen(Sub(frm, ans, tdb)
@@ -167,6 +190,28 @@ Public Class AcceptTests
             Assert.Equal("登録済", Txt(frm, "LblSignState").Text)
             Assert.Contains("登録が完了しました。", ans.Texts)
             Assert.Equal("9999", tdb.Query("SELECT 簿冊番号 FROM 選挙人台帳 WHERE 個人番号=1004").Rows(0)(0).ToString())
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnInvalidSigningDateIn補正登録IsRefusedWithAMessage()
+        OnScreen(Sub(frm, ans, tdb)
+            Txt(frm, "TxtNameKana").Text = "ﾀﾅｶ ｼﾞﾛｳ"
+            Dim err As Exception = Nothing
+            ans.OnForm = Sub(dlg)
+                Txt(dlg, "TxtKanji").Text = "田中　次郎"
+                Txt(dlg, "TxtSignDay").Text = "2027/13/45"
+                Try
+                    CType(Member(dlg, "BtnUpdate"), Button).PerformClick()
+                Catch ex As Exception
+                    err = ex
+                End Try
+                dlg.Close()
+            End Sub
+            Member(frm, "OnFunction02Click")
+            Assert.Null(err)
+            Assert.Contains("署名簿記入日を正しく入力してください。", ans.Texts)
+            Assert.Equal(0, tdb.Query("SELECT 個人番号 FROM 選挙人台帳 WHERE 個人番号=1004").Rows.Count)
         End Sub)
     End Sub
 

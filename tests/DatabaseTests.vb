@@ -64,6 +64,20 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    ''' <summary>Each ward built from an old counting district contains that district.</summary>
+    <Fact>
+    Public Sub ChangeoverPutsTheOldCountingDistrictIntoItsWard()
+        Using tdb As New TestDatabase()
+            AppGlobal.DB.OpenConnection()
+            AppGlobal.DB.ExecuteCommandSql(AppGlobal.DB.GetDataCommand(), "INSERT INTO TORMEDEX (c_id,c_key,c_data,c_seki) VALUES ('92','1','第一開票区','本庁:山田')")
+            AppGlobal.DB.CloseConnection()
+            Record.Exception(Sub() Constituency.ChangeoverData(AppGlobal.DB, AppGlobal.User))
+            Dim ward As DataTable = tdb.Query("SELECT 行政区コード,開票区コード FROM 行政区内開票区情報")
+            Assert.Equal(1, ward.Rows.Count)
+            Assert.Equal("00001|1", String.Join("|", ward.Rows(0).ItemArray))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UnreachableMainReportsServerNotFoundAndTheSubServerIsUsedOnce()
         Using tdb As New TestDatabase()
@@ -100,4 +114,21 @@ Public Class DatabaseTests
             Assert.NotEmpty(tdb.Query("SELECT * FROM TORMEDEX").Rows)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub MasterGroupGetsOnlyTheSubRightsItsRightsColumnHolds()
+        Using tdb As New TestDatabase()
+            Dim names As String() = AppGlobal.User.getGroupTableControlFieldNames()
+            AppGlobal.DB.OpenConnection()
+            Dim cmds() As Common.DbCommand = AppGlobal.DB.GetDataCommand()
+            ' R情報修正 = 2: search (600) only; every other column holds the default 1, all rights.
+            AppGlobal.DB.ExecuteCommandSql(cmds, "INSERT INTO グループ情報 (グループ,レベル,[" & String.Join("],[", names) & "]) VALUES ('KAN',90" &
+                                           String.Concat(names.Select(Function(n) If(n = "R情報修正", ",2", ",1"))) & ")")
+            AppGlobal.DB.ExecuteCommandSql(cmds, "INSERT INTO ユーザー情報 (ID,パスワード,グループ) VALUES ('201','pw','KAN')")
+            AppGlobal.DB.CloseConnection()
+            AppGlobal.User.Login("201", "pw", AppGlobal.DB, True)
+            Assert.Equal({True, False, False, True, True}, {600, 601, 602, 610, 611}.Select(Function(i) AppGlobal.User.IsEnabled(i)).ToArray())
+        End Using
+    End Sub
+
 End Class

@@ -227,6 +227,16 @@ Public Class HostImportTests
     End Sub
 
     <Fact>
+    Public Sub TimesAreReadWithOrWithoutColons()
+        Using tdb As New TestDatabase()
+            Dim t As Type = GetType(ホスト連携_試食).Assembly.GetType("Mirenia.Cホスト項目設定管理")
+            Dim items As Object = Activator.CreateInstance(t, {Nothing})
+            Assert.Equal("12:34:56", CStr(Member(items, "時刻データチェック", {"hh:mm:ss", "12:34:56", False})))
+            Assert.Equal("12:34:56", CStr(Member(items, "時刻データチェック", {"hh:mm:ss", "123456", False})))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DatesAreCheckedAndOptionallyCorrected()
         Using tdb As New TestDatabase()
             Dim t As Type = GetType(ホスト連携_試食).Assembly.GetType("Mirenia.Cホスト項目設定管理")

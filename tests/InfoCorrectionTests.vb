@@ -108,6 +108,9 @@ Public Class InfoCorrectionTests
         Protected Overrides Function ShowQuestionBox(frmOwner As Form, ByRef strMessage As String, ByRef bolFocusOK As Boolean, ByRef strDetails As String) As Boolean
             Return True
         End Function
+        Protected Overrides Function ShowQuestionBox(frmOwner As Form, ByRef strMessage As String, ByRef bolFocusOK As Boolean) As Boolean
+            Return True
+        End Function
         Protected Overrides Sub ShowInformationBox(frmOwner As Form, ByRef strMessage As String)
         End Sub
         Public Sub EditAndSave(polls As String, row As Integer, value As String)
@@ -168,6 +171,17 @@ Public Class InfoCorrectionTests
             frm.Save(False)
             Assert.Equal("2", Cell(tdb, "SELECT 投票事由 FROM 投票情報 WHERE 個人番号=1003"))
             Assert.Equal(0, tdb.Query("SELECT * FROM 投票情報 WHERE 個人番号<>1003 AND 投票事由<>'1'").Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VoteCorrectionSaysATooLongBatchIdIsOverTheMaximum()
+        Using tdb As TestDatabase = OpenOffice(), frm As VoteScreen = Shown(New VoteScreen())
+            frm.Search("002")
+            frm.SetValue(38, "99999999999999999999")
+            frm.Save(False)
+            Assert.Contains("不在交付一括処理IDの値が最大値を超えております。", frm.Messages)
+            Assert.Null(Cell(tdb, "SELECT 不在交付一括処理ID FROM 投票情報 WHERE 個人番号=1003"))
         End Using
     End Sub
 
@@ -268,6 +282,42 @@ Public Class InfoCorrectionTests
             Assert.True(CBool(Invoke(vote, "投票データ登録実行2", day, "0", "1001", "0", rec, cmd, True)))
             AppGlobal.DB.CloseConnection(False)
             Assert.Equal("6|立会|634", String.Join("|", tdb.Query("SELECT 投票状態,投票立会人１,UpdateUser FROM 投票情報 WHERE 個人番号=1001 AND 選挙ID=2").Rows(0).ItemArray))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PersonDayChangeKeepsTheChangeRecordsOfOtherElections()
+        Using tdb As TestDatabase = OpenOffice(), frm As PersonScreen = Shown(New PersonScreen())
+            Exec(tdb, {"INSERT INTO 選挙人異動情報(個人番号,名簿区分,執行日,異動日,異動事由種別,異動事由コード,異動届出日,異動処理日,異動修正区分) VALUES(1003,'0','2025-07-20 00:00:00',20250710,0,12,20250710,'2025-07-11',1)"})
+            frm.EditAndSave("002", 2, "2026/08/02")
+            Assert.Equal("1", Cell(tdb, "SELECT COUNT(*) FROM 選挙人異動情報 WHERE 個人番号=1003 AND 執行日='2026-08-02 00:00:00'"))
+            Assert.Equal("1", Cell(tdb, "SELECT COUNT(*) FROM 選挙人異動情報 WHERE 個人番号=1003 AND 執行日='2025-07-20 00:00:00'"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PersonScreenOpensBeforeAnyElectionIsRegistered()
+        Using tdb As TestDatabase = OpenOffice()
+            Exec(tdb, {"DELETE FROM 選挙情報"})
+            AppGlobal.Election.GetData(AppGlobal.DB)
+            Using frm As PersonScreen = Shown(New PersonScreen())
+                Assert.Equal(0, DirectCast(frm.Controls.Find("ExecuteDayCombo", True)(0), ComboBox).Items.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BulkEditSetsTheAttributeOfAVoterWithAnElevenDigitNumber()
+        Using tdb As TestDatabase = OpenOffice(), frm As BulkScreen = Shown(New BulkScreen())
+            Exec(tdb, {"UPDATE 選挙人台帳 SET 個人番号=12345678901 WHERE 個人番号=1001"})
+            Dim target As ComboBox = DirectCast(frm.Controls.Find("TargetItemCombobox", True)(0), ComboBox)
+            target.SelectedIndex = Enumerable.Range(0, target.Items.Count).First(Function(i) target.GetItemText(target.Items(i)) = "船員")
+            Dim grid As DataGridView = DirectCast(frm.Controls.Find("PersonInfoDGV", True)(0), DataGridView)
+            grid.Rows.Add()
+            grid.Rows(0).Cells("col_Num").Value = "12345678901"
+            Click(frm, "ReadButton")
+            Click(frm, "EntryButton")
+            Assert.Equal("2", Cell(tdb, "SELECT 選挙人属性 FROM 選挙人台帳 WHERE 個人番号=12345678901"))
         End Using
     End Sub
 

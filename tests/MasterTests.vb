@@ -230,4 +230,24 @@ Public Class MasterTests
             Assert.Contains("※ 執行日IDマスタ", csvText)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub PollingDistrictColourSetThroughTheGridIsSaved()
+        Using tdb As TestDatabase = Open(), frm As マスタ登録_管轄区 = Shown(New マスタ登録_管轄区())
+            AddRow(frm, "DgvPolls", "ColCode", "001", "ColName", "第１投票区", "ColCountingName", "第１開票区", "ColColor", Drawing.Color.Red)
+            Click(frm, "BtnDecision")
+            Assert.Equal({"001|16711680"}, Rows(tdb, "SELECT 投票区コード,検索時背景色 FROM 投票区情報"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CodeRowStoredWithoutUpdateUserIsChanged()
+        Using tdb As TestDatabase = Open(), frm As New マスタ登録_多目的_G_CHR01異動事由一般() With {.SqlMasterID = "CHR01", .SqlMasterName = "異動事由一般マスタ", .SqlOrderField = "CodeI"}
+            Shown(frm)
+            Ctl(Of DataGridView)(frm, "DgvEdit")("DataS", 0).Value = "４か月抹消"
+            Click(frm, "BtnUpdate")
+            Assert.Equal({"33|４か月抹消|634"}, Rows(tdb, "SELECT CodeI,DataS,UpdateUser FROM 汎用マスタ WHERE ID='CHR01' AND CodeI=33"))
+        End Using
+    End Sub
+
 End Class

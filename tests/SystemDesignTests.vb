@@ -249,4 +249,37 @@ Public Class SystemDesignTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PrinterOverlayFileIsSaved()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            Using prn As New プリンター設定()
+                prn.p_Mode = 1 : prn.Show()
+                C(prn, "lbl_prn_10").Text = "PdfWriter"
+                C(prn, "LblOvlPath").Text = "C:\ovl\notice.ovl"
+                Press(prn, "CloseButton")
+            End Using
+            Assert.Equal("C:\ovl\notice.ovl", tdb.Query("SELECT c_ad1 FROM TORMEDEX WHERE c_id='87' AND c_key='10'").Rows(0)(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AcceptExecuteDayKindIsSavedAndReloaded()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            AppGlobal.User.Login("634", "", AppGlobal.DB, False)
+            AppGlobal.System.GetSetting(AppGlobal.DB)
+            Using frm As 受付画面制御設定 = Open(Of 受付画面制御設定)()
+                Dim targets As IEnumerable(Of Object) = CType(C(frm, "mTargets"), ArrayList).Cast(Of Object)()
+                targets.First(Function(x) x.ID = 500).EditCell.Value = "2007"        ' 和暦数値7桁
+                targets.First(Function(x) x.ID = 501).EditCell.Value = "執行日"
+                targets.First(Function(x) x.ID = 5).EditCell.Value = "0"            ' no 執行日ID in the list number
+                Assert.True(CBool(Run(frm, "getInput", AppGlobal.System)))
+                AppGlobal.System.SaveSettingAccept(AppGlobal.DB)
+            End Using
+            Dim reloaded As New SystemSetting()
+            reloaded.GetSetting(AppGlobal.DB)
+            Assert.Equal(AcceptExecuteDayKind.JP, reloaded.AcceptExecuteDay)
+            Assert.Equal(7, reloaded.AcceptPlaceExecuteDay)
+        End Using
+    End Sub
+
 End Class
