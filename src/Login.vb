@@ -1277,6 +1277,9 @@ Public Class Login
             End If
         End Try
 
+        ' 和暦マスタに令和の追加 (the era list was read before this step, so it is read again)
+        If Me.valueInitializeNengo() Then AppGlobal.Format.GetFormatData(AppGlobal.DB)
+
         ' グループ情報テーブルの調整
         Call Me.valueInitializeAdjustGroupTable()
 

@@ -78,6 +78,27 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    ''' <summary>The upgrade at login adds 令和 to the template's 和暦マスタ, so today's dates are read back.</summary>
+    <Fact>
+    Public Sub LoginAddsTheReiwaEra()
+        Using tdb As New TestDatabase()
+            ' With 在外移転 already in the reason master, the upgrade asks no question.
+            AppGlobal.DB.OpenConnection()
+            AppGlobal.DB.ExecuteCommandSql(AppGlobal.DB.GetDataCommand(), "INSERT INTO 汎用マスタ (ID,CodeI,DataS) VALUES ('CHR01',61,'在外移転')")
+            AppGlobal.DB.CloseConnection()
+            AppGlobal.Format.GetFormatData(AppGlobal.DB)
+            Using lgn As New Login()
+                Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public
+                GetType(Login).GetMethod("InitializeErrorBox", flags).Invoke(lgn, {lgn, AppGlobal.System})
+                GetType(Login).GetMethod("valueInitialize", flags).Invoke(lgn, Nothing)
+            End Using
+            Dim datRead As Date
+            ' A date box shows this short form while it has the focus, and reads it back.
+            Assert.True(AppGlobal.Format.TryParseDate(AppGlobal.Format.ActionDateControlGotFocus("令和08年07月20日"), datRead))
+            Assert.Equal(New Date(2026, 7, 20), datRead)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UnreachableMainReportsServerNotFoundAndTheSubServerIsUsedOnce()
         Using tdb As New TestDatabase()
