@@ -142,6 +142,13 @@ Public Class 情報修正_選挙人属性管理修正
             Return False
         End If
 
+        '投票区
+        If Mode AndAlso mDatRow Is Nothing AndAlso CmbPollCode.SelectedItem Is Nothing Then
+            ShowInformationBox(Me, "投票区が選択されていません。")
+            CmbPollCode.Focus()
+            Return False
+        End If
+
         '簿冊
         If String.IsNullOrEmpty(txtBosatu.Text.Trim) = False AndAlso _
            Integer.TryParse(txtBosatu.Text, iTempVal) = False Then
@@ -249,7 +256,11 @@ Public Class 情報修正_選挙人属性管理修正
             cmdU = db.GetDataCommand()(0)
             cmdU.Transaction = tran
             '選挙人台帳
-            UpdatePerson(cmdU, iAtenaNo, sDName)
+            If UpdatePerson(cmdU, iAtenaNo, sDName) <> 1 Then
+                ShowInformationBox(Me, "選挙人台帳の更新に失敗しました。")
+                tran.Rollback()
+                Return False
+            End If
 
             ' Commit only after both the attribute record and the register row are written. Any
             ' exception rolls both back.
@@ -257,7 +268,7 @@ Public Class 情報修正_選挙人属性管理修正
             Return True
 
         Catch ex As Exception
-            tran.Rollback()
+            If tran IsNot Nothing Then tran.Rollback()
             ShowErrorBox(AppGlobal.User, "選挙人属性情報の更新時にエラーが発生しました。", ex)
             Return False
         Finally
@@ -1196,7 +1207,7 @@ Public Class 情報修正_選挙人属性管理修正
         Dim limit As Integer
 
         Kday = GetDate(txtKday.Text.Trim)
-        limit = Integer.Parse(txtLimit.Text.Trim)
+        If Integer.TryParse(txtLimit.Text.Trim, limit) = False Then Return
         ' A default Date here means the issue date did not convert, and the expiry box is left
         ' unchanged.
         If Not Kday = New Date Then
@@ -1315,7 +1326,7 @@ Public Class 情報修正_選挙人属性管理修正
             Return True
 
         Catch ex As Exception
-            tran.Rollback()
+            If tran IsNot Nothing Then tran.Rollback()
             ShowErrorBox(AppGlobal.User, "選挙人属性管理情報を削除する際にエラーが発生しました。", ex)
             Return False
         Finally
