@@ -299,6 +299,13 @@ Partial Public Class マスタ登録_施設_マスタ更新
             Me.DGVHome.Rows(i).Cells("col_c_key").Style.BackColor = Color.White
             Me.DGVHome.Rows(i).Cells("col_c_skey").Style.BackColor = Color.White
             Me.DGVHome.Rows(i).Cells("col_c_scd").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_data").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_wk").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_swk").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_ad").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_seki").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_ad1").Style.BackColor = Color.White
+            Me.DGVHome.Rows(i).Cells("col_c_ad2").Style.BackColor = Color.White
 
             If Me.DGVHome.Rows(i).Cells("col_c_id").Value Is Nothing = True Then
                 Me.DGVHome.Rows(i).Cells("col_c_id").Style.BackColor = Color.Red
@@ -308,7 +315,7 @@ Partial Public Class マスタ登録_施設_マスタ更新
                 dgvReturn = False
             End If
 
-            If Me.DGVHome.Rows(i).Cells("col_c_key").Value Is Nothing = True Then
+            If Convert.ToString(Me.DGVHome.Rows(i).Cells("col_c_key").Value) = "" Then
                 Me.DGVHome.Rows(i).Cells("col_c_key").Style.BackColor = Color.Red
                 ' The category must parse as an Integer, and its length must be at least
                 ' PlaceHomeCode1 and at most 14 characters.
@@ -320,7 +327,7 @@ Partial Public Class マスタ登録_施設_マスタ更新
                 c_key_Array.Add(CStr(Me.DGVHome.Rows(i).Cells("col_c_key").Value))
             End If
 
-            If Me.DGVHome.Rows(i).Cells("col_c_skey").Value Is Nothing = True Then
+            If Convert.ToString(Me.DGVHome.Rows(i).Cells("col_c_skey").Value) = "" Then
                 Me.DGVHome.Rows(i).Cells("col_c_skey").Style.BackColor = Color.Red
                 ' The number must parse as an Integer, be at most 12 characters long and be
                 ' exactly PlaceHomeCode characters long.
@@ -339,8 +346,7 @@ Partial Public Class マスタ登録_施設_マスタ更新
                 If Me.DGVHome.Rows(i).Cells("col_c_data").Value.ToString().Length > 200 Then
                     Me.DGVHome.Rows(i).Cells("col_c_data").Style.BackColor = Color.Red
                     dgvReturn = False
-                End If
-                If Me.DGVHome.Rows(i).Cells("col_c_data").Value.ToString().Length > 30 Then
+                ElseIf Me.DGVHome.Rows(i).Cells("col_c_data").Value.ToString().Length > 30 Then
                     Me.DGVHome.Rows(i).Cells("col_c_data").Style.BackColor = Color.Yellow
                     dataFalge = True
                 End If
@@ -376,7 +382,7 @@ Partial Public Class マスタ登録_施設_マスタ更新
                 End If
             End If
 
-            If Me.DGVHome.Rows(i).Cells("col_c_scd").Value Is Nothing = True Then
+            If Convert.ToString(Me.DGVHome.Rows(i).Cells("col_c_scd").Value) = "" Then
                 Me.DGVHome.Rows(i).Cells("col_c_scd").Style.BackColor = Color.Red
                 dgvReturn = False
             ElseIf Integer.TryParse(Me.DGVHome.Rows(i).Cells("col_c_scd").Value, num2) = False Or Me.DGVHome.Rows(i).Cells("col_c_scd").Value.ToString.Length > 1 Then
@@ -612,14 +618,14 @@ Partial Public Class マスタ登録_施設_マスタ更新
             sqlViewTypeModify &= "VALUES('" & Replace(CStr(Me.DGVHome.Item(0, i).Value), "'", "''") _
                                      & "','" & Replace(CStr(Me.DGVHome.Item(1, i).Value), "'", "''") _
                                      & "','" & Replace(CStr(Me.DGVHome.Item(2, i).Value), "'", "''") & "'"
-            sqlViewTypeModify &= ",'" & Replace(CStr(Me.DGVHome.Item(3, i).Value), "'", "''") _
-                                     & "','" & Replace(CStr(Me.DGVHome.Item(4, i).Value), "'", "''") _
-                                     & "','" & Replace(CStr(Me.DGVHome.Item(5, i).Value), "'", "''") & "'"
-            sqlViewTypeModify &= ",'" & Replace(CStr(Me.DGVHome.Item(6, i).Value), "'", "''") _
-                                     & "','" & Replace(CStr(Me.DGVHome.Item(7, i).Value), "'", "''") _
-                                     & "','" & Replace(CStr(Me.DGVHome.Item(8, i).Value), "'", "''") & "'"
-            sqlViewTypeModify &= ",'" & Replace(CStr(Me.DGVHome.Item(9, i).Value), "'", "''") _
-                                     & "','" & Replace(CStr(Me.DGVHome.Item(10, i).Value), "'", "''") & "')"
+            sqlViewTypeModify &= ",'" & Replace(Convert.ToString(Me.DGVHome.Item(3, i).Value), "'", "''") _
+                                     & "','" & Replace(Convert.ToString(Me.DGVHome.Item(4, i).Value), "'", "''") _
+                                     & "','" & Replace(Convert.ToString(Me.DGVHome.Item(5, i).Value), "'", "''") & "'"
+            sqlViewTypeModify &= ",'" & Replace(Convert.ToString(Me.DGVHome.Item(6, i).Value), "'", "''") _
+                                     & "','" & Replace(Convert.ToString(Me.DGVHome.Item(7, i).Value), "'", "''") _
+                                     & "','" & Replace(Convert.ToString(Me.DGVHome.Item(8, i).Value), "'", "''") & "'"
+            sqlViewTypeModify &= ",'" & Replace(Convert.ToString(Me.DGVHome.Item(9, i).Value), "'", "''") _
+                                     & "','" & Replace(Convert.ToString(Me.DGVHome.Item(10, i).Value), "'", "''") & "')"
 
             resultSqlString.Add(sqlViewTypeModify)
 
