@@ -382,6 +382,8 @@ Public Class マスタ登録_管轄区バックアップ
         result = True
         Dim checkStream As FileStream
         checkStream = Nothing
+        Dim isFileExisted As Boolean
+        isFileExisted = File.Exists(createFilePath)
 
         Try
             ' 開く。
@@ -409,6 +411,11 @@ Public Class マスタ登録_管轄区バックアップ
             If Me.ShowQuestionBox(Me, "データベースに保存されている値がファイルに出力されます。↓現在編集中の値は反映されません。↓処理を実行しますか？", _
                                   False) = False Then
                 result = False
+
+                ' 確認時に作成されたファイルは削除します。
+                If isFileExisted = False Then
+                    File.Delete(createFilePath)
+                End If
             End If
         End If
 
@@ -761,6 +768,7 @@ Public Class マスタ登録_管轄区バックアップ
             Dim sqlString As String
             Dim execComplete As Boolean
             Dim retryCount As Integer
+            Dim savedPluralWard As Boolean
 
             ' 処理完了時のデータ更新フラグの初期化。
             lastException = Nothing
@@ -769,6 +777,7 @@ Public Class マスタ登録_管轄区バックアップ
             sqlString = String.Empty
             execComplete = False
             retryCount = 0
+            savedPluralWard = AppGlobal.System.PluralWard
 
             ' データベースアクセス終了、または例外が発生するまで繰り返す。
             Do While (execComplete = False) And (lastException Is Nothing)
@@ -898,7 +907,7 @@ Public Class マスタ登録_管轄区バックアップ
                     End If
 
                     ' 投票区の状態を設定するSQL文を生成します。
-                    If setPluralWard <> AppGlobal.System.PluralWard Then
+                    If setPluralWard <> savedPluralWard Then
 
                         ' 投票区の状態を設定します。
                         AppGlobal.System.PluralWard = setPluralWard
@@ -1003,6 +1012,11 @@ Public Class マスタ登録_管轄区バックアップ
                                                            ex _
                                                            )
                 End Try
+
+                ' データ変更を反映しなかった場合は投票区の状態を元に戻します。
+                If Not ((lastException Is Nothing) And (execComplete = True)) Then
+                    AppGlobal.System.PluralWard = savedPluralWard
+                End If
 
                 ' データベースへの接続が開いていれば閉じる。
                 If AppGlobal.DB.IsOpened() = True Then
