@@ -50,8 +50,8 @@ Public Class アカウント設定_ログインユーザー表示
     Private Const CSV_ERROR_LOG_FILENAME_HEADER_EXPORT As String = "アカウント設定CSV出力"
     Private Const CSV_ERROR_LOG_HEADER_INPORT As String = "アカウント設定 CSV取込 [処理日時]"
     Private Const CSV_ERROR_LOG_HEADER_EXPORT As String = "アカウント設定 CSV出力 [処理日時]"
-    Private Const CSV_ERROR_LOG_FILENAME_FORMAT As String = "yyyyMMddhhmmss"
-    Private Const CSV_ERROR_LOG_HEADER_DATE_FORMAT As String = "yyyy/MM/dd hh:mm:ss"
+    Private Const CSV_ERROR_LOG_FILENAME_FORMAT As String = "yyyyMMddHHmmss"
+    Private Const CSV_ERROR_LOG_HEADER_DATE_FORMAT As String = "yyyy/MM/dd HH:mm:ss"
     Private Const CSV_ERROR_LOG_DELIMITER As String = "-----------------------------"
 
 #End Region
@@ -63,6 +63,7 @@ Public Class アカウント設定_ログインユーザー表示
 
     Private doubleCountArray As ArrayList = New ArrayList    ' DGVの重複データ格納用
     Private mIsEdit As Boolean
+    Private mGroupIndex As Integer                      ' 直前に表示したグループのインデックス
 #End Region
 
 #Region " コンストラクタ "
@@ -148,6 +149,18 @@ Public Class アカウント設定_ログインユーザー表示
             Exit Sub
         End If
 
+        ' 編集中の場合は確認し、破棄しない場合は元のグループに戻す
+        If mIsEdit AndAlso Me.cmbGroup.SelectedIndex >= 0 Then
+            If Me.cmbGroup.SelectedIndex = mGroupIndex Then
+                Exit Sub
+            End If
+            If Not Me.ShowQuestionBox(Me, "編集中の情報を破棄してグループを切り替えますか？", False) Then
+                Me.cmbGroup.SelectedIndex = mGroupIndex
+                Exit Sub
+            End If
+        End If
+        mGroupIndex = Me.cmbGroup.SelectedIndex
+
         ' データグリッドビューの値を全てクリア
         DGVAccount.Rows.Clear()
 
@@ -155,9 +168,11 @@ Public Class アカウント設定_ログインユーザー表示
 
         dt = Me.getUserInformationData()
 
-        If dt.Rows.Count > 0 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             Call showUserInformationData(dt)
         End If
+
+        mIsEdit = False
 
     End Sub
 
@@ -182,6 +197,7 @@ Public Class アカウント設定_ログインユーザー表示
             If ret = False Then
                 Exit Sub
             End If
+            Me.mIsEdit = False
         End If
 
         ' 初期表示に戻す
@@ -360,7 +376,7 @@ Public Class アカウント設定_ログインユーザー表示
                 Dim resultArray As ArrayList = New ArrayList
 
                 If DGVAccount.Rows(i).Cells("col_ID").Value.Equals(DGVAccount.Rows(i).Cells("col_BeforeID").Value) = False Then
-                    If dt IsNot Nothing And dt.Rows.Count > 0 Then
+                    If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                         Me.ShowInformationBox(Me, "既に同じＩＤが登録されています。")
                         Exit Sub
                     End If
@@ -374,7 +390,7 @@ Public Class アカウント設定_ログインユーザー表示
                 End If
 
                 dt = Me.getGroupData(CStr(DGVAccount.Rows(i).Cells("col_Group").Value))
-                If dt IsNot Nothing And dt.Rows.Count < 1 Then
+                If dt IsNot Nothing AndAlso dt.Rows.Count < 1 Then
                     Me.ShowInformationBox(Me, "既にグループ情報が変更されています。")
                     Exit Sub
                 End If
@@ -504,7 +520,7 @@ Public Class アカウント設定_ログインユーザー表示
         dt = Nothing
         dt = Me.getUserInformationData()
 
-        If dt.Rows.Count > 0 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             Call showUserInformationData(dt)
         End If
 
@@ -582,10 +598,10 @@ Public Class アカウント設定_ログインユーザー表示
 
         ' SQL文の追加（削除）
         For i As Integer = 0 To DGVAccount.RowCount - 1
-            If CBool(DGVAccount.Rows(i).Cells("chSelect").Value) = True And DGVAccount.Rows(i).Cells("col_ID").Value Is Nothing = False Then
+            If CBool(DGVAccount.Rows(i).Cells("chSelect").Value) = True And DGVAccount.Rows(i).Cells("col_BeforeID").Value Is Nothing = False Then
                 strSql = "DELETE FROM ユーザー情報"
                 strSql += " WHERE [ID] = "
-                strSql &= "" & GetSqlStringValue(DGVAccount.Rows(i).Cells("col_ID").Value.ToString.Trim()) & ""
+                strSql &= "" & GetSqlStringValue(DGVAccount.Rows(i).Cells("col_BeforeID").Value.ToString.Trim()) & ""
 
                 sqlArray.Add(strSql)
 
@@ -613,7 +629,7 @@ Public Class アカウント設定_ログインユーザー表示
         dt = Nothing
         dt = Me.getUserInformationData()
 
-        If dt.Rows.Count > 0 Then
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             Call showUserInformationData(dt)
         End If
 
@@ -995,7 +1011,7 @@ Public Class アカウント設定_ログインユーザー表示
 
             End If
 
-            If insertDataArray.Count > 0 Then
+            If ret AndAlso insertDataArray.Count > 0 Then
 
                 For k As Integer = 0 To trans.Length - 1
                     For j As Integer = 0 To insertDataArray.Count - 1
@@ -1103,7 +1119,7 @@ Public Class アカウント設定_ログインユーザー表示
                                             CStr(DGVAccount.Rows(i).Cells("col_UpdateUser").Value))
 
                 ' データ数のチェック
-                If dt.Rows.Count < 1 Then
+                If dt Is Nothing OrElse dt.Rows.Count < 1 Then
                     Me.ShowInformationBox(Me, "該当する情報が変更されている可能性があります。↓この画面を閉じた後、↓状態を確認してください。")
                     ' 状態復帰
                     Me.Enabled = FormEnableOnStart
@@ -1368,7 +1384,7 @@ Public Class アカウント設定_ログインユーザー表示
 
         dt = Me.getUserInformationData()
 
-        If dt.Rows.Count < 1 Then
+        If dt Is Nothing OrElse dt.Rows.Count < 1 Then
 
             Me.ShowInformationBox(Me, "一覧表示できるユーザー情報がありません。")
             mIsEdit = False
@@ -1385,6 +1401,7 @@ Public Class アカウント設定_ログインユーザー表示
             btnDelete.Enabled = True
         End If
 
+        mIsEdit = False                     ' 一覧を作り直すため編集状態を破棄（グループ切替の確認を出さない）
         Me.cmbGroup.Items.Clear()
         Me.cmbGroup.Items.Add("全てのグループ")    ' 初期値グループを追加
         Me.cmbGroup.SelectedIndex = 0       ' cmbGroupのデフォルトを全てのグループに設定
@@ -1886,7 +1903,7 @@ Public Class アカウント設定_ログインユーザー表示
                     strDatas(ExportCsvLayout.組織名) = Me.GetString(DGVAccount.Rows(row).Cells("col_FormName").Value).Trim()
                     strDatas(ExportCsvLayout.役職コード) = Me.GetString(DGVAccount.Rows(row).Cells("col_PositionCode").Value).Trim()
                     strDatas(ExportCsvLayout.役職名) = Me.GetString(DGVAccount.Rows(row).Cells("col_PositionName").Value).Trim()
-                    sw.WriteLine(String.Join(CSV_DELIMITER_CHAR, strDatas))
+                    sw.WriteLine(String.Join(CSV_DELIMITER_CHAR, Array.ConvertAll(strDatas, New Converter(Of String, String)(AddressOf quoteCsvField))))
                 Next
 
                 sw.Close()
@@ -1921,7 +1938,7 @@ Public Class アカウント設定_ログインユーザー表示
         Dim ret As Boolean = True
 
         Try
-            fileStream = File.OpenWrite(strFilePath)
+            fileStream = File.Open(strFilePath, FileMode.Open, FileAccess.Read, FileShare.None)
             fileStream.Close()
 
         Catch ex As Exception
@@ -1954,7 +1971,7 @@ Public Class アカウント設定_ログインユーザー表示
                     readLine = readLine.Trim
                     Dim subItems As String() = Nothing
                     If Not String.IsNullOrEmpty(readLine) Then
-                        subItems = readLine.Split(CSV_DELIMITER_CHAR)
+                        subItems = Me.splitCsvLine(readLine)
                     End If
                     If subItems IsNot Nothing AndAlso subItems.Length >= cols Then
                         ' 左右のスペースを除去（各要素）
@@ -2194,6 +2211,48 @@ Public Class アカウント設定_ログインユーザー表示
         strErrorLogText.AppendLine(strError)
         strErrorLogText.AppendLine(String.Join(CSV_DELIMITER_CHAR, strTargetData))
     End Sub
+
+    ' 区切り文字または引用符を含む値を引用符で囲む
+    Private Function quoteCsvField(ByVal value As String) As String
+        If value.IndexOf(CSV_DELIMITER_CHAR) >= 0 OrElse value.IndexOf(""""c) >= 0 Then
+            Return """" & value.Replace("""", """""") & """"
+        End If
+        Return value
+    End Function
+
+    ' 引用符で囲まれた値を考慮して1行を分割する
+    Private Function splitCsvLine(ByVal line As String) As String()
+        Dim items As New System.Collections.Generic.List(Of String)
+        Dim sb As New StringBuilder
+        Dim inQuote As Boolean = False
+        Dim i As Integer = 0
+        While i < line.Length
+            Dim c As Char = line(i)
+            If inQuote Then
+                If c = """"c Then
+                    If i + 1 < line.Length AndAlso line(i + 1) = """"c Then
+                        sb.Append(c)
+                        i += 1
+                    Else
+                        inQuote = False
+                    End If
+                Else
+                    sb.Append(c)
+                End If
+            ElseIf c = """"c AndAlso sb.ToString().Trim().Length = 0 Then
+                sb.Length = 0
+                inQuote = True
+            ElseIf c = CSV_DELIMITER_CHAR Then
+                items.Add(sb.ToString())
+                sb.Length = 0
+            Else
+                sb.Append(c)
+            End If
+            i += 1
+        End While
+        items.Add(sb.ToString())
+        Return items.ToArray()
+    End Function
 
 #End Region
 
