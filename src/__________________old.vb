@@ -87,7 +87,7 @@ Public Class アカウント設定_ログインユーザー表示old
         wTable = getUserInformationData()
 
         ' With no rows to list, the form hides, informs the operator and closes itself.
-        If (wTable.Rows.Count() < 1) Then
+        If (wTable Is Nothing) OrElse (wTable.Rows.Count() < 1) Then
 
             ' 情報はりません。
             Me.Hide()
@@ -95,6 +95,7 @@ Public Class アカウント設定_ログインユーザー表示old
             ' Clearing the flag before Close keeps FormClosing from asking the discard question.
             mIsEdit = False
             Me.Close()
+            Return
 
         End If
 
@@ -402,7 +403,7 @@ Public Class アカウント設定_ログインユーザー表示old
                                                  )
 
                 ' 該当情報の有無によって処理を切り替え
-                If (wTable.Rows.Count() < 1) Then
+                If (wTable Is Nothing) OrElse (wTable.Rows.Count() < 1) Then
 
                     ' 情報はりません。
                     ShowInformationBox(Me, "該当する情報が変更されている可能性があります。↓この画面を閉じた後、↓状態を確認してください。")
