@@ -190,6 +190,9 @@ Public Class アカウントグループ設定old
         Me.GroupTextbox.Enabled = False
         'クローズ保留フラグのリセット
         mIsEdit = False
+        If Not cnt Then
+            Me.GroupTextbox.Text = mGroupName
+        End If
 
         Me.Close()
     End Sub
@@ -468,9 +471,9 @@ EndRoutine:
                 Dim ans As Integer
                 For i As Integer = 0 To Transaction.Length - 1 Step +1
                     ans = AppGlobal.DB.ExecuteCommandSql(cmd(i), sql)
-                    ' Zero matching users counts as failure. Renaming a group that has no member
-                    ' accounts therefore rolls back the group update as well.
-                    RtCode = (ans > 0)
+                    ' Zero matching users is accepted, so a group that has no member accounts
+                    ' can still be renamed.
+                    RtCode = (ans >= 0)
                     If Not RtCode Then
                         Dim show As String = "該当するユーザー情報が変更されている可能性があります。↓" & _
                            My.Resources.Title & "を一旦終了して状態を確認してください。"
