@@ -38,9 +38,11 @@ Partial Public Class FormBasisAccept
         ' Outside SQL Server, MDBCheck must pass before any write. On failure nothing is opened.
         If Not AppGlobal.System.SystemBefore AndAlso AppGlobal.DB.GetSettingDatabaseKind(False) <> DatabaseKind.SqlServer _
             AndAlso Not MDBCheck() Then
-            Me.UseWaitCursor = False
-            Me.Cursor = Cursors.Default
-            Me.Enabled = True
+            If bolChangeEnabled Then
+                Me.UseWaitCursor = False
+                Me.Cursor = Cursors.Default
+                Me.Enabled = True
+            End If
             Return False
         End If
 
@@ -305,6 +307,9 @@ Partial Public Class FormBasisAccept
                                 End If
                                 System.Threading.Thread.Sleep(500)
                                 intTryCount += 1
+                                arrElectionID.Clear()
+                                arrInsertSource.Clear()
+                                arrInsertValues.Clear()
                                 Continue Do
                             Else
                                 Me.ShowErrorBox(AppGlobal.User, _
