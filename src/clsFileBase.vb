@@ -62,7 +62,7 @@ Public Class clsFileBase
         Else
             dlg.InitialDirectory = System.IO.Directory.GetCurrentDirectory  '起動ディレクトリの設定
         End If
-        dlg.Filter = "INIファイル(*.ini)|*.ini" 'フィルタの設定
+        dlg.Filter = filter 'フィルタの設定
         dlg.FilterIndex = 0                     '最初に表示するフィルタの設定
         dlg.Title = "保存先のファイルを選択してください"    'タイトルの設定
         dlg.RestoreDirectory = True             'ディレクトリを記憶する
