@@ -1,8 +1,8 @@
 Option Explicit On
 
 ''' <summary>
-''' Only one named mutex exists per session. AppEnd releases it, so this thread must have acquired
-''' it before then.
+''' Only one named mutex exists per session. Nothing acquires it (it is made unowned and never
+''' waited on); AppEnd only closes the handle.
 ''' </summary>
 Public Class clsGlobal
     Public Shared ReadOnly g_StandAlone As Boolean = False

@@ -51,7 +51,7 @@ Public Class clsMain
         Dim bRet As Boolean = False
 
         Call clsOpeLog.PutLog(clsOpeLog.LOGTYP.INF, "★★★" & clsGlobal.g_VerInfo.Comments & "" & "終了★★★")
-        clsGlobal.g_AppMutex.ReleaseMutex()
+        clsGlobal.g_AppMutex.Close()
 
         ' This always returns False.
         Return bRet
