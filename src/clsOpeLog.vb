@@ -148,9 +148,13 @@ Public Class clsOpeLog
     Public Shared Function DeleteOldLogFiles(ByVal dt As DateTime) As Boolean
         Dim bRet As Boolean = True
 
-        ' GetFiles is outside any Try, so a missing or unreadable folder throws out to PutLog's
-        ' caller.
-        Dim FileList() As String = System.IO.Directory.GetFiles(m_OutputDir, "LOG*.csv")
+        ' A missing or unreadable folder makes GetFiles throw; that is reported as False.
+        Dim FileList() As String = Nothing
+        Try
+            FileList = System.IO.Directory.GetFiles(m_OutputDir, "LOG*.csv")
+        Catch ex As Exception
+            Return False
+        End Try
         If FileList IsNot Nothing Then
             If FileList.Count > m_KeepCnt Then
                 'ファイル名でソートする（昇順）
