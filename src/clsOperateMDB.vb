@@ -216,8 +216,11 @@ Public Class clsOperateMDB
         '-------------------------------------------------
         If bolOpenConnection Then
             ' A failed close makes the whole call fail, and rows already read are discarded.
+            Dim strPrevError As String = mPropErrorMessage
             If CloseConnection() = False Then
                 mblnReturn = False
+            Else
+                mPropErrorMessage = strPrevError
             End If
         End If
 
@@ -378,12 +381,12 @@ Public Class clsOperateMDB
 
             ' ユーザーID(ワークグループファイルで設定されるもの)の設定
             If mPropUserID.Equals(String.Empty) = False Then
-                connstring = connstring & "User ID=" & mPropUserID & ";"
+                connstring = connstring & "User ID=" & QuoteValue(mPropUserID) & ";"
             End If
 
             ' パスワードの設定
             If mPropPassword.Equals(String.Empty) = False Then
-                connstring = connstring & "Jet OLEDB:Database Password=" & mPropPassword & ";"
+                connstring = connstring & "Jet OLEDB:Database Password=" & QuoteValue(mPropPassword) & ";"
             End If
 
             ' Empty fields are left out. With DataSource a.mdb and a password set, the string
@@ -401,6 +404,13 @@ Public Class clsOperateMDB
         End If
 
         Return mblnReturn
+    End Function
+
+    ''' <summary>
+    ''' 接続文字列の値を二重引用符で囲む(内部の二重引用符は二重化)
+    ''' </summary>
+    Private Function QuoteValue(ByVal strValue As String) As String
+        Return """" & strValue.Replace("""", """""") & """"
     End Function
 
 End Class
