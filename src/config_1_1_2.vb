@@ -425,14 +425,17 @@ Public Class バーコード設定_執行日ID登録
         ' date-only change is checked on the date, and an ID-only change on the ID.
         If wIsAdd Then
             tSendDayText = "入力されたデータが既存データと重複しています"
-            wSqlStr = "SELECT TOP 1 * FROM [執行日IDマスタ] WHERE [CodeI]=" & tIntID.ToString & " OR [DataS]=" & GetSqlDayValue(tDayDate) & ";"
+            wSqlStr = "SELECT TOP 1 * FROM [執行日IDマスタ] WHERE [CodeI]=" & tIntID.ToString & " OR [DataD]=" & GetSqlDayValue(tDayDate) & ";"
 
         ElseIf tIntID = iExeID Then
             tSendDayText = "執行日付が既存データと重複しています"
-            wSqlStr = "SELECT TOP 1 * FROM [執行日IDマスタ] WHERE [DataS]=" & GetSqlDayValue(tDayDate) & ";"
+            wSqlStr = "SELECT TOP 1 * FROM [執行日IDマスタ] WHERE [DataD]=" & GetSqlDayValue(tDayDate) & ";"
         ElseIf tDayDate = iExeDay Then
             tSendDayText = "執行日ＩＤが既存データと重複しています"
             wSqlStr = "SELECT TOP 1 * FROM [執行日IDマスタ] WHERE [CodeI]=" & tIntID.ToString & ";"
+        Else
+            tSendDayText = "入力されたデータが既存データと重複しています"
+            wSqlStr = "SELECT TOP 1 * FROM [執行日IDマスタ] WHERE [CodeI]=" & tIntID.ToString & " OR [DataD]=" & GetSqlDayValue(tDayDate) & ";"
         End If
 
         tCheck = checkNowSaveData(wSqlStr)
@@ -736,7 +739,7 @@ Public Class バーコード設定_執行日ID登録
                 Dim iID As String
                 Dim iDay As String
                 iID = GetString(tTable.Rows(i)("CodeI"))
-                執行日ＩＤ = iID
+                If Not mIsEdit Then 執行日ＩＤ = iID
                 iDay = GetString(tTable.Rows(i)("DataD"))
                 SelectCombobox.Items.Add(AppGlobal.Format.ToJP(iDay))
 
@@ -884,12 +887,14 @@ Public Class バーコード設定_執行日ID登録
     Private Sub sqlMessage(ByRef wResult As Boolean, ByRef reMessage As String)
         If wResult = False Then
             ShowInformationBox(Me, reMessage)
-            ' showSelectData disables the edit controls, so they are re-enabled after it. Edit
-            ' mode stays on so the user can correct the input.
+            ' showSelectData disables the edit controls, so while editing they are re-enabled
+            ' after it. Edit mode stays on so the user can correct the input.
             showSelectData()
-            EditPanel.Enabled = True
-            UpdateButton.Enabled = True
-            EditCancelButton.Enabled = True
+            If mIsEdit Then
+                EditPanel.Enabled = True
+                UpdateButton.Enabled = True
+                EditCancelButton.Enabled = True
+            End If
             DeleteButton.Enabled = False
 
         End If
