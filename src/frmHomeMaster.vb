@@ -121,7 +121,11 @@ Partial Public Class 施設一覧
             Dim iDigits As Integer = AppGlobal.System.PlaceHomeCode2
             ' The number is padded to PlaceHomeCode2 digits. For example, "7" becomes "007" with 3
             ' digits. Non-numeric input is cleared.
-            HomeCodeTextbox.Text = CInt(HomeCodeTextbox.Text).ToString("d" & iDigits)
+            Try
+                HomeCodeTextbox.Text = CInt(HomeCodeTextbox.Text).ToString("d" & iDigits)
+            Catch ex As OverflowException
+                ' Values outside the Integer range stay as typed and are rejected by the check on save.
+            End Try
         Else
             HomeCodeTextbox.Text = String.Empty
         End If
@@ -144,7 +148,11 @@ Partial Public Class 施設一覧
         If IsNumeric(ZIPCodeOneTextboxNumberOnly.Text) Then
             ' Values are padded to 3 digits, so 12 becomes "012". Values longer than 3 digits keep
             ' all their digits and are rejected by the length check on save.
-            ZIPCodeOneTextboxNumberOnly.Text = String.Format("{0,3:000}", CInt(ZIPCodeOneTextboxNumberOnly.Text))
+            Try
+                ZIPCodeOneTextboxNumberOnly.Text = String.Format("{0,3:000}", CInt(ZIPCodeOneTextboxNumberOnly.Text))
+            Catch ex As OverflowException
+                ' Values outside the Integer range stay as typed and are rejected by the length check on save.
+            End Try
         Else
             ZIPCodeOneTextboxNumberOnly.Text = String.Empty
         End If
@@ -446,7 +454,7 @@ Partial Public Class 施設一覧
         TelephoneNumberTextboxNumberOnly.Text = TelephoneNumberTextboxNumberOnly.Text.Trim
         wString = TelephoneNumberTextboxNumberOnly.Text
         If cKbn = 1 Then
-            If wString.Length > 1 Then
+            If wString.Length > 0 Then
                 ' Only digits and hyphens are accepted.
                 If Regex.IsMatch(wString, "[^0-9-]+") Then
                     Me.ShowInformationBox(Me, "電話番号を正しく入力してください。")
@@ -476,6 +484,10 @@ Partial Public Class 施設一覧
         If cKbn = 2 Then
             '投票情報の施設番号の整合性確認(投票情報にないか)
             wTable = checkVoteInformationData()
+            If wTable Is Nothing Then
+                HomeCodeTextbox.Select()
+                Return False
+            End If
             If wTable IsNot Nothing Then
                 ' Any voting record that names this facility blocks deletion.
                 If wTable.Rows.Count > 0 Then
