@@ -337,9 +337,9 @@ Partial Public Class FormBasis
 
         Dim fs As System.IO.FileStream = Nothing
         Try
-            ' Opening for write and closing at once checks that no other process holds the file.
+            ' Opening exclusively (read only) and closing at once checks that no other process holds the file.
             ' On failure a message is shown and the grid is left untouched.
-            fs = IO.File.OpenWrite(filePath)
+            fs = IO.File.Open(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
         Catch ex As Exception
             ShowInformationBox(Me, "ファイルを使用することができません")
             Return False
