@@ -811,7 +811,7 @@ Public Class 端末情報登録_管轄区設定
                 SaveDlg.Title = "ファイル出力先の選択"
                 SaveDlg.Filter = "Excelファイル(*.xls)|*.xls|すべてのファイル(*.*)|*.*"
                 SaveDlg.FilterIndex = 1
-                SaveDlg.FileName = FileSaveName & "_" & Now().ToString("yyyyMMddhhmmss") & ".xlsx"
+                SaveDlg.FileName = FileSaveName & "_" & Now().ToString("yyyyMMddHHmmss") & ".xlsx"
                 ' The chosen file gets a copy of the list before the temporary copy goes.
                 If SaveDlg.ShowDialog() = DialogResult.OK Then My.Computer.FileSystem.CopyFile(TempName, SaveDlg.FileName, True)
 
