@@ -89,6 +89,7 @@ Partial Public Class 施設一覧
         ' A facility still referenced as an absentee facility in the vote information cannot be
         ' deleted.
         check_ = checkVoteInformationData()
+        If check_ Is Nothing Then Return False
         If Not (check_ Is Nothing) AndAlso (check_.Rows.Count > 0) Then
             ShowInformationBox(Me, "該当する施設は、投票情報に不在施設として登録されています。")
             HomeCodeTextbox.Select()

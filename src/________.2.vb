@@ -350,7 +350,11 @@ Public Class マスタ登録_施設
         If IsNumeric(Me.HomeCodeTextbox.Text) Then
             ' Pads to three digits and clears text that is not numeric, such as pasted text.
             ' Example: "7" becomes "007".
-            Me.HomeCodeTextbox.Text = String.Format("{0,3:000}", CInt(Me.HomeCodeTextbox.Text))
+            Try
+                Me.HomeCodeTextbox.Text = String.Format("{0,3:000}", CInt(Me.HomeCodeTextbox.Text))
+            Catch ex As OverflowException
+                ' Values outside the Integer range stay as typed and are rejected by the check on save.
+            End Try
         Else
             Me.HomeCodeTextbox.Text = String.Empty
         End If
@@ -386,7 +390,11 @@ Public Class マスタ登録_施設
         Me.ZIPCodeOneTextboxNumberOnly.Text = Me.ZIPCodeOneTextboxNumberOnly.Text.Trim
 
         If IsNumeric(Me.ZIPCodeOneTextboxNumberOnly.Text) Then
-            Me.ZIPCodeOneTextboxNumberOnly.Text = String.Format("{0,3:000}", CInt(Me.ZIPCodeOneTextboxNumberOnly.Text))
+            Try
+                Me.ZIPCodeOneTextboxNumberOnly.Text = String.Format("{0,3:000}", CInt(Me.ZIPCodeOneTextboxNumberOnly.Text))
+            Catch ex As OverflowException
+                ' Values outside the Integer range stay as typed and are rejected by the check on save.
+            End Try
         Else
             Me.ZIPCodeOneTextboxNumberOnly.Text = String.Empty
         End If
@@ -754,8 +762,8 @@ Public Class マスタ登録_施設
         '電話番号
         Me.TelephoneNumberTextboxNumberOnly.Text = Me.TelephoneNumberTextboxNumberOnly.Text.Trim
         work = Me.TelephoneNumberTextboxNumberOnly.Text
-        ' Only digits and hyphens are allowed. An entry of one character is not tested.
-        If (cKbn = 1) And (work.Length > 1) And (System.Text.RegularExpressions.Regex.IsMatch(work, "[^0-9-]+")) Then
+        ' Only digits and hyphens are allowed.
+        If (cKbn = 1) And (work.Length > 0) And (System.Text.RegularExpressions.Regex.IsMatch(work, "[^0-9-]+")) Then
             Me.ShowInformationBox(Me, "電話番号を正しく入力してください。")
             Me.TelephoneNumberTextboxNumberOnly.Select()
             Return False
@@ -785,6 +793,7 @@ Public Class マスタ登録_施設
         If (cKbn = 2) Then
             ' A facility referred to by 投票情報.不在施設番号 (district code plus number) cannot be deleted.
             dtTmp = Me.checkVoteInformationData()
+            If dtTmp Is Nothing Then Return False
             If Not dtTmp Is Nothing AndAlso dtTmp.Rows.Count > 0 Then
                 Me.ShowInformationBox(Me, "該当する施設は、投票情報に不在施設として登録されています。")
                 Me.HomeCodeTextbox.Select()
@@ -1176,6 +1185,7 @@ Public Class マスタ登録_施設
 
         '投票情報チェック
         dt = Me.checkVoteInformationData()
+        If dt Is Nothing Then Return False
         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             Me.ShowInformationBox(Me, "該当する施設は、投票情報に不在施設として登録されています。")
             Me.HomeCodeTextbox.Select()
