@@ -287,7 +287,7 @@ Public Class バーコード設定_執行日ID登録
 
         Dim tSQL As String
         ' The new-entry text returns here with the box already cleared.
-        If xExecutionDay <> ADD_ITEM_TEXT Then
+        If xExecutionDay <> ADD_ITEM_TEXT AndAlso xExecutionDay <> "" Then
             tSQL = "SELECT CodeI FROM 汎用マスタ WHERE DataD = " + GetSqlDayValue(AppGlobal.Format.ParseDate(xExecutionDay))
         Else
             Return Nothing
