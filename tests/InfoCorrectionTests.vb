@@ -321,4 +321,15 @@ Public Class InfoCorrectionTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AttributeExpiryButtonWithEmptyYearsLeavesTheExpiryAlone()
+        Using tdb As TestDatabase = OpenOffice(),
+              frm As 情報修正_選挙人属性管理修正 = Shown(New 情報修正_選挙人属性管理修正(New Constituency(), Nothing, True, 3))
+            frm.Controls.Find("txtKday", True)(0).Text = "R8.04.01"
+            frm.Controls.Find("txtLimit", True)(0).Text = ""
+            Assert.Null(Record.Exception(Sub() Click(frm, "BtnLimit")))
+            Assert.Equal("", frm.Controls.Find("txtUdai", True)(0).Text)
+        End Using
+    End Sub
+
 End Class

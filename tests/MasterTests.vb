@@ -250,4 +250,73 @@ Public Class MasterTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FacilityCsvWithEmptiedCellsIsSavedOrRefusedWithoutACrash()
+        Using tdb As TestDatabase = Open()
+            Exec(tdb, "INSERT INTO TORMEDEX(c_id,c_key,c_data) VALUES('07','01','老人ホーム'),('16','1','病院')")
+            Dim csv As String = Path.Combine(tdb.Folder, "施設.csv")
+            File.WriteAllText(csv, "08,01,01001,さくら園,,,本町1-1,,1,,", Encoding.Default)
+            Using frm As マスタ登録_施設_マスタ更新 = Shown(New マスタ登録_施設_マスタ更新(Nothing, csv))
+                ' Ctrl+0 empties a cell: the grid stores DBNull there (as .NET does for a cell whose text is deleted).
+                Dim grid As DataGridView = Ctl(Of DataGridView)(frm, "DGVHome")
+                grid.CurrentCell = grid("col_c_ad", 0)
+                Invoke(grid, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Control Or Keys.D0))
+                Click(frm, "BtnDecision")
+                Assert.Equal({"01|01001|さくら園|"}, Rows(tdb, "SELECT c_key,c_skey,c_data,c_ad FROM TORMEDEX WHERE c_id='08'"))
+
+                grid.CurrentCell = grid("col_c_key", 0)
+                Invoke(grid, "ProcessDataGridViewKey", New KeyEventArgs(Keys.Control Or Keys.D0))
+                Click(frm, "BtnDecision")
+                Assert.Equal("施設マスタには登録できない書式が含まれています", Said.Last())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionDayIdWithADateAlreadyRegisteredIsRefused()
+        Using tdb As TestDatabase = Open(), frm As バーコード設定_執行日ID登録 = Shown(New バーコード設定_執行日ID登録())
+            For Each id As String In {"1", "2"}
+                Dim list As ComboBox = Ctl(Of ComboBox)(frm, "SelectCombobox")
+                list.SelectedIndex = list.Items.Count - 1
+                Click(frm, "EditStartButton")
+                Ctl(Of TextBox)(frm, "IdTextbox").Text = id
+                Ctl(Of TextBox)(frm, "ExecutionDayOneTextbox").Text = "2027/07/11"
+                Click(frm, "UpdateButton")
+            Next
+            Assert.Contains("入力されたデータが既存データと重複しています", Said)
+            Assert.Equal({"1"}, Rows(tdb, "SELECT CodeI FROM 汎用マスタ WHERE ID='EXD00'"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewExecutionDayIdEditIsCancelled()
+        Using tdb As TestDatabase = Open(), frm As バーコード設定_執行日ID登録 = Shown(New バーコード設定_執行日ID登録())
+            Dim list As ComboBox = Ctl(Of ComboBox)(frm, "SelectCombobox")
+            list.SelectedIndex = list.Items.Count - 1
+            Click(frm, "EditStartButton")
+            Click(frm, "EditCancelButton")
+            Assert.True(Ctl(Of Button)(frm, "EditStartButton").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PastedLongNumberInTheFacilityPostalCodeDoesNotStopTheScreen()
+        Dim errors As New List(Of Exception)
+        Dim onError As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, onError
+        Try
+            Using tdb As TestDatabase = Open(), host As New マスタ登録_施設(), frm As 施設一覧 = Shown(New 施設一覧(Ctl(Of ControlBasisButton)(host, "HomeButton"), Ctl(Of ControlBasisTextbox)(host, "HomeCodeTextbox")), host)
+                Dim zip As TextBox = Ctl(Of TextBox)(frm, "ZIPCodeOneTextboxNumberOnly")
+                zip.Focus()
+                Clipboard.SetText("123456789012")
+                zip.Paste()
+                Ctl(Of TextBox)(frm, "AddressOneTextbox").Focus()
+                Application.DoEvents()
+                Assert.Empty(errors)
+            End Using
+        Finally
+            RemoveHandler Application.ThreadException, onError
+        End Try
+    End Sub
+
 End Class

@@ -37,4 +37,24 @@ Public Class StartTests
         Assert.True(fv.TryParseDate("R050409", d))
         Assert.Equal(New Date(2023, 4, 9), d)
     End Sub
+
+    ''' <summary>A log folder that cannot be made (a file stands in its place) makes PutLog return False, not throw at its caller.</summary>
+    <Fact>
+    Public Sub PutLogReportsFalseWhenTheLogFolderCannotBeMade()
+        Dim blocker As String = Path.Combine(Path.GetTempPath(), "mirenia-log-" & Guid.NewGuid().ToString("N"))
+        File.WriteAllText(blocker, "")
+        Dim oldDir As String = clsOpeLog.OutputDir, oldEnabled As Integer = clsOpeLog.Enabled
+        ' The old logs are pruned on the first write of a day; this write is made the first.
+        Dim prev As Reflection.FieldInfo = GetType(clsOpeLog).GetField("m_PrevDateTime", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        prev.SetValue(Nothing, DateTime.MinValue)
+        Try
+            clsOpeLog.Enabled = 1
+            clsOpeLog.OutputDir = blocker
+            Assert.False(clsOpeLog.PutLog(clsOpeLog.LOGTYP.INF, "起動"))
+        Finally
+            clsOpeLog.OutputDir = oldDir
+            clsOpeLog.Enabled = oldEnabled
+            File.Delete(blocker)
+        End Try
+    End Sub
 End Class

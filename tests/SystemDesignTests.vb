@@ -171,6 +171,73 @@ Public Class SystemDesignTests
         End Using
     End Sub
 
+    ''' <summary>Group GRP-A made the way the account screen's [グループ設定] makes it, and two users in it.</summary>
+    Private Shared Sub SeedAccounts(tdb As TestDatabase, orgName As String)
+        AppGlobal.User.Login("634", "", AppGlobal.DB, False)
+        Using grp As New アカウントグループ設定old()
+            C(grp, "GroupTextbox").Text = "（新規登録）"
+            grp.Show()
+            C(grp, "GroupTextbox").Text = "GRP-A" : C(grp, "AllFunctionsRadioButton").Checked = True
+            Press(grp, "SettingButton")
+        End Using
+        Exec(tdb, "INSERT INTO ユーザー情報(ID,パスワード,グループ,担当者名,組織名,UpdateTime,UpdateUser) VALUES" &
+                  "('U1','p1','GRP-A','Taro','" & orgName & "','2024-01-01 00:00:00','634'),('U2','p2','GRP-A','Jiro','','2024-01-01 00:00:00','634')")
+    End Sub
+
+    Private Shared Function GridRow(grid As DataGridView, id As String) As DataGridViewRow
+        Return grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) id.Equals(r.Cells("col_BeforeID").Value))
+    End Function
+
+    <Fact>
+    Public Sub DeletingARowWhoseIdWasTypedOverDeletesThatRowsUser()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            SeedAccounts(tdb, "")
+            Using frm As アカウント設定_ログインユーザー表示 = Open(Of アカウント設定_ログインユーザー表示)()
+                Dim row As DataGridViewRow = GridRow(C(frm, "DGVAccount"), "U1")
+                row.Cells("col_ID").Value = "U2"          ' the ID typed over, then the row ticked for deletion
+                row.Cells("chSelect").Value = True
+                Press(frm, "btnDelete")
+            End Using
+            Assert.Contains("指定したユーザー情報を削除しました。", boxes.Texts)
+            Assert.Equal({"U2"}, tdb.Query("SELECT ID FROM ユーザー情報").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportedUsersWithACommaInAValueComeBackInTheirOwnFields()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            SeedAccounts(tdb, "総務課,選挙係")
+            Dim csv As String = Path.Combine(tdb.Folder, "out.csv")
+            Using frm As アカウント設定_ログインユーザー表示 = Open(Of アカウント設定_ログインユーザー表示)()
+                Assert.True(CBool(Run(frm, "createExportCSVFile", csv)))
+                Assert.True(CBool(Run(frm, "readInportCSVFile", csv)))
+                Dim row As DataGridViewRow = GridRow(C(frm, "DGVAccount"), "U1")
+                row.Cells("chSelect").Value = True
+                Press(frm, "btnUpdate")
+            End Using
+            Assert.Contains("ユーザー情報を更新しました。", boxes.Texts)
+            Dim saved As DataRow = tdb.Query("SELECT 組織名,役職コード FROM ユーザー情報 WHERE ID='U1'").Rows(0)
+            Assert.Equal("総務課,選挙係", CStr(saved(0)))
+            Assert.Equal("", CStr(saved(1)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RefreshAfterAnEditInAGroupAsksNothing()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            SeedAccounts(tdb, "")
+            Using frm As アカウント設定_ログインユーザー表示 = Open(Of アカウント設定_ログインユーザー表示)()
+                Dim combo As ComboBox = C(frm, "cmbGroup")
+                combo.SelectedItem = "GRP-A"
+                GridRow(C(frm, "DGVAccount"), "U1").Cells("col_ChargeName").Value = "Hanako"
+                Run(frm, "clearControls")                  ' as [グループ設定] refreshes the list after its dialog
+                Application.DoEvents()
+                Assert.Equal(0, combo.SelectedIndex)
+            End Using
+            Assert.DoesNotContain("編集中の情報を破棄してグループを切り替えますか？", boxes.Texts)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub OperatingModeIsSaved()
         Using tdb As New TestDatabase(), boxes As New Boxes(), frm As システム動作区分 = Open(Of システム動作区分)()
