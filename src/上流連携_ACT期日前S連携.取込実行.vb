@@ -126,13 +126,13 @@ Partial Public Class 上流連携_ACT期日前S連携
 
     End Sub
 
-    Private Sub 上流連携_別システム連携_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub 上流連携_ACT期日前S連携_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If Not IsNothing(mDbAct) Then
             mDbAct.Dispose()
         End If
     End Sub
 
-    Private Sub 上流連携_別システム連携_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub 上流連携_ACT期日前S連携_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim strMsg As String = ""
         Dim stErr As stエラー情報 = Nothing
@@ -180,7 +180,7 @@ Partial Public Class 上流連携_ACT期日前S連携
 
     End Sub
 
-    Private Sub 上流連携_別システム連携_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+    Private Sub 上流連携_ACT期日前S連携_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         Dim strMsg As String = Nothing
 

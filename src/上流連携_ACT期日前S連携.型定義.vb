@@ -25,7 +25,7 @@ Partial Public Class 上流連携_ACT期日前S連携
     ''' <summary>
     ''' The password is shown in clear text only while Ctrl and Shift are both held.
     ''' </summary>
-    Private Sub 端末情報登録_サブ接続設定_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub 上流連携_ACT期日前S連携_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         'パスワード表示
         If e.Control AndAlso e.Shift Then
@@ -34,7 +34,7 @@ Partial Public Class 上流連携_ACT期日前S連携
 
     End Sub
     '↓キーが離される終了時
-    Private Sub 端末情報登録_サブ接続設定_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub 上流連携_ACT期日前S連携_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
 
         'パスワード表示
         If e.Control = False Or e.Shift = False Then

@@ -36,7 +36,7 @@ Public Class 情報修正_一覧形式_一括登録Basis
 
 #Region "■■■画面遷移等の設定部■■■"
 
-    Private Sub 情報修正_一括登録Basis_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub 情報修正_一覧形式_一括登録Basis_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         '画面でのキーイベント制御
         '　CTRL+Altキー + x キー制御は該当項目のみに行う
@@ -56,7 +56,7 @@ Public Class 情報修正_一覧形式_一括登録Basis
 
     End Sub
 
-    Private Sub 情報修正_一括登録Basis_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub 情報修正_一覧形式_一括登録Basis_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
 
         mblnKey押下中 = False
 
@@ -126,7 +126,7 @@ Public Class 情報修正_一覧形式_一括登録Basis
 
     End Sub
 
-    Private Sub 情報修正_一括登録Basis_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub 情報修正_一覧形式_一括登録Basis_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim dat最大異動日 As Date
         Dim str部 As String

@@ -588,7 +588,7 @@ Public Class 情報修正_選挙人属性管理一覧
     ''' <summary>
     ''' The current cell is cleared so that no row starts out selected.
     ''' </summary>
-    Private Sub AcceptSelectList_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub 情報修正_選挙人属性管理一覧_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         DgvVoter.CurrentCell = Nothing
         txtFocus.Focus()
     End Sub
