@@ -648,7 +648,7 @@ Partial Public Class FormBasisAccept
             If Not confirmAccept() Then Return False
             If AppGlobal.Terminal.BA7NCooperation Then
                 ' The ballot dispenser must answer and be idle before a vote is taken.
-                If GetStatus() <> 0 Then
+                If GetStatus() <> clsBa7nIf.RESULT_OK Then
                     ErrGuidance(m_ErrGuide1)
                     Return False
                 End If
@@ -677,7 +677,7 @@ Partial Public Class FormBasisAccept
         Dim intSex As Integer = GetInteger(DataVoter("性別"))
         refreshShow()
         If bolAccept Then
-            If AppGlobal.Terminal.BA7NCooperation Then DeliverProc(If(intSex = 1, 0, 1))
+            If AppGlobal.Terminal.BA7NCooperation Then DeliverProc(If(intSex = SexKind.男, 0, 1))
             If bolPrintLabel AndAlso DataVoter IsNot Nothing Then ActionPrintLabel(DataVoter, DataVoteInfo, AcceptElectionID, False, False)
             If PrintDeliveryLabel AndAlso DataVoter IsNot Nothing AndAlso FormIndexOperate.Is不在交付(Index) Then
                 ActionPrintSendAddressLabel(DataVoter, DataVoteInfo, AcceptElectionID, String.Empty, String.Empty, String.Empty, False, True)

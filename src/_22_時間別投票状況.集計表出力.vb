@@ -49,7 +49,7 @@ Partial Public Class _22_時間別投票状況
                 For Each row As DataRow In groups(g)
                     Dim intTime As Integer = timeIndex(CInt(row("時刻コード")))
                     Dim intSex As Integer = If(IsDBNull(row("性別")), 0, CInt(row("性別")))
-                    If intSex = 1 OrElse intSex = 2 Then counts(intSex - 1, intTime) += CInt(row("TCNT"))
+                    If intSex = SexKind.男 OrElse intSex = SexKind.女 Then counts(intSex - 1, intTime) += CInt(row("TCNT"))
                     counts(2, intTime) += CInt(row("TCNT"))
                 Next
                 Dim key = groups(g).Key
