@@ -6,6 +6,6 @@ Public Enum MessageIconKind
     SYS_ERROR = 3
     SYS_QUESTION = 4
     CUSTOM = 255
-    ' Second name of SYS_WARNING (_________Basis.vb); no code lists this enum's values or names.
+    ' Second name of SYS_WARNING (マスタ登録_管轄区Basis.vb); no code lists this enum's values or names.
     Warning = SYS_WARNING
 End Enum
