@@ -1278,7 +1278,7 @@ Partial Public Class C選挙人台帳管理
             su = " AND"
         End If
 
-        SQL_S &= SQLwhere & " ORDER BY 清音カナ氏名"
+        SQL_S &= SQLwhere & " ORDER BY カナ氏名"
         mstr処理時間 = ""
         mstr処理時間 &= Now.ToString & " データ検索 開始" & vbNewLine
         blnResult = データ抽出C(SQL_S, mobjDR, 240)
@@ -1387,8 +1387,8 @@ Partial Public Class C選挙人台帳管理
             obj選挙人台帳.性別 = CDB.NullToSpace(.Item("性別")).ToString
             obj選挙人台帳.生年月日 = CDB.NullToSpace(.Item("生年月日")).ToString
             obj選挙人台帳.続柄コード = CDB.NullToSpace(.Item("続柄コード")).ToString
-            obj選挙人台帳.現住所住所コード = CDB.NullToSpace(.Item("現住所住所コード")).ToString
-            obj選挙人台帳.現住所郵便番号 = CDB.NullToSpace(.Item("現住所郵便番号")).ToString
+            obj選挙人台帳.現住所住所コード = CDB.NullToSpace(.Item("住所コード")).ToString
+            obj選挙人台帳.現住所郵便番号 = CDB.NullToSpace(.Item("郵便番号")).ToString
             obj選挙人台帳.現住所１ = CDB.NullToSpace(.Item("現住所１")).ToString
             obj選挙人台帳.現住所２ = CDB.NullToSpace(.Item("現住所２")).ToString
             obj選挙人台帳.異動先自治体コード = CDB.NullToSpace(.Item("異動先自治体コード")).ToString
