@@ -1269,7 +1269,7 @@ Partial Public Class C選挙人台帳管理
         End If
 
         If Not IsNothing(obj選挙人台帳.生年月日) Then
-            SQLwhere &= su & " d.生年月日 = " & SqlString(AppGlobal.Format.ToGG(obj選挙人台帳.生年月日, "yyyy/MM/dd"), False)
+            SQLwhere &= su & " d.生年月日 = " & SqlNumeric(AppGlobal.Format.ToGG(obj選挙人台帳.生年月日, "yyyyMMdd"))
             su = " AND"
         End If
 
