@@ -1307,7 +1307,7 @@ Partial Public Class C選挙人台帳管理
         SQL_S &= " FROM " & ＤＢ物理名 & "選挙人台帳 AS d"
         SQL_S &= " LEFT JOIN v項目名_性別 as s ON d.性別 = s.キー１"
         SQL_S &= " WHERE"
-        SQL_S &= " 国籍区分 = " & 国籍区分
+        SQL_S &= " 名簿区分 = " & SqlString(名簿区分.ToString("d"), False) & " AND 執行日 = " & CDB.To日付型(執行日)
         SQL_S &= " AND "
 
         Select Case enm検索種別
@@ -1342,7 +1342,7 @@ Partial Public Class C選挙人台帳管理
         SQL_S &= " FROM " & ＤＢ物理名 & "選挙人台帳 AS d"
         SQL_S &= " LEFT JOIN v項目名_性別 as s ON d.性別 = s.キー１"
         SQL_S &= " WHERE"
-        SQL_S &= " 国籍区分 = " & 国籍区分
+        SQL_S &= " 名簿区分 = " & SqlString(名簿区分.ToString("d"), False) & " AND 執行日 = " & CDB.To日付型(執行日)
         SQL_S &= " AND 個人番号 IN ("
 
         For i As Integer = 0 To str個人番号.Length - 1

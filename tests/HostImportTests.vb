@@ -197,6 +197,30 @@ Public Class HostImportTests
         End Using
     End Sub
 
+    ''' <summary>The ledger manager's searches over an imported voter: by birth date, and by personal number within its ledger.</summary>
+    <Fact>
+    Public Sub LedgerSearchesFindTheVoterAndLoadItsAddress()
+        Using tdb As New TestDatabase()
+            ' The name lookups the searches join are the host system's views: empty ones stand in.
+            tdb.Query(String.Concat({"性別", "続柄", "住定事由", "消除事由"}.Select(Function(v) "CREATE VIEW v項目名_" & v & " AS SELECT c_key AS キー１, c_data AS 翻訳１ FROM TORMEDEX WHERE 0;")) &
+                      "INSERT INTO 選挙人台帳 (個人番号,名簿区分,執行日,カナ氏名,生年月日,住所コード,郵便番号) VALUES (1,'0','2025-04-20 00:00:00','ﾔﾏﾀﾞ',19800102,'0101','1000001')")
+            Dim cdb As New CDB_Jet()
+            cdb.MyConnection.ConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & tdb.Paths(0) & ";"
+            cdb.MyConnection.Open()
+            Dim mgr As New C選挙人台帳管理(cdb)
+            GetType(C選挙人台帳管理).GetField("執行日", F).SetValue(mgr, New Date(2025, 4, 20))
+            Dim voter As ValueType = Activator.CreateInstance(GetType(C選挙人台帳管理).GetNestedType("st選挙人台帳", F))
+            voter.GetType().GetField("生年月日").SetValue(voter, "19800102")
+            Dim args() As Object = {voter}
+            Assert.True(CBool(Member(mgr, "台帳データ検索_複数条件", args)))
+            Assert.False(CBool(Member(mgr, "台帳検索データ取得", args)))
+            Assert.Equal("1000001", voter.GetType().GetField("現住所郵便番号").GetValue(args(0)))
+            Assert.True(CBool(Member(mgr, "台帳データ検索_個人番号指定", {New String() {"1"}})))
+            Assert.False(CBool(Member(mgr, "台帳検索データ取得", args)))
+            cdb.MyConnection.Close()
+        End Using
+    End Sub
+
     ''' <summary>Every row of a file as one of the program's text readers cuts it, fields joined with "|".</summary>
     Private Shared Function ReadAll(reader As Cテキストベース, file As String, enc As String, widths() As Integer, Optional lineLength As Integer = 0) As String()
         Dim t As Type = GetType(Cテキストベース)
