@@ -127,6 +127,12 @@ Public Class Cホスト連携_他システム連携
             End If
         End Try
 
+        ' The linkage class builds its default codes from the same digit counts.
+        If (Not IsNothing(mobj他シス)) Then
+            mobj他シス.m桁数.受付場所コード = m桁数.受付場所コード
+            mobj他シス.m桁数.施設分類コード = m桁数.施設分類コード
+            mobj他シス.m桁数.施設コード = m桁数.施設コード
+        End If
         Return (fncReturn)
     End Function
 
@@ -267,12 +273,12 @@ Public Class Cホスト連携_他システム連携
         Protected Const デフォルト値_不在受理結果 As String = "1"
         Protected Const デフォルト値_投票結果 As String = "1"
 
-        Protected Structure st桁数
+        Friend Structure st桁数
             Dim 受付場所コード As Integer
             Dim 施設分類コード As Integer
             Dim 施設コード As Integer
         End Structure
-        Protected m桁数 As st桁数
+        Friend m桁数 As st桁数
 
         Protected m投票日 As Date = Nothing
         Protected m不在請求日 As Date = Nothing

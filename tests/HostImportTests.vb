@@ -221,6 +221,21 @@ Public Class HostImportTests
         End Using
     End Sub
 
+    ''' <summary>Other-system (GCC) linkage without place codes in its settings: a received vote gets places of nines, two digits by default.</summary>
+    <Fact>
+    Public Sub GccLinkageDefaultsThePlacesToNines()
+        Using tdb As New TestDatabase()
+            tdb.Query("INSERT INTO ホスト連携情報 (c_id,c_key,c_skey,c_data) VALUES ('L1','GCC','投票事由','1')")
+            Dim link As New Cホスト連携_他システム連携()
+            Assert.True(CBool(Member(link, "初期設定", {})))
+            Dim votes() As C投票情報管理.st投票情報2 = {New C投票情報管理.st投票情報2 With {.選挙ID = 1, .投票状態 = "2", .不在受理日 = New Date(2025, 4, 10)}}
+            Dim voter As ValueType = Activator.CreateInstance(GetType(C選挙人台帳管理).GetNestedType("st選挙人台帳", F))
+            voter.GetType().GetField("投票情報2").SetValue(voter, votes)
+            Member(link, "連携用ＤＢ登録値設定", {voter})
+            Assert.Equal({"99", "99"}, {votes(0).不在交付場所, votes(0).不在受理場所})
+        End Using
+    End Sub
+
     ''' <summary>Every row of a file as one of the program's text readers cuts it, fields joined with "|".</summary>
     Private Shared Function ReadAll(reader As Cテキストベース, file As String, enc As String, widths() As Integer, Optional lineLength As Integer = 0) As String()
         Dim t As Type = GetType(Cテキストベース)
