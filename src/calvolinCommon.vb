@@ -228,13 +228,17 @@ Module calvolinCommon
         Or baseDate = Date.MaxValue Then
             Return baseDate
         End If
+        ' A date before its month's end moves by AddMonths alone, which gives the shorter month's
+        ' last day when the day is missing there. Example: 30 January plus 1 month gives 28
+        ' February, and 15 March plus 2 gives 15 May.
+        If baseDate.AddDays(1).Day <> 1 Then Return baseDate.AddMonths(intMonth)
         ' baseDateが末を示している場合は、
         ' 月末日の翌日に基準日を移し、
         ' 戻り値計算後 前日に移す
         Dim baseDate2 As DateTime = baseDate
         ' Shifting to the next day first keeps month-end dates at month end. Example: 30 April
         ' plus 1 month becomes 1 May, then 1 June, then 31 May, where AddMonths alone gives 30
-        ' May. A mid-month date such as 15 March plus 2 gives 15 May as usual.
+        ' May.
         baseDate2 = baseDate2.AddDays(1)
         baseDate2 = baseDate2.AddMonths(intMonth)
         baseDate2 = baseDate2.AddDays(-1)

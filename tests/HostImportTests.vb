@@ -289,4 +289,14 @@ Public Class HostImportTests
         End Using
     End Sub
 
+    ''' <summary>Months added to a yyyyMMdd date (move-in and deletion periods): a missing day gives the month's last, a month end stays one.</summary>
+    <Fact>
+    Public Sub MonthsAreAddedUpToTheShorterMonthsEnd()
+        Using tdb As New TestDatabase()
+            Dim calc As Reflection.MethodInfo = GetType(ホスト連携_試食).Assembly.GetType("Mirenia.calvolinCommon").GetMethod("CalcAfterMonth", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic, Nothing, {GetType(Integer).MakeByRefType(), GetType(Integer).MakeByRefType()}, Nothing)
+            Dim after As Func(Of Integer, Integer, Integer) = Function(d, m) CInt(calc.Invoke(Nothing, {d, m}))
+            Assert.Equal({20250228, 20250228, 20240531, 20250515, 20250228}, {after(20250130, 1), after(20250131, 1), after(20240430, 1), after(20250315, 2), after(20250629, -4)})
+        End Using
+    End Sub
+
 End Class
