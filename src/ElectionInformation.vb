@@ -224,10 +224,10 @@ Public Class ElectionInformation
     ''' <param name="isUseWorkKind">既定の処理ではなく選挙区分でソートする場合は true が指定されます。</param>
     ''' <returns>選挙の一覧が格納された選挙情報の配列を戻します。</returns>
     Public Function GetElectionDataArray(ByRef isUseWorkKind As Boolean) As ElectionData()
-        ' True returns the load order unchanged. False sorts the copies with Array.Sort, which
-        ' relies on ElectionData's own comparison.
+        ' True orders the copies by 選挙区分 (WorkKindCode), keeping the load order within one.
+        ' False sorts them with Array.Sort, which relies on ElectionData's own comparison.
         If isUseWorkKind Then
-            Return Me.GetElectionDataArray()
+            Return Me.GetElectionDataArray().OrderBy(Function(datElection) datElection.WorkKindCode).ToArray()
         End If
         Dim datResult As ElectionData() = Me.GetElectionDataArray()
         Array.Sort(datResult)

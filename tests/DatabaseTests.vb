@@ -136,6 +136,18 @@ Public Class DatabaseTests
         End Using
     End Sub
 
+    ''' <summary>Elections asked for by 選挙区分 come in that order (国政 before 市政), otherwise by date and ID.</summary>
+    <Fact>
+    Public Sub ElectionsAreListedByWorkKindOnRequest()
+        Using tdb As New TestDatabase()
+            tdb.Query("INSERT INTO TORMEDEX (c_id,c_key,c_wk,c_swk) VALUES ('R2','11','3','0'),('R2','21','1','0'),('25','0',NULL,NULL);" &
+                      "INSERT INTO 選挙情報 (ID,執行日,選挙種別) VALUES (1,'2025-04-20 00:00:00','11'),(2,'2025-04-20 00:00:00','21');")
+            AppGlobal.Election.GetData(AppGlobal.DB)
+            Assert.Equal({2, 1}, AppGlobal.Election.GetElectionDataArray(True).Select(Function(e) e.ID).ToArray())
+            Assert.Equal({1, 2}, AppGlobal.Election.GetElectionDataArray(False).Select(Function(e) e.ID).ToArray())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MasterGroupGetsOnlyTheSubRightsItsRightsColumnHolds()
         Using tdb As New TestDatabase()
