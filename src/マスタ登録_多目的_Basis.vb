@@ -1055,6 +1055,7 @@ Public Class マスタ登録_多目的_Basis
         Me.mIsInit = False
 
         If (Me.mIsNoError = True) Then Me.setEnabledRowDelete()
+        Me.BtnAddRow.Enabled = Me.getUseAddRow()
         If (Me.mIsNoError = True And Me.mIsDefaultAdd = True) Then
             Me.BtnUpdate.Enabled = True
         End If

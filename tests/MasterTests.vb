@@ -202,6 +202,17 @@ Public Class MasterTests
     End Sub
 
     <Fact>
+    Public Sub CodeRowsCannotBeAddedOrDeletedOnceVotingDataExists()
+        Using tdb As TestDatabase = Open(), frm As New マスタ登録_多目的_S_R8返票事由() With {.SqlMasterID = "R8", .SqlMasterName = "返票事由マスタ", .SqlOrderField = "c_key"}
+            Exec(tdb, "INSERT INTO 投票情報(個人番号,名簿区分,執行日,選挙ID) VALUES(1,'1','2027-07-11',1)")
+            Shown(frm)
+            Ctl(Of DataGridView)(frm, "DgvEdit").Rows(0).Selected = True
+            Assert.False(Ctl(Of Button)(frm, "BtnAddRow").Enabled)
+            Assert.False(Ctl(Of Button)(frm, "BtnDeleteRow").Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ComboCellKeepsTheItemValueNotItsShownText()
         Using tdb As TestDatabase = Open(), frm As New マスタ登録_多目的_G_CHS00異動事由短縮() With {.SqlMasterID = "CHS00", .SqlMasterName = "異動事由短縮マスタ", .SqlOrderField = "CodeS, CodeI"}
             Shown(frm)
