@@ -365,9 +365,15 @@ Public Class マスタ登録_多目的_Basis
             If (strCurrentValue Is Nothing) Then Return True
 
             For intRow2 = intRow + 1 To Me.mDataGrid.RowCount - 1
-                strNextValue = CType(Me.mDataGrid(arrCol(0), intRow2).Value, String)
-                For i = 1 To arrCol.Length - 1
-                    strNextValue += vbTab + CType(Me.mDataGrid(arrCol(i), intRow2).Value, String)
+                strNextValue = Nothing
+                For i = 0 To arrCol.Length - 1
+                    If (Me.mDataGrid.Columns(arrCol(i)).Visible = True) Then
+                        If (strNextValue Is Nothing) Then
+                            strNextValue = CType(Me.mDataGrid(arrCol(i), intRow2).Value, String)
+                        Else
+                            strNextValue += vbTab + CType(Me.mDataGrid(arrCol(i), intRow2).Value, String)
+                        End If
+                    End If
                 Next
                 If (strCurrentValue.Equals(strNextValue) = True) Then
                     ' 重複

@@ -213,6 +213,18 @@ Public Class MasterTests
     End Sub
 
     <Fact>
+    Public Sub DuplicateCheckOfTwoCodeColumnsComparesOnlyTheShownOne()
+        Using tdb As TestDatabase = Open(), frm As New マスタ登録_多目的_G_CHR01異動事由一般() With {.SqlMasterID = "CHR01", .SqlMasterName = "異動事由一般マスタ", .SqlOrderField = "CodeI"}
+            Shown(frm)
+            Dim grid As DataGridView = Ctl(Of DataGridView)(frm, "DgvEdit")
+            grid.Columns("CodeS").Visible = False
+            grid("CodeI", 1).Value = grid("CodeI", 0).Value
+            Assert.False(CBool(Invoke(frm, "IsInputColumnsNoDuplicate", "CodeI", "CodeS")))
+            Assert.Equal("事由コードが重複しています。", Said.Last())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ComboCellKeepsTheItemValueNotItsShownText()
         Using tdb As TestDatabase = Open(), frm As New マスタ登録_多目的_G_CHS00異動事由短縮() With {.SqlMasterID = "CHS00", .SqlMasterName = "異動事由短縮マスタ", .SqlOrderField = "CodeS, CodeI"}
             Shown(frm)
