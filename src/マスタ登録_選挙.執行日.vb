@@ -253,7 +253,7 @@ Partial Public Class マスタ登録_選挙
             ' numeric.
             If wCodeI.Length > 0 AndAlso Long.TryParse(wCodeI, Globalization.NumberStyles.None, Globalization.CultureInfo.InvariantCulture, wCodeNo) Then
                 'SELECT 文（存在確認）
-                Dim wSQLSelect As String = "SELECT [CodeI] FROM [執行日IDマスタ] WHERE [CodeI] = " & wCodeI & ";"
+                Dim wSQLSelect As String = "SELECT [CodeI], [DataD] FROM [執行日IDマスタ] WHERE [CodeI] = " & wCodeI & ";"
                 'UPDATE 文
                 Dim wSQLUpdate As String = "UPDATE [執行日IDマスタ] SET [DataS] = " & wDataS & ", [UpdateTime]= " & wDateTime & " , [UpdateUser] =  " & wUserID & " WHERE [DataD] = " & wDataD & ";"
                 'INSERT 文
@@ -262,9 +262,11 @@ Partial Public Class マスタ登録_選挙
                 Dim wDT As DataTable = Nothing
                 Try
                 wDT = AppGlobal.DB.GetDataTable(wSQLSelect)
-                ' An existing ID only has its memo updated for the date. Otherwise the date is
-                ' checked, and only a date with no row gets a new insert.
-                If wDT.Rows.Count > 0 Then
+                ' An existing ID only has its memo updated for the date, and an ID of another date is
+                ' refused. Otherwise the date is checked, and only a date with no row gets a new insert.
+                If wDT.Rows.Count > 0 AndAlso GetDate(wDT.Rows.Item(0).Item("DataD")) <> wExecuteDay Then
+                    ShowInformationBox(Me, "執行日ＩＤが既存データと重複しています")
+                ElseIf wDT.Rows.Count > 0 Then
                     Dim wDUT As DataTable = Nothing
                     wDUT = AppGlobal.DB.GetDataTable(wSQLUpdate)
                     ShowInformationBox(Me, "内容を『 " & 執行日MEMOtxt.Text & " 』に変更しました。")

@@ -109,6 +109,23 @@ Public Class MasterTests
     End Sub
 
     <Fact>
+    Public Sub ExecutionDayIdOfAnotherDayIsRefusedOnTheElectionScreen()
+        Using tdb As TestDatabase = Open(), frm As マスタ登録_選挙 = Shown(New マスタ登録_選挙())
+            Exec(tdb, "INSERT INTO 汎用マスタ(ID,CodeI,DataS,DataD) VALUES('EXD00',1,'参院選','2027-08-01 00:00:00')")
+            Click(frm, "Btn新規")
+            Ctl(Of TextBox)(frm, "TxtExecuteDay").Text = "2027/07/11"
+            Ctl(Of ComboBox)(frm, "CmbElectionType").SelectedIndex = 0
+            Click(frm, "BtnUpdate")
+            Ctl(Of ListBox)(frm, "ListElection").SelectedIndex = 0
+            Ctl(Of TextBox)(frm, "執行日IDtxt").Text = "1"
+            Ctl(Of TextBox)(frm, "執行日MEMOtxt").Text = "補選"
+            Click(frm, "執行日UpdateButton")
+            Assert.Equal("執行日ＩＤが既存データと重複しています", Said.Last())
+            Assert.Equal({"1|参院選"}, Rows(tdb, "SELECT CodeI,DataS FROM 汎用マスタ WHERE ID='EXD00'"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ElectionWithoutDayIsRefused()
         Using tdb As TestDatabase = Open(), frm As マスタ登録_選挙 = Shown(New マスタ登録_選挙())
             Click(frm, "Btn新規")
