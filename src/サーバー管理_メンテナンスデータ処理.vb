@@ -119,12 +119,11 @@ Public Class サーバー管理_メンテナンスデータ処理
 
         testSelect = str保存ファイル名
         testFILE1 = str保存先フォルダー
-        testSelect = testSelect.Replace(str保存先フォルダー, "")
         testSelect = testSelect.Replace(".mdb", "")
 
         ' This runs whether or not the dialog returned OK; on cancel the result comes from the
         ' name passed in. String.Replace is ordinal and ignores Option Compare Text, so ".MDB"
-        ' stays. Example: folder "C:\App\" and file "C:\App\x.mdb" give "x".
+        ' stays. The folder stays too, so 読込 opens the chosen file: "C:\App\x.mdb" gives "C:\App\x".
         mdbFileName = testSelect
 
         Return flgRetrun

@@ -160,6 +160,48 @@ Public Class ServerAdminTests
         End Using
     End Sub
 
+    Private Shared Iterator Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each d As Control In AllControls(c)
+                Yield d
+            Next
+        Next
+    End Function
+
+    ''' <summary>
+    ''' The maintenance form after 参照 (its file dialog answered with maint.mdb, made from db/main.sql and
+    ''' maintSql) and 読込, with a row of each postal master in maint.mdb and on the server.
+    ''' </summary>
+    Private Shared Function MaintenanceRead(ByVal tdb As TestDatabase, ByVal ans As Answerer, ByVal maintSql As String) As サーバー管理_メンテナンスデータ処理
+        Dim maint As String = tdb.MakeDatabase("maint.mdb")
+        Sql(maint, maintSql & "INSERT INTO KEN_add (ID,f1,f3,f8) VALUES (1,13101,'1000001','千代田区');" &
+                   "INSERT INTO KEN_add2 (h1,h2) VALUES ('131016','千代田区')")
+        Sql(tdb.Paths(0), "INSERT INTO KEN_add (ID,f1,f3,f8) VALUES (9,1101,'0600000','札幌市中央区');" &
+                          "INSERT INTO KEN_add2 (h1,h2) VALUES ('011002','札幌市')")
+        ans.OnForm = Sub(f As Windows.Forms.Form)
+                         Dim combo As ComboBox = AllControls(f).OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                         If TypeOf f Is サーバー管理_メンテナンスデータ処理 OrElse combo Is Nothing Then Return
+                         combo.Text = maint
+                         AllControls(f).OfType(Of Button).First(Function(b) b.DialogResult = DialogResult.OK OrElse b.Text.Contains("Save") OrElse b.Text.Contains("保存")).PerformClick()
+                     End Sub
+        Dim frm As New サーバー管理_メンテナンスデータ処理()
+        frm.Show()
+        ' A file in the box, as after an earlier 参照.
+        frm.Controls.Find("txtファイル", True)(0).Text = maint
+        Member(frm, "cmd参照_Click", Nothing)
+        Member(frm, "cmd読込_Click", Nothing)
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub MaintenanceBrowseFromAFileReadsTheChosenFile()
+        Using tdb As New TestDatabase(), ans As New Answerer(), frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "")
+            Assert.Equal("1", frm.Controls.Find("lblLeftRecord", True)(0).Text)
+            Assert.Empty(ans.Errors)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub PostalMastersAreReplacedFromAMaintenanceMdbAndRestored()
         Using tdb As New TestDatabase(), ans As New Answerer()
