@@ -512,6 +512,7 @@ Public Class サーバー管理_リストア
             mobjログ.単純ログ出力(strメッセージ2)
 
             If intテーブル数 = 0 Then
+                blnReturn = False
                 strメッセージ = "リストアできませんでした。"
             Else
                 blnReturn = True

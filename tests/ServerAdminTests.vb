@@ -121,6 +121,21 @@ Public Class ServerAdminTests
     End Sub
 
     <Fact>
+    Public Sub ServerRestoreThatRestoresNoTableReportsFailure()
+        Using tdb As New TestDatabase(), frm As New サーバー管理_リストア()
+            frm.Show()
+            ' テーブル存在チェック marks no table of this backup, so no table is restored.
+            Dim log As New Cホストデータ取り込みログ()
+            Member(log, "ファイル名指定初期設定", {"リストア", tdb.Folder & "/"})
+            GetType(サーバー管理_リストア).GetField("mobjログ", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(frm, log)
+            Dim args() As Object = {tdb.MakeDatabase("backup.mdb"), ""}
+            Assert.False(CBool(Member(frm, "RestoreToServer", args)))
+            Assert.Equal("リストアできませんでした。", args(1))
+            Member(log, "ファイルClose", {})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TlcDecryptedWithAnotherPasswordIsPasswordNotMatch()
         Using tdb As New TestDatabase()
             Dim tlc As String = Path.ChangeExtension(tdb.Paths(0), Encryption.FILE_EXT), back As String = Path.Combine(tdb.Folder, "back.mdb")
