@@ -610,8 +610,9 @@ Public Class サーバー管理_メンテナンスデータ処理
 
             Else
                 ' Restore, then drop. Once a table is restored its _OLD backup is deleted, so each
-                ' backup can be restored only once.
-                restoreSQLTable(MDBList(i))
+                ' backup can be restored only once. A failed restore keeps its backup and stops the loop.
+                flgRetrun = restoreSQLTable(MDBList(i))
+                If flgRetrun = False Then Exit For
 
                 Dim NewTableName = MDBList(i) & "_OLD"
                 backupMDBTableDrop(NewTableName)

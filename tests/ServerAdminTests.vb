@@ -218,6 +218,18 @@ Public Class ServerAdminTests
     End Sub
 
     <Fact>
+    Public Sub MaintenanceRestoreThatFailsKeepsTheBackup()
+        ' A backup whose layout the server's KEN_add does not take.
+        Using tdb As New TestDatabase(), ans As New Answerer(),
+              frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "CREATE TABLE KEN_add_OLD (ID INTEGER, f1 INTEGER); INSERT INTO KEN_add_OLD VALUES (9,1101);" &
+                                                                                  "CREATE TABLE KEN_add2_OLD AS SELECT * FROM KEN_add2;")
+            Member(frm, "cmd復元_Click", Nothing)
+            Assert.Single(ans.Errors)
+            Assert.Equal(9L, Sql(Path.Combine(tdb.Folder, "maint.mdb"), "SELECT ID FROM KEN_add_OLD"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PostalMastersAreReplacedFromAMaintenanceMdbAndRestored()
         Using tdb As New TestDatabase(), ans As New Answerer()
             Dim maint As String = tdb.MakeDatabase("maint.mdb")
