@@ -809,17 +809,23 @@ Public Class サーバー管理_メンテナンスデータ処理
         Dim MOVE_MDBDB2 As String = "KEN_add2"
 
         '②で入っているデータをMDBに書込む
-        exportSQLTable(MOVE_MDBDB1)
+        Dim blnOK As Boolean = exportSQLTable(MOVE_MDBDB1)
 
         msg状態.Visible = True
         msg状態.Text = "SQL Serverの「KEN_add」データ　⇒　ＭＤＢにバックアップ中"
         Application.DoEvents()
 
-        exportSQLTable(MOVE_MDBDB2)
+        blnOK = blnOK AndAlso exportSQLTable(MOVE_MDBDB2)
 
         msg状態.Visible = True
         msg状態.Text = "SQL Serverの「KEN_add2」データ　⇒　ＭＤＢにバックアップ中"
         Application.DoEvents()
+
+        ' Without both backups the server tables are left as they are.
+        If blnOK = False Then
+            Me.Enabled = True
+            Exit Sub
+        End If
 
         importMDBTable(MOVE_MDBDB1)
 

@@ -218,6 +218,16 @@ Public Class ServerAdminTests
     End Sub
 
     <Fact>
+    Public Sub MaintenanceExecuteStopsWhenTheServerBackupFails()
+        ' A maintenance file of an older layout: its KEN_add, and so the backup KEN_add_OLD, lacks f15.
+        Using tdb As New TestDatabase(), ans As New Answerer(), frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "DROP TABLE KEN_add; CREATE TABLE KEN_add (ID INTEGER, f1 INTEGER, f2, f3, f4, f5, f6, f7, f8, f9, f10, f11, f12, f13, f14);")
+            Member(frm, "cmd実行_Click", Nothing)
+            Assert.Equal("9|011002", Sql(tdb.Paths(0), "SELECT group_concat(ID) FROM KEN_add") & "|" & Sql(tdb.Paths(0), "SELECT group_concat(h1) FROM KEN_add2"))
+            Assert.Single(ans.Errors)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MaintenanceRestoreThatFailsKeepsTheBackup()
         ' A backup whose layout the server's KEN_add does not take.
         Using tdb As New TestDatabase(), ans As New Answerer(),
