@@ -173,7 +173,10 @@ Public Class ReportTests
                 frm.Show()
                 Dim id As String = CType(Member(frm, "mMstConstituency"), Constituency).TerminalRestrictionID
                 Sql(tdb, "INSERT INTO 汎用マスタ (ID,設定端末,CodeI,CodeS) VALUES ('" & id & "','PC1',2,'01'),('" & id & "','PC1',2,'03'),('" & id & "','PC2',2,'02'),('" & id & "','PC2',2,'04')")
-                ' Mono's save dialog is a form: the file name goes into its name box, then [Save].
+                ' Mono's save dialog is a form: the file name goes into its name box, then [Save]. It opens in the
+                ' last folder it used, which an earlier test may have removed, and then stops to say that its
+                ' fallback, the Desktop, does not exist.
+                Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
                 AddHandler t.Tick, Sub()
                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o IsNot frm AndAlso o.Visible).ToList()
                                            f.Controls.OfType(Of ComboBox)().First(Function(c) c.Text.EndsWith(".xlsx")).Text = saved
