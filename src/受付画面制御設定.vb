@@ -498,13 +498,6 @@ Partial Public Class 受付画面制御設定
             Exit For
         Next
     End Sub
-    ''' <summary>
-    ''' A double-click on cell content gets the same handling as a double-click anywhere else in the
-    ''' cell.
-    ''' </summary>
-    Private Sub DgvAccept_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DgvAccept.CellContentDoubleClick
-        Me.DgvAccept_CellDoubleClick(sender, e)
-    End Sub
     '以下、設定に際して個別項目の制御が必要なセルについては、ダブルクリック時の動作を定義する
     Private Sub DgvAccept_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DgvAccept.CellDoubleClick
         'すべての候補の中に該当書式の値があればダブルクリックされたもの

@@ -87,14 +87,6 @@ Partial Public Class 情報修正_個人情報修正
         Return True
     End Function
 
-    ''' <summary>
-    ''' A double-click on cell content is routed to the same calendar logic as a double-click on the
-    ''' cell.
-    ''' </summary>
-    Private Sub PersonInfoDGV_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PersonInfoDGV.CellContentDoubleClick
-        PersonInfoDGV_CellDoubleClick(sender, e)
-    End Sub
-
     Private Sub PersonInfoDGV_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles PersonInfoDGV.CellDoubleClick
 
         ' These date rows must match the KeyPress2 list in PersonInfoDGV_EditingControlShowing, so
@@ -364,10 +356,6 @@ Partial Public Class 情報修正_個人情報修正
         PersonInfoDGVTextBox_KeyPress2(sender, e)
 
 
-    End Sub
-
-    Private Sub ChangeInfoDGV_CellContentDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ChangeInfoDGV.CellContentDoubleClick
-        ChangeInfoDGV_CellDoubleClick(sender, e)
     End Sub
 
     Private Sub ChangeInfoDGV_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ChangeInfoDGV.CellDoubleClick

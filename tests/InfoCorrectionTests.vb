@@ -216,6 +216,29 @@ Public Class InfoCorrectionTests
         End Using
     End Sub
 
+    ''' <summary>A double-click on a date's text, which .NET reports as CellContentDoubleClick and then CellDoubleClick, opens the calendar once.</summary>
+    <Fact>
+    Public Sub PersonDateDoubleClickOpensTheCalendarOnce()
+        Using tdb As TestDatabase = OpenOffice(), frm As PersonScreen = Shown(New PersonScreen()), tmr As New Timer With {.Interval = 50}
+            Dim opened As Integer = 0
+            AddHandler tmr.Tick, Sub()
+                                     For Each cal As AcceptCalendar In Application.OpenForms.OfType(Of AcceptCalendar)().Where(Function(f) f.Visible).ToList()
+                                         opened += 1 : cal.DialogResult = DialogResult.Cancel
+                                     Next
+                                 End Sub
+            tmr.Start()
+            frm.Controls.Find("TxtPollsCode", True)(0).Text = "002"
+            Click(frm, "CollationButton")
+            For Each target As Tuple(Of String, Integer, Integer) In {Tuple.Create("ChangeInfoDGV", 3, 0), Tuple.Create("PersonInfoDGV", 2, 5)}
+                Dim grid As DataGridView = DirectCast(frm.Controls.Find(target.Item1, True)(0), DataGridView)
+                Dim e As New DataGridViewCellEventArgs(target.Item2, target.Item3)
+                Invoke(grid, "OnCellContentDoubleClick", e)
+                Invoke(grid, "OnCellDoubleClick", e)
+            Next
+            Assert.Equal(2, opened)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub BulkEditSetsTheAttributeOfTheListedVoters()
         Using tdb As TestDatabase = OpenOffice(), frm As BulkScreen = Shown(New BulkScreen())

@@ -145,6 +145,30 @@ Public Class SystemDesignTests
         End Using
     End Sub
 
+    ''' <summary>A double-click on the transfer date's text, which .NET reports as CellContentDoubleClick and then CellDoubleClick, opens the calendar once.</summary>
+    <Fact>
+    Public Sub AcceptTransferDateDoubleClickOpensTheCalendarOnce()
+        Using tdb As New TestDatabase(), boxes As New Boxes(), tmr As New Timer With {.Interval = 50}
+            AppGlobal.User.Login("634", "", AppGlobal.DB, False)
+            AppGlobal.System.GetSetting(AppGlobal.DB)
+            Dim opened As Integer = 0
+            AddHandler tmr.Tick, Sub()
+                                     For Each cal As AcceptCalendar In Application.OpenForms.OfType(Of AcceptCalendar)().Where(Function(f) f.Visible).ToList()
+                                         opened += 1 : cal.DialogResult = DialogResult.Cancel
+                                     Next
+                                 End Sub
+            tmr.Start()
+            Using frm As 受付画面制御設定 = Open(Of 受付画面制御設定)()
+                Dim grid As DataGridView = C(frm, "DgvAccept")
+                grid.CurrentCell = CType(C(frm, "mTargets"), ArrayList).Cast(Of Object)().First(Function(x) x.ID = 116).EditCell     ' 新住所地候補者注意年月日
+                Dim e As New DataGridViewCellEventArgs(grid.CurrentCell.ColumnIndex, grid.CurrentCell.RowIndex)
+                Run(grid, "OnCellContentDoubleClick", e)
+                Run(grid, "OnCellDoubleClick", e)
+            End Using
+            Assert.Equal(1, opened)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UsersComeInByCsvAndLogInWithTheirGroup()
         Using tdb As New TestDatabase(), boxes As New Boxes()
