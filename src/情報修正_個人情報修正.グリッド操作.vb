@@ -481,6 +481,9 @@ Partial Public Class 情報修正_個人情報修正
         Next t_DataCol
 
         'タブの異動者
+        ' The grid may be sorted with both kinds mixed; the 住基 rows ("0" in column 5) are put first
+        ' so that the cut keeps them.
+        Me.ChangeInfoDGV.Sort(Me.ChangeInfoDGV.Columns(5), System.ComponentModel.ListSortDirection.Ascending)
         Me.ChangeInfoDGV.RowCount = Me.mChangeInfoDGV_ZK_Row
 
 

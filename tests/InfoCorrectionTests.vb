@@ -240,6 +240,17 @@ Public Class InfoCorrectionTests
     End Sub
 
     <Fact>
+    Public Sub PersonClearKeepsOnlyTheJukiChangeRows()
+        Using tdb As TestDatabase = OpenOffice(), frm As PersonScreen = Shown(New PersonScreen())
+            frm.Controls.Find("TxtPollsCode", True)(0).Text = "002"
+            Click(frm, "CollationButton")
+            GetType(情報修正_個人情報修正).GetMethod("ClearDataDGV", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {False})
+            Dim grid As DataGridView = DirectCast(frm.Controls.Find("ChangeInfoDGV", True)(0), DataGridView)
+            Assert.Equal({"住基設定"}, grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BulkEditSetsTheAttributeOfTheListedVoters()
         Using tdb As TestDatabase = OpenOffice(), frm As BulkScreen = Shown(New BulkScreen())
             Dim target As ComboBox = DirectCast(frm.Controls.Find("TargetItemCombobox", True)(0), ComboBox)
