@@ -273,8 +273,7 @@ Partial Public Class FormBasisAccept
                         Dim intOleDbError As Integer = ex.Errors(0).NativeError
                         If _
                           intOleDbError = -544083682 Or intOleDbError = -67306500 Or _
-                          intOleDbError = -72156238 Or intOleDbError = -536544438 Or _
-                          intOleDbError = -78972086 Or intOleDbError = -536544260 Or _
+                          intOleDbError = -72156238 Or intOleDbError = -536544260 Or _
                           intOleDbError = -198839259 Or intOleDbError = -67044352 Then
 
                             If intTryCount < 3 Then
