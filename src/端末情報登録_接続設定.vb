@@ -331,9 +331,9 @@ Public Class 端末情報登録_接続設定
 
         '使用するデータベースの指定
         wMdbPath = Me.TxtMdbPath.Text.Trim
-        ' The first file path is required for MdbJet. The second path is checked separately below
-        ' for MdbJetDouble.
-        If wMdbPath.Length < 1 AndAlso wDbKind = DatabaseKind.MdbJet Then
+        ' The first file path is required for MdbJet and MdbJetDouble. The second path is checked
+        ' separately below for MdbJetDouble.
+        If wMdbPath.Length < 1 AndAlso (wDbKind = DatabaseKind.MdbJet Or wDbKind = DatabaseKind.MdbJetDouble) Then
             '設定先が未入力の場合、
             ShowErrorBox(AppGlobal.User, LblMdbPath.Text & "を指定してください。")
             Me.TxtMdbPath.Focus()

@@ -125,6 +125,21 @@ Public Class SystemDesignTests
     End Sub
 
     <Fact>
+    Public Sub DoubleFileKindIsRefusedWithoutTheFirstFilePath()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            Dim mode As TerminalModeKind = AppGlobal.Terminal.ModeKind
+            Using frm As 端末情報登録_接続設定 = Open(Of 端末情報登録_接続設定)()
+                C(frm, "RdoKindMdb").Checked = True : C(frm, "ChkMdbDouble").Checked = True
+                C(frm, "TxtMdbPath").Text = "" : C(frm, "TxtMdbPathSub").Text = tdb.Paths(0)
+                Press(frm, "BtnOK")
+            End Using
+            AppGlobal.DB.SaveAppSettings("TerminalMode", mode.ToString())   ' OK stores the mode before it checks the paths
+            Assert.Equal("ファイルのパスを指定してください。", boxes.Texts.First())
+            Assert.Equal(DatabaseKind.MdbJet, AppGlobal.DB.GetSettingDatabaseKind(True))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AcceptSearchLimitIsCheckedSavedAndReloaded()
         Using tdb As New TestDatabase(), boxes As New Boxes()
             AppGlobal.User.Login("634", "", AppGlobal.DB, False)
