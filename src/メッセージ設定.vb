@@ -234,6 +234,7 @@ Public Class メッセージ設定
     ''' </summary>
     Private Sub メッセージ設定_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
+        InitializeErrorBox(Me, AppGlobal.System)
         Me.Enabled = False
         Me.Cursor = Cursors.WaitCursor
         Me.UseWaitCursor = True
@@ -902,8 +903,10 @@ Public Class メッセージ設定
             End If
 
         Catch mdrError
+            ShowErrorBox(AppGlobal.User, "メッセージ情報の更新中にエラーが発生しました。", mdrError)
             bResult = False
         Catch ex
+            ShowErrorBox(AppGlobal.User, "メッセージ情報の更新中にエラーが発生しました。", ex)
             bResult = False
         End Try
 

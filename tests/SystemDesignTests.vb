@@ -110,6 +110,18 @@ Public Class SystemDesignTests
     End Sub
 
     <Fact>
+    Public Sub MessageUpdateThatFailsSaysSo()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            AppGlobal.User.Login("634", "", AppGlobal.DB, False)
+            Using frm As メッセージ設定 = Open(Of メッセージ設定)()
+                Exec(tdb, "DROP TABLE メッセージマスタ")
+                Press(frm, "btmUpdate")
+            End Using
+            Assert.StartsWith("メッセージ情報の更新中にエラーが発生しました。", boxes.Texts.Single())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AccessSubServerIsSavedWithoutASqlLoginID()
         Using tdb As New TestDatabase(), boxes As New Boxes()
             Using frm As 端末情報登録_サブ接続設定 = Open(Of 端末情報登録_サブ接続設定)()
