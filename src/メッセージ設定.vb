@@ -977,7 +977,7 @@ Public Class メッセージ設定
         ' two-decimal control shows zero.
         If nudFlashTime.Text = "0" Or nudFlashTime.Text = "" Then
             ShowInformationBox(Me, "フラッシュ回数を設定して下さい。")
-            mtime = nudFlashTime.Text
+            mtime = GetInteger(nudFlashTime.Text, 0)
             Exit Sub
         End If
         If nudFlashInterval.Text = "0.00" Or nudFlashInterval.Text = "" Then

@@ -122,6 +122,18 @@ Public Class SystemDesignTests
     End Sub
 
     <Fact>
+    Public Sub FlashPreviewWithAnEmptyCountAsksForIt()
+        Using tdb As New TestDatabase(), boxes As New Boxes()
+            AppGlobal.User.Login("634", "", AppGlobal.DB, False)
+            Using frm As メッセージ設定 = Open(Of メッセージ設定)()
+                C(frm, "nudFlashTime").Text = ""
+                Press(frm, "btmFlashSample")
+            End Using
+            Assert.Equal({"フラッシュ回数を設定して下さい。"}, boxes.Texts)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AccessSubServerIsSavedWithoutASqlLoginID()
         Using tdb As New TestDatabase(), boxes As New Boxes()
             Using frm As 端末情報登録_サブ接続設定 = Open(Of 端末情報登録_サブ接続設定)()
