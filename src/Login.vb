@@ -1696,10 +1696,10 @@ Public Class Login
                     strSQLPerson = strSQLPerson & "WITH (PAD_INDEX  = OFF, STATISTICS_NORECOMPUTE  = OFF, IGNORE_DUP_KEY = OFF, ALLOW_ROW_LOCKS  = ON, ALLOW_PAGE_LOCKS  = ON) "
                     strSQLPerson = strSQLPerson & "ON [PRIMARY]) ON [PRIMARY];"
                 Case DatabaseKind.MdbJet, DatabaseKind.MdbJetDouble
-                    strSQLPerson = "CREATE TABLE [選挙人属性管理情報]([ヘッダー] text(4) NOT NULL,[個人番号] INTEGER NOT NULL,"
-                    strSQLPerson = strSQLPerson & "[申請年月日] SMALLINT NULL,[交付年月日] SMALLINT NULL,[有効期限] SMALLINT NULL,"
+                    strSQLPerson = "CREATE TABLE [選挙人属性管理情報]([ヘッダー] text(4) NOT NULL,[個人番号] DECIMAL(19,0) NOT NULL,"
+                    strSQLPerson = strSQLPerson & "[申請年月日] INTEGER NULL,[交付年月日] INTEGER NULL,[有効期限] INTEGER NULL,"
                     strSQLPerson = strSQLPerson & "[管理コード] text(15) NOT NULL,[手帳区分] text(2) NULL,[等級] text(5) NULL,[手帳番号] text(50) NULL,"
-                    strSQLPerson = strSQLPerson & "[障害内容] text(200) NULL,[電話番号] text(15) NULL,[無効日] SMALLINT NULL,[送付先郵便番号] text(7) NULL,"
+                    strSQLPerson = strSQLPerson & "[障害内容] text(200) NULL,[電話番号] text(15) NULL,[無効日] INTEGER NULL,[送付先郵便番号] text(7) NULL,"
                     strSQLPerson = strSQLPerson & "[送付先住所] text(120) NULL,[代理投票可否] text(1) NULL,[代理人氏名] text(40) NULL,[代理人住所] text(80) NULL,"
                     strSQLPerson = strSQLPerson & "[代理人生年月日] text(12) NULL,[代理人電話番号] text(15) NULL,[代理人画像] text(120) NULL,[予備１] text(200) NULL,"
                     strSQLPerson = strSQLPerson & "[選挙人属性] text(14) NULL,[UpdateTime] date NULL,[UpdateUser] text(20) NULL, "
@@ -1714,7 +1714,7 @@ Public Class Login
             ' 町丁目マスタの番号設定
             If Not sqlHasData("SELECT TOP 1 * FROM [町丁目マスタ] WHERE [c_swk] IS NOT NULL AND [c_swk] <> ''") Then
 
-                Dim strReg1 As String = "'%[0-9０－９]%'"
+                Dim strReg1 As String = "'%[0-9０-９]%'"
                 Dim strPtIdx1 As String = "PATINDEX(" & strReg1 & ",[c_data])"
 
                 Dim strReg2 As String = "'%[0-9０-９]丁目'"
