@@ -130,42 +130,41 @@ Public Class 審査補助表
 
         ' A gives one row per roll. Each left join below adds a count, and isnull turns a roll
         ' with no matching rows into 0 so Convert.ToInt16 never meets DBNull.
-        MySql += " from (select A1.簿冊番号 as A1簿冊番号, count(*) as 総数" _
-            & " from [署名簿情報] A1" _
+        Dim sFrom As String = " from [署名簿情報] A1" _
             & " left join [選挙人台帳] A2" _
             & " on A1.個人番号 = A2.個人番号"
-        MySql += " where A1.個人番号 <> 0"
+        sFrom += " where A1.個人番号 <> 0"
 
         '投票区
         If p_Tok <> "" Then
-            MySql += " and 投票区コード in (" & p_Tok & ")"
+            sFrom += " and 投票区コード in (" & p_Tok & ")"
         End If
         If txt_BoNo.Text <> "" Then
             'カンマが最後にある場合はカットする
             If Microsoft.VisualBasic.Right(txt_BoNo.Text, 1) = "," Then
                 txt_BoNo.Text = Microsoft.VisualBasic.Left(txt_BoNo.Text, txt_BoNo.Text.Length - 1)
             End If
-            MySql += " and A1.簿冊番号 in (" & txt_BoNo.Text & ")"
+            sFrom += " and A1.簿冊番号 in (" & txt_BoNo.Text & ")"
         End If
 
+        MySql += " from (select A1.簿冊番号 as A1簿冊番号, count(*) as 総数" & sFrom
         MySql += " group by A1.簿冊番号) A"
 
-        ' These counts cover every row of a roll. The 投票区 and 個人番号 conditions only choose which
-        ' rolls appear in A.
-        MySql += " left join (select 簿冊番号, count(*) as 有効数 from [署名簿情報]"
-        MySql += " where 照合 = 0"
-        MySql += " group by 簿冊番号) B"
+        ' The counts take the same rows as 総数: the 投票区 and 個人番号 conditions hold for them too.
+        MySql += " left join (select A1.簿冊番号, count(*) as 有効数" & sFrom
+        MySql += " and 照合 = 0"
+        MySql += " group by A1.簿冊番号) B"
         MySql += " on A.A1簿冊番号 = B.簿冊番号"
 
-        MySql += " left join (select 簿冊番号, count(*) as 無効数 from [署名簿情報]"
-        MySql += " where 照合 <> 0"
-        MySql += " group by 簿冊番号) C"
+        MySql += " left join (select A1.簿冊番号, count(*) as 無効数" & sFrom
+        MySql += " and 照合 <> 0"
+        MySql += " group by A1.簿冊番号) C"
         MySql += " on A.A1簿冊番号 = C.簿冊番号"
 
         For i As Integer = 0 To Wsplit.Length - 1
-            MySql += " left join (select 簿冊番号, count(*) as 無効" & i + 1 & " from [署名簿情報]"
-            MySql += " where 照合 = " & i + 1
-            MySql += " group by 簿冊番号) " & iClass.Xls_Yoko(i + 4)
+            MySql += " left join (select A1.簿冊番号, count(*) as 無効" & i + 1 & sFrom
+            MySql += " and 照合 = " & i + 1
+            MySql += " group by A1.簿冊番号) " & iClass.Xls_Yoko(i + 4)
             MySql += " on A.A1簿冊番号 = " & iClass.Xls_Yoko(i + 4) & ".簿冊番号 "
         Next
 
