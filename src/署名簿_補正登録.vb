@@ -64,7 +64,7 @@ Public Class 署名簿_補正登録
     ''' [投票区コード]
     ''' </summary>
     ''' <remarks></remarks>
-    Private mTokNum As String
+    Private mTokNum As String = "999"
     ''' <summary>
     ''' [行番号]
     ''' </summary>
@@ -595,8 +595,8 @@ Public Class 署名簿_補正登録
         Dim birthDay As DateTime
         sqlStr &= "VALUES(" & mPersonalNum & ",'" & CInt(AppGlobal.System.SystemData) & "'," & GetSqlDayValue(mExecuteDay)
         sqlStr &= ",'" & mTokNum & "'"
-        ' Book 9999 and page Integer.MinValue are the fixed markers for this kind of registration.
-        ' They must match ResultBook and ResultPage and the filter in isUseData.
+        ' District 999, book 9999 and page Integer.MinValue are the fixed markers for this kind of
+        ' registration. They must match ResultTok, ResultBook and ResultPage and the filter in isUseData.
         sqlStr &= ",9999"
         sqlStr &= "," & Integer.MinValue
         sqlStr &= "," & mLineNum & ""

@@ -190,6 +190,7 @@ Public Class AcceptTests
             Assert.Equal("登録済", Txt(frm, "LblSignState").Text)
             Assert.Contains("登録が完了しました。", ans.Texts)
             Assert.Equal("9999", tdb.Query("SELECT 簿冊番号 FROM 選挙人台帳 WHERE 個人番号=1004").Rows(0)(0).ToString())
+            Assert.Equal("999", tdb.Query("SELECT 投票区コード FROM 選挙人台帳 WHERE 個人番号=1004").Rows(0)(0).ToString())
         End Sub)
     End Sub
 
