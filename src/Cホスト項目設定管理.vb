@@ -834,6 +834,7 @@ Friend Class Cホスト項目設定管理
                                             bln条件該当 = Me.複数項目条件置き換え(Me.m項目別設定情報(i).項目詳細(0), str項目別データ, i, str項目データ)
                                             Me.m項目別設定情報(i).str取込値 = str項目データ
                                             If Not bln条件該当 Then
+                                                blnエラーなし = False
                                                 Me.m項目別設定情報(i).strエラー.bln該当値以外 = True
                                                 str項目別エラー(i) = Me.m項目別設定情報(i).strエラー
                                                 For j = 0 To Me.m項目別設定情報(i)(0).複数項目条件情報.Length - 1

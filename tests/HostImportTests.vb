@@ -110,6 +110,20 @@ Public Class HostImportTests
         End Using
     End Sub
 
+    ''' <summary>A %M (condition) item whose data matches no condition and has no default is a logical error: logged, and still force-registered without the value.</summary>
+    <Fact>
+    Public Sub ConditionItemMatchingNothingIsALoggedLogicalError()
+        Using tdb As New TestDatabase(), ans As New Answerer()
+            File.WriteAllText(At(tdb, "joken.txt"), "0000000001M山田太郎" & vbCrLf & "0000000002X佐藤良子" & vbCrLf, SJIS)
+            Using frm = Screen(tdb, New ホスト連携_名簿データ取込(), False, "001:1:10", "041:11:1:%MM→1,F→2", "043:12:4")
+                Run(frm, At(tdb, "joken.txt"))
+                Assert.Contains("行2 " & vbTab & "データ「0000000002,X,佐藤良子」", File.ReadAllText(CStr(Member(frm, "パス_取込ログ")), SJIS))
+                Assert.Equal("1", CType(Member(frm, "lbl論理エラー件数"), Label).Text)
+            End Using
+            Assert.Equal({"1|1", "2|0"}, Rows(tdb, "SELECT 個人番号, 性別 FROM 選挙人台帳 ORDER BY 個人番号"))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TrialReadShowsTheRowsWithoutRegistering()
         Using tdb As New TestDatabase(), ans As New Answerer(), frm = Roll(tdb)
