@@ -154,6 +154,12 @@ Public Class サーバー管理_メンテナンスデータ処理
 
         getAllDGV()
 
+        ' The server rows on the right were matched to the sample of an earlier read. They and the
+        ' flags of showDGV縮約 are cleared, so choosing a table loads them again for the new sample.
+        Textbox.Text = ""
+        Textbox2.Text = ""
+        DGV右view.Rows.Clear()
+        DGV右2view.Rows.Clear()
 
         Me.Enabled = True
 
@@ -204,8 +210,9 @@ Public Class サーバー管理_メンテナンスデータ処理
         Dim mdbCommand As System.Data.OleDb.OleDbCommand
         mdbCommand = New OleDbCommand(mdbSelectD_tb1, mdbDatabase.mConnection)
         mdbAdapter_DGV.SelectCommand = mdbCommand
-        ' mdbDataSet_DGV is a field, so on a later read Fill adds to the "DataName" table already
-        ' there instead of replacing it.
+        ' mdbDataSet_DGV is a field, so the rows of an earlier read are cleared before Fill adds the
+        ' new ones.
+        mdbDataSet_DGV.Clear()
         mdbAdapter_DGV.Fill(mdbDataSet_DGV, "DataName")
         getAllDGV_Result = mdbDataSet_DGV.Tables("DataName")
 
@@ -237,6 +244,7 @@ Public Class サーバー管理_メンテナンスデータ処理
         Dim mdbCommand2 As System.Data.OleDb.OleDbCommand
         mdbCommand2 = New OleDbCommand(mdbSelectD_tb2, mdbDatabase.mConnection)
         mdbAdapter2_DGV.SelectCommand = mdbCommand2
+        mdbDataSet2_DGV.Clear()
         mdbAdapter2_DGV.Fill(mdbDataSet2_DGV, "DataName2")
         getAllDGV_Result2 = mdbDataSet2_DGV.Tables("DataName2")
 
@@ -547,7 +555,7 @@ Public Class サーバー管理_メンテナンスデータ処理
         End If
 
         ' showDGV縮約 runs until both flags are set. After both tables are loaded, switching the
-        ' combo only swaps the grids and shows the stored counts.
+        ' combo only swaps the grids and shows the stored counts, until 読込 clears the flags.
         If Textbox.Text = "" Or Textbox2.Text = "" Then
             flgRetrun = showDGV縮約(SQLServerテーブル名, g2, G_2)
         End If

@@ -218,6 +218,25 @@ Public Class ServerAdminTests
     End Sub
 
     <Fact>
+    Public Sub MaintenanceReadOfAnotherFileShowsItsRowsBesideTheirServerRows()
+        Using tdb As New TestDatabase(), ans As New Answerer(), frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "")
+            Dim combo As ComboBox = CType(frm.Controls.Find("cmbテーブル名", True)(0), ComboBox)
+            Dim keys = Function(grid As String) String.Join(",", CType(frm.Controls.Find(grid, True)(0), DataGridView).Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(0).Value)))
+            combo.SelectedIndex = 1
+            combo.SelectedIndex = 0
+            ' After both tables were shown, a second file whose rows are the server's is read in the same session.
+            Dim other As String = tdb.MakeDatabase("other.mdb")
+            Sql(other, "INSERT INTO KEN_add (ID,f1,f3,f8) VALUES (9,1101,'0600000','札幌市中央区'); INSERT INTO KEN_add2 (h1,h2) VALUES ('011002','札幌市')")
+            GetType(サーバー管理_メンテナンスデータ処理).GetField("mdbFileName", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                .SetValue(frm, other.Substring(0, other.Length - 4))
+            Member(frm, "cmd読込_Click", Nothing)
+            combo.SelectedIndex = 1
+            combo.SelectedIndex = 0
+            Assert.Equal("9|9|011002|011002", keys("DGV左view") & "|" & keys("DGV右view") & "|" & keys("DGV左2view") & "|" & keys("DGV右2view"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MaintenanceExecuteStopsWhenTheServerBackupFails()
         ' A maintenance file of an older layout: its KEN_add, and so the backup KEN_add_OLD, lacks f15.
         Using tdb As New TestDatabase(), ans As New Answerer(), frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "DROP TABLE KEN_add; CREATE TABLE KEN_add (ID INTEGER, f1 INTEGER, f2, f3, f4, f5, f6, f7, f8, f9, f10, f11, f12, f13, f14);")
