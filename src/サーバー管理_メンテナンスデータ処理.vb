@@ -121,10 +121,10 @@ Public Class サーバー管理_メンテナンスデータ処理
         testFILE1 = str保存先フォルダー
         testSelect = testSelect.Replace(".mdb", "")
 
-        ' This runs whether or not the dialog returned OK; on cancel the result comes from the
-        ' name passed in. String.Replace is ordinal and ignores Option Compare Text, so ".MDB"
+        ' Stored only when the dialog returned OK; on cancel the earlier choice stays, as it does in
+        ' the text box. String.Replace is ordinal and ignores Option Compare Text, so ".MDB"
         ' stays. The folder stays too, so 読込 opens the chosen file: "C:\App\x.mdb" gives "C:\App\x".
-        mdbFileName = testSelect
+        If flgRetrun = True Then mdbFileName = testSelect
 
         Return flgRetrun
 
@@ -605,7 +605,13 @@ Public Class サーバー管理_メンテナンスデータ処理
 
             ' The backup is checked in the file named in txtファイル, but restoreSQLTable reads
             ' through mdbDatabase, opened by 読込. 読込 must have run, on the same file.
-            flgRetrun = Me.GetSchemaTableConfirm(strDataBase, MDBList(i))
+            Try
+                flgRetrun = Me.GetSchemaTableConfirm(strDataBase, MDBList(i))
+            Catch ex As Exception
+                Me.ShowErrorBox(User, "バックアップの「" & MDBList(i) & "」テーブルの確認中にエラーが発生しました。", ex)
+                flgRetrun = False
+                Exit For
+            End Try
 
             ' The loop stops at the first table without a backup. Tables earlier in the list have
             ' already been restored and have lost their backup, for example KEN_add when

@@ -237,6 +237,26 @@ Public Class ServerAdminTests
     End Sub
 
     <Fact>
+    Public Sub MaintenanceBrowseCancelledKeepsTheChosenFileForRead()
+        Using tdb As New TestDatabase(), ans As New Answerer(), frm As New サーバー管理_メンテナンスデータ処理()
+            Dim maint As String = tdb.MakeDatabase("maint.mdb")
+            Sql(maint, "INSERT INTO KEN_add (ID,f1) VALUES (1,13101)")
+            frm.Show()
+            ' 参照 answered with maint.mdb, then 参照 again and cancelled; 読込 reads the file in the box.
+            For Each cancel As Boolean In {False, True}
+                ans.OnForm = Sub(f As Windows.Forms.Form)
+                                 If TypeOf f Is サーバー管理_メンテナンスデータ処理 Then Return
+                                 If Not cancel Then AllControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = maint
+                                 CType(If(cancel, f.CancelButton, f.AcceptButton), Button).PerformClick()
+                             End Sub
+                Member(frm, "cmd参照_Click", Nothing)
+            Next
+            Member(frm, "cmd読込_Click", Nothing)
+            Assert.Equal("1", frm.Controls.Find("lblLeftRecord", True)(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MaintenanceExecuteStopsWhenTheServerBackupFails()
         ' A maintenance file of an older layout: its KEN_add, and so the backup KEN_add_OLD, lacks f15.
         Using tdb As New TestDatabase(), ans As New Answerer(), frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "DROP TABLE KEN_add; CREATE TABLE KEN_add (ID INTEGER, f1 INTEGER, f2, f3, f4, f5, f6, f7, f8, f9, f10, f11, f12, f13, f14);")
@@ -255,6 +275,16 @@ Public Class ServerAdminTests
             Member(frm, "cmd復元_Click", Nothing)
             Assert.Single(ans.Errors)
             Assert.Equal(9L, Sql(Path.Combine(tdb.Folder, "maint.mdb"), "SELECT ID FROM KEN_add_OLD"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MaintenanceRestoreOfAMissingFileShowsTheErrorAndEnablesTheForm()
+        Using tdb As New TestDatabase(), ans As New Answerer(), frm As サーバー管理_メンテナンスデータ処理 = MaintenanceRead(tdb, ans, "")
+            frm.Controls.Find("txtファイル", True)(0).Text = Path.Combine(tdb.Folder, "none.mdb")
+            Member(frm, "cmd復元_Click", Nothing)
+            Assert.Single(ans.Errors)
+            Assert.True(frm.Enabled)
         End Using
     End Sub
 
