@@ -155,7 +155,7 @@ Public Class サーバー管理_メンテナンスデータ処理
         getAllDGV()
 
         ' The server rows on the right were matched to the sample of an earlier read. They and the
-        ' flags of showDGV縮約 are cleared, so choosing a table loads them again for the new sample.
+        ' flags of showDGV縮約 are cleared, so the table shown loads them again for the new sample.
         Textbox.Text = ""
         Textbox2.Text = ""
         DGV右view.Rows.Clear()
@@ -176,6 +176,9 @@ Public Class サーバー管理_メンテナンスデータ処理
             Application.DoEvents()
             cmbテーブル名.Enabled = True
             cmbテーブル名.Text = "KEN_add"
+        Else
+            ' A later read loads the server side of the table already chosen.
+            cmbテーブル名_SelectedIndexChanged(cmbテーブル名, EventArgs.Empty)
         End If
 
         mdbCommandBuilder.Dispose()

@@ -231,7 +231,6 @@ Public Class ServerAdminTests
                 .SetValue(frm, other.Substring(0, other.Length - 4))
             Member(frm, "cmd読込_Click", Nothing)
             combo.SelectedIndex = 1
-            combo.SelectedIndex = 0
             Assert.Equal("9|9|011002|011002", keys("DGV左view") & "|" & keys("DGV右view") & "|" & keys("DGV左2view") & "|" & keys("DGV右2view"))
         End Using
     End Sub
